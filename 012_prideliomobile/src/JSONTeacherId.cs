@@ -1,0 +1,10 @@
+namespace pridelio.mobile
+{
+    /// <summary>
+    /// Teacher reference by id only, used in class updates.
+    /// </summary>
+    public class JSONTeacherId
+    {
+		public int id;
+    }
+}

@@ -1,0 +1,4 @@
+Partial Public Class frmSystemTest
+    Inherits System.Windows.Forms.Form
+
+End Class

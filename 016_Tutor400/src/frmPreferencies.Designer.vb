@@ -1,0 +1,54 @@
+Partial Class frmPreferencies
+	Inherits System.Windows.Forms.Form
+
+	Friend WithEvents lblAudio As Label
+	Friend WithEvents rbStereoMix As RadioButton
+	Friend WithEvents rbMicroPhone As RadioButton
+	Friend WithEvents chkVADCustomSettingsEnabled As CheckBox
+	Friend WithEvents lblVADEnabled As Label
+	Friend WithEvents rbVADOn As RadioButton
+	Friend WithEvents rbVADOff As RadioButton
+	Friend WithEvents lblVADSensitivity As Label
+	Friend WithEvents tbVADSensitivity As TrackBar
+    Friend WithEvents lnkStudentUpdatePath As LinkLabel
+	Friend WithEvents lnkStudUpdPathEdit As LinkLabel
+    Friend WithEvents pnlLiveStream As Panel
+    Friend WithEvents lblStreamers As Label
+    Friend WithEvents lstStreamers As ListView
+    Friend WithEvents gbStreamRate As GroupBox
+    Friend WithEvents rbStreamRateBest As RadioButton
+    Friend WithEvents rbStreamRateHigh As RadioButton
+    Friend WithEvents rbStreamRateMedium As RadioButton
+    Friend WithEvents rbStreamRateLow As RadioButton
+    Friend WithEvents rbStreamRateMobile As RadioButton
+    Friend WithEvents gbVideoSize As GroupBox
+    Friend WithEvents rbVideoSizeD1 As RadioButton
+    Friend WithEvents rbVideoSizeCIF As RadioButton
+    Friend WithEvents rbVideoSizeGCIF As RadioButton
+    Friend WithEvents colAddress As ColumnHeader
+    Friend WithEvents colStatus As ColumnHeader
+	Friend WithEvents gbNorm As GroupBox
+	Friend WithEvents rbNormNTSC As RadioButton
+	Friend WithEvents rbNormPal As RadioButton
+	Friend WithEvents gbDeinterlace As GroupBox
+	Friend WithEvents rbDeinterlaceX As RadioButton
+	Friend WithEvents rbDeinterlaceScale As RadioButton
+	Friend WithEvents rbDeinterlaceNone As RadioButton
+	Friend WithEvents lblSelectedStreamerCaption As Label
+	Friend WithEvents lblSelectedStreamer As Label
+	Friend WithEvents lblServer As Label
+	Friend WithEvents lblServerCaption As Label
+	Friend WithEvents pnlWait As Panel
+	Friend WithEvents lnkWaitCancel As LinkLabel
+	Friend WithEvents lblWait As Label
+	Friend WithEvents lblTutorsDirectory As Label
+	Friend WithEvents lblTutorsDirCaption As Label
+	Friend WithEvents gbVideoInput As GroupBox
+	Friend WithEvents rbComposite1 As RadioButton
+	Friend WithEvents rbComposite2 As RadioButton
+	Friend WithEvents rbCompViaSvideo As RadioButton
+	Friend WithEvents rbSVideo1 As RadioButton
+    Friend WithEvents lnkTutorPlayer As LinkLabel
+    Friend WithEvents lnkTutorPlayerEdit As LinkLabel
+    Friend WithEvents pnlInternet As Panel
+End Class
