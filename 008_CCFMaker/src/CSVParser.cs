@@ -102,7 +102,7 @@ namespace CCFMaker
                 string cl = MakeSafeFilename(classname);
                 // The folder is relative to the current working directory, for example "S01\\Class
                 // 3A.ccf".
-                string filename = sc + "\\" + cl + ".ccf";
+                string filename = System.IO.Path.Combine(sc, cl + ".ccf");
 
                 // Create the school folder
                 if (System.IO.Directory.Exists(sc) == false)
@@ -192,6 +192,8 @@ namespace CCFMaker
         /// </summary>
         private void WriteClassFileFooter(ref XmlWriter w)
         {
+            w.WriteEndElement();
+
             w.WriteStartElement("Session");
             w.WriteAttributeString("ID", "1");
             w.WriteAttributeString("ActivityType", "1");
