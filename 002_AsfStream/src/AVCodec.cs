@@ -21,7 +21,7 @@ namespace AsfStream
     public void Dispose()
     {
       if (this.Moniker != null)
-        Marshal.ReleaseComObject((object) this.Moniker);
+        DShowNET.DsCom.ReleaseComObject((object) this.Moniker);
       this.Moniker = (IMoniker) null;
     }
   }

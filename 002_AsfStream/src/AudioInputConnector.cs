@@ -30,7 +30,7 @@ namespace AsfStream
 			// QueryPinInfo hands back a counted reference to the owning filter; releasing it here
 			// keeps this object from holding the filter alive, since only the pin is kept.
 			if (pinInfo.filter != null)
-				Marshal.ReleaseComObject( pinInfo.filter );
+				DsCom.ReleaseComObject( pinInfo.filter );
 			pinInfo.filter = null;
 		}
 

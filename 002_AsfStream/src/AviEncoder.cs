@@ -261,51 +261,51 @@ namespace AsfStream
 				if (m_mediaCtrl != null) 
 				{
 					m_mediaCtrl.Stop();
-					Marshal.ReleaseComObject(m_mediaCtrl);
+					DsCom.ReleaseComObject(m_mediaCtrl);
 				}
 				if (previewWindow != null)
 				{
-					Marshal.ReleaseComObject(previewWindow);
+					DsCom.ReleaseComObject(previewWindow);
 					previewWindow = null;
 				}
 				if(capFilter != null)
 				{
-					Marshal.ReleaseComObject(capFilter);
+					DsCom.ReleaseComObject(capFilter);
 					capFilter = null;
 				}
 				if(audioCapFilter != null)
 				{
-					Marshal.ReleaseComObject(audioCapFilter);
+					DsCom.ReleaseComObject(audioCapFilter);
 					audioCapFilter = null;
 				}
 				if(audioPlayer != null)
 				{
-					Marshal.ReleaseComObject(audioPlayer);
+					DsCom.ReleaseComObject(audioPlayer);
 					audioPlayer = null;
 				}
 				if(smartTee != null)
 				{
-					Marshal.ReleaseComObject(smartTee);
+					DsCom.ReleaseComObject(smartTee);
 					smartTee = null;
 				}
 				if(videoEncoder != null)
 				{
-					Marshal.ReleaseComObject(videoEncoder);
+					DsCom.ReleaseComObject(videoEncoder);
 					videoEncoder = null;
 				}
 				if(audioEncoder != null)
 				{
-					Marshal.ReleaseComObject(audioEncoder);
+					DsCom.ReleaseComObject(audioEncoder);
 					audioEncoder = null;
 				}
 				if(aviMuxer != null)
 				{
-					Marshal.ReleaseComObject(aviMuxer);
+					DsCom.ReleaseComObject(aviMuxer);
 					aviMuxer = null;
 				}
 				if(fileWriter != null)
 				{
-					Marshal.ReleaseComObject(fileWriter);
+					DsCom.ReleaseComObject(fileWriter);
 					fileWriter = null;
 				}
 				// The temp file is deleted only if every release above returned without an
@@ -566,34 +566,34 @@ namespace AsfStream
 			// Filters must be added to the graph before RenderStream can connect them. The
 			// encoders are optional, and a null moniker leaves that encoder out.
 			cur_video_dev = video_dev;
-			m_graphBuilder = (IFilterGraph2) Activator.CreateInstance(Type.GetTypeFromCLSID(Clsid.FilterGraph, true));
+			m_graphBuilder = (IFilterGraph2) Activator.CreateInstance(DsCom.GetTypeFromCLSID(Clsid.FilterGraph, true));
 			try
 			{
-				capGraph = (ICaptureGraphBuilder2) Activator.CreateInstance(Type.GetTypeFromCLSID(Clsid.CaptureGraphBuilder2, true));
-				audioPlayer = (IBaseFilter) Activator.CreateInstance(Type.GetTypeFromCLSID(VideoCapture.CLSID_AudioRender, true));  
-				smartTee = (IBaseFilter)Activator.CreateInstance(Type.GetTypeFromCLSID(VideoCapture.CLSID_InfTee, true));
+				capGraph = (ICaptureGraphBuilder2) Activator.CreateInstance(DsCom.GetTypeFromCLSID(Clsid.CaptureGraphBuilder2, true));
+				audioPlayer = (IBaseFilter) Activator.CreateInstance(DsCom.GetTypeFromCLSID(VideoCapture.CLSID_AudioRender, true));  
+				smartTee = (IBaseFilter)Activator.CreateInstance(DsCom.GetTypeFromCLSID(VideoCapture.CLSID_InfTee, true));
 				DsError.ThrowExceptionForHR(capGraph.SetFiltergraph((IGraphBuilder)m_graphBuilder));
 
 				string capDevName;
 				video_dev.Mon.GetDisplayName(null, null, out capDevName);
-				capFilter = (IBaseFilter)Marshal.BindToMoniker( capDevName );
+				capFilter = (IBaseFilter)DsCom.BindToMoniker( capDevName );
 				DsError.ThrowExceptionForHR(m_graphBuilder.AddFilter(capFilter, "Video Capture Device"));
 
 				audio_dev.Mon.GetDisplayName(null, null, out capDevName);
-				audioCapFilter = (IBaseFilter)Marshal.BindToMoniker( capDevName );
+				audioCapFilter = (IBaseFilter)DsCom.BindToMoniker( capDevName );
 				DsError.ThrowExceptionForHR(m_graphBuilder.AddFilter(audioCapFilter, "Audio Capture Device"));
 
 				if(audioCodec.Moniker != null)
 				{
 					audioCodec.Moniker.GetDisplayName(null,null,out capDevName);
-					audioEncoder = (IBaseFilter)Marshal.BindToMoniker(capDevName);
+					audioEncoder = (IBaseFilter)DsCom.BindToMoniker(capDevName);
 					DsError.ThrowExceptionForHR(m_graphBuilder.AddFilter(audioEncoder,"Audio Codec"));
 				}
 
 				if(videoCodec.Moniker != null)
 				{
 					videoCodec.Moniker.GetDisplayName(null,null,out capDevName);
-					videoEncoder = (IBaseFilter)Marshal.BindToMoniker(capDevName);
+					videoEncoder = (IBaseFilter)DsCom.BindToMoniker(capDevName);
 					DsError.ThrowExceptionForHR(m_graphBuilder.AddFilter(videoEncoder,"Video Codec"));
 				}
 
@@ -626,17 +626,17 @@ namespace AsfStream
 				// a later Dispose does not release them twice.
 				if (capFilter != null)
 				{
-					Marshal.ReleaseComObject(capFilter);
+					DsCom.ReleaseComObject(capFilter);
 					capFilter = null;
 				}
 				if (audioCapFilter != null)
 				{
-					Marshal.ReleaseComObject(audioCapFilter);
+					DsCom.ReleaseComObject(audioCapFilter);
 					audioCapFilter = null;
 				}
 				if (capGraph != null)
 				{
-					Marshal.ReleaseComObject(capGraph);
+					DsCom.ReleaseComObject(capGraph);
 					capGraph = null;
 				}
 				graphGenerated = false;
@@ -795,14 +795,14 @@ namespace AsfStream
 
 			// Releasing the old graph and starting a new one removes every connection at once,
 			// including the muxer and file writer created by SetOutputFileName.
-			Marshal.ReleaseComObject(m_graphBuilder);
-			Marshal.ReleaseComObject(capGraph);
+			DsCom.ReleaseComObject(m_graphBuilder);
+			DsCom.ReleaseComObject(capGraph);
 
 			m_graphBuilder = null;
 			capGraph = null;
 
-			m_graphBuilder = (IFilterGraph2) Activator.CreateInstance(Type.GetTypeFromCLSID(Clsid.FilterGraph, true));
-			capGraph = (ICaptureGraphBuilder2) Activator.CreateInstance(Type.GetTypeFromCLSID(Clsid.CaptureGraphBuilder2, true));
+			m_graphBuilder = (IFilterGraph2) Activator.CreateInstance(DsCom.GetTypeFromCLSID(Clsid.FilterGraph, true));
+			capGraph = (ICaptureGraphBuilder2) Activator.CreateInstance(DsCom.GetTypeFromCLSID(Clsid.CaptureGraphBuilder2, true));
      
 			hr = capGraph.SetFiltergraph((IGraphBuilder)m_graphBuilder);
 			DsError.ThrowExceptionForHR(hr);
@@ -892,7 +892,7 @@ namespace AsfStream
 			{
 				if(advanced != null)
 				{
-					Marshal.ReleaseComObject(advanced);
+					DsCom.ReleaseComObject(advanced);
 					advanced = null;
 				}
 			}
@@ -919,29 +919,29 @@ namespace AsfStream
 
 			if (m_graphBuilder != null)
 			{
-				Marshal.ReleaseComObject(m_graphBuilder);
+				DsCom.ReleaseComObject(m_graphBuilder);
 				m_graphBuilder = null;
 			}
 
 			if (capFilter != null)
 			{
-				Marshal.ReleaseComObject(capFilter);
+				DsCom.ReleaseComObject(capFilter);
 				capFilter = null;
 			}
 			if (audioCapFilter != null)
 			{
-				Marshal.ReleaseComObject(audioCapFilter);
+				DsCom.ReleaseComObject(audioCapFilter);
 				audioCapFilter = null;
 			}
 			if (asfWriter != null)
 			{
-				Marshal.ReleaseComObject(asfWriter);
+				DsCom.ReleaseComObject(asfWriter);
 				asfWriter = null;
 			}
 
 			if (capGraph != null)
 			{
-				Marshal.ReleaseComObject(capGraph);
+				DsCom.ReleaseComObject(capGraph);
 				capGraph = null;
 			}
 		}

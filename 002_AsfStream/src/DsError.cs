@@ -6,8 +6,10 @@ namespace AsfStream
 {
   public class DsError
   {
-    [DllImport("quartz.dll", CharSet = CharSet.Auto)]
-    public static extern int AMGetErrorText(int hr, StringBuilder buf, int max);
+    public static int AMGetErrorText(int hr, StringBuilder buf, int max)
+    {
+      return DShowNET.DsCom.AMGetErrorText(hr, buf, max);
+    }
 
     public static void ThrowExceptionForHR(int hr)
     {

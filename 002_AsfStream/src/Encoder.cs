@@ -254,7 +254,7 @@ namespace AsfStream
 				if(m_mediaCtrl!=null) DsError.ThrowExceptionForHR(m_mediaCtrl.Stop());
 				if(previewWindow!=null)
 				{
-					Marshal.ReleaseComObject(previewWindow); previewWindow = null;
+					DsCom.ReleaseComObject(previewWindow); previewWindow = null;
 				}
 				if(m_tmpfile!=null) System.IO.File.Delete(m_tmpfile);
 				// A failure at any step skips the rest, including CloseInterfaces.
@@ -488,18 +488,18 @@ namespace AsfStream
 		{
 			cur_video_dev=video_dev;
 
-			m_graphBuilder=(IFilterGraph2) Activator.CreateInstance(Type.GetTypeFromCLSID(Clsid.FilterGraph, true));
+			m_graphBuilder=(IFilterGraph2) Activator.CreateInstance(DsCom.GetTypeFromCLSID(Clsid.FilterGraph, true));
 
 			try 
 			{
 				// Create Capture Graph Builder
-				capGraph = (ICaptureGraphBuilder2) Activator.CreateInstance(Type.GetTypeFromCLSID(Clsid.CaptureGraphBuilder2, true));
+				capGraph = (ICaptureGraphBuilder2) Activator.CreateInstance(DsCom.GetTypeFromCLSID(Clsid.CaptureGraphBuilder2, true));
 
 				//Create audio player filter
-				audioPlayer=(IBaseFilter) Activator.CreateInstance(Type.GetTypeFromCLSID(CLSID_AudioRender, true));
+				audioPlayer=(IBaseFilter) Activator.CreateInstance(DsCom.GetTypeFromCLSID(CLSID_AudioRender, true));
 
 				//Create smart tee filter
-				smartTee=(IBaseFilter) Activator.CreateInstance(Type.GetTypeFromCLSID(CLSID_TeeSink, true));
+				smartTee=(IBaseFilter) Activator.CreateInstance(DsCom.GetTypeFromCLSID(CLSID_TeeSink, true));
 
 				int hr=capGraph.SetFiltergraph((IGraphBuilder) m_graphBuilder);
 				DsError.ThrowExceptionForHR(hr);
@@ -510,13 +510,13 @@ namespace AsfStream
 				
 				/*add the video capture device*/
 				video_dev.Mon.GetDisplayName(null, null, out strName);
-				capFilter = (IBaseFilter) Marshal.BindToMoniker(strName);
+				capFilter = (IBaseFilter) DsCom.BindToMoniker(strName);
 				hr = m_graphBuilder.AddFilter(capFilter, "Video Capture Device");
 				DsError.ThrowExceptionForHR(hr);
 
 				/*add the audio capture device*/
 				audio_dev.Mon.GetDisplayName(null,null,out strName);
-				audioCapFilter = (IBaseFilter) Marshal.BindToMoniker(strName);
+				audioCapFilter = (IBaseFilter) DsCom.BindToMoniker(strName);
 				hr = m_graphBuilder.AddFilter(audioCapFilter, "Audio Capture Device");
 				DsError.ThrowExceptionForHR(hr);
 				
@@ -651,22 +651,22 @@ namespace AsfStream
 				// writer and builder are.
 				if (capFilter!=null) 
 				{
-					Marshal.ReleaseComObject(capFilter); 
+					DsCom.ReleaseComObject(capFilter); 
 					capFilter = null;
 				}
 				if (audioCapFilter!=null) 
 				{
-					Marshal.ReleaseComObject(audioCapFilter); 
+					DsCom.ReleaseComObject(audioCapFilter); 
 					audioCapFilter = null;
 				}
 				if(asfWriter!=null)
 				{
-					Marshal.ReleaseComObject(asfWriter);
+					DsCom.ReleaseComObject(asfWriter);
 					asfWriter=null;
 				}
 				if(capGraph!=null)
 				{
-					Marshal.ReleaseComObject(capGraph);
+					DsCom.ReleaseComObject(capGraph);
 					capGraph=null;
 				}
 				graphGenerated=false;
@@ -714,7 +714,7 @@ namespace AsfStream
 			{
 				if( advWr != null )
 				{
-					Marshal.ReleaseComObject( advWr ); advWr = null;
+					DsCom.ReleaseComObject( advWr ); advWr = null;
 				}
 			}
 		}
@@ -739,26 +739,26 @@ namespace AsfStream
 			}
 			if (m_graphBuilder != null) 
 			{
-				Marshal.ReleaseComObject(m_graphBuilder); m_graphBuilder = null;
+				DsCom.ReleaseComObject(m_graphBuilder); m_graphBuilder = null;
 			}
 			if (capFilter != null) 
 			{
-				Marshal.ReleaseComObject(capFilter); 
+				DsCom.ReleaseComObject(capFilter); 
 				capFilter = null;
 			}
 			if (audioCapFilter != null) 
 			{
-				Marshal.ReleaseComObject(audioCapFilter); 
+				DsCom.ReleaseComObject(audioCapFilter); 
 				audioCapFilter = null;
 			}
 			if(asfWriter!=null)
 			{
-				Marshal.ReleaseComObject(asfWriter);
+				DsCom.ReleaseComObject(asfWriter);
 				asfWriter=null;
 			}
 			if(capGraph!=null)
 			{
-				Marshal.ReleaseComObject(capGraph);
+				DsCom.ReleaseComObject(capGraph);
 				capGraph=null;
 			}
 		}

@@ -530,12 +530,12 @@ namespace AsfStream
 		{
 			cur_video_dev=video_dev;
 
-			m_graphBuilder=(IFilterGraph2) Activator.CreateInstance(Type.GetTypeFromCLSID(Clsid.FilterGraph, true));
+			m_graphBuilder=(IFilterGraph2) Activator.CreateInstance(DsCom.GetTypeFromCLSID(Clsid.FilterGraph, true));
 
 			try 
 			{
 				// Get the Capture Graph Builder
-				capGraph = (ICaptureGraphBuilder2) Activator.CreateInstance(Type.GetTypeFromCLSID(Clsid.CaptureGraphBuilder2, true));
+				capGraph = (ICaptureGraphBuilder2) Activator.CreateInstance(DsCom.GetTypeFromCLSID(Clsid.CaptureGraphBuilder2, true));
 
 				DsError.ThrowExceptionForHR(capGraph.SetFiltergraph((IGraphBuilder) m_graphBuilder));
 
@@ -545,12 +545,12 @@ namespace AsfStream
 
 				/*Setup the video capture device*/
 				video_dev.Mon.GetDisplayName(null, null, out strName);
-				capFilter = (IBaseFilter) Marshal.BindToMoniker(strName);
+				capFilter = (IBaseFilter) DsCom.BindToMoniker(strName);
 				DsError.ThrowExceptionForHR(m_graphBuilder.AddFilter((IBaseFilter) capFilter, "Video Capture Device"));
 				
 				/*Setup the Audio capture device*/
 				audio_dev.Mon.GetDisplayName(null,null,out strName);
-				audioCapFilter = (IBaseFilter) Marshal.BindToMoniker(strName);
+				audioCapFilter = (IBaseFilter) DsCom.BindToMoniker(strName);
 				DsError.ThrowExceptionForHR(m_graphBuilder.AddFilter((IBaseFilter) audioCapFilter, "Audio Capture Device"));
 				
 				/*Auto configure the video capture device*/
@@ -582,22 +582,22 @@ namespace AsfStream
 				// capture devices open.
 				if (capFilter!=null) 
 				{
-					Marshal.ReleaseComObject(capFilter); 
+					DsCom.ReleaseComObject(capFilter); 
 					capFilter = null;
 				}
 				if (audioCapFilter!=null) 
 				{
-					Marshal.ReleaseComObject(audioCapFilter); 
+					DsCom.ReleaseComObject(audioCapFilter); 
 					audioCapFilter = null;
 				}
 				if(asfWriter!=null)
 				{
-					Marshal.ReleaseComObject(asfWriter);
+					DsCom.ReleaseComObject(asfWriter);
 					asfWriter=null;
 				}
 				if(capGraph!=null)
 				{
-					Marshal.ReleaseComObject(capGraph);
+					DsCom.ReleaseComObject(capGraph);
 					capGraph=null;
 				}
 				graphGenerated=false;
@@ -648,7 +648,7 @@ namespace AsfStream
 				{
 					// The advanced writer interface is released in finally whether or not the sink
 					// setup succeeded.
-					Marshal.ReleaseComObject( advWr ); advWr = null;
+					DsCom.ReleaseComObject( advWr ); advWr = null;
 				}
 			}
 		}
@@ -675,26 +675,26 @@ namespace AsfStream
 			if(m_pNetSink!=null) m_pNetSink=null;
 			if (m_graphBuilder != null) 
 			{
-				Marshal.ReleaseComObject(m_graphBuilder); m_graphBuilder = null;
+				DsCom.ReleaseComObject(m_graphBuilder); m_graphBuilder = null;
 			}
 			if (capFilter != null) 
 			{
-				Marshal.ReleaseComObject(capFilter); 
+				DsCom.ReleaseComObject(capFilter); 
 				capFilter = null;
 			}
 			if (audioCapFilter != null) 
 			{
-				Marshal.ReleaseComObject(audioCapFilter); 
+				DsCom.ReleaseComObject(audioCapFilter); 
 				audioCapFilter = null;
 			}
 			if(asfWriter!=null)
 			{
-				Marshal.ReleaseComObject(asfWriter);
+				DsCom.ReleaseComObject(asfWriter);
 				asfWriter=null;
 			}
 			if(capGraph!=null)
 			{
-				Marshal.ReleaseComObject(capGraph);
+				DsCom.ReleaseComObject(capGraph);
 				capGraph=null;
 			}
 		}

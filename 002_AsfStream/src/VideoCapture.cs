@@ -96,8 +96,7 @@ namespace AsfStream
 		#endregion
 
 		#region Win32
-		[DllImport("olepro32.dll", CharSet=CharSet.Unicode, ExactSpelling=true)]
-		protected static extern int OleCreatePropertyFrame(
+		protected static int OleCreatePropertyFrame(
 			IntPtr hwndOwner,          //Parent window
 			int x,                     // Horizontal position for dialog box
 			int y,                     // Vertical position for dialog box
@@ -110,16 +109,21 @@ namespace AsfStream
 			int lcid,                  // Locale identifier for the dialog box
 			int dwReserved,            // Reserved
 			IntPtr pvReserved          // Reserved
-			);
+			)
+		{
+			return DsCom.OleCreatePropertyFrame(hwndOwner, x, y, lpszCaption, cObjects, ref ppUnk, cPages, pPageClsID, lcid, dwReserved, pvReserved);
+		}
 
-		[DllImport("ole32.dll")]
-		private static extern int CoCreateInstance(
+		private static int CoCreateInstance(
 			ref Guid clsid,                 // CLSID associated with the data and code
 			IntPtr pUnkOuter,         // Pointer to whether object is or isn't part of an aggregate
 			int dwClsContext,         // Context for running executable code
 			ref Guid iid,                   // Reference to the identifier of the interface
 			out IntPtr ptrIf        // Indirect reference to the interface identifier pointer that we want
-			);
+			)
+		{
+			return DsCom.CoCreateInstance(ref clsid, pUnkOuter, dwClsContext, ref iid, out ptrIf);
+		}
 		#endregion
 		public VideoCapture()
 		{ }
@@ -421,7 +425,7 @@ namespace AsfStream
 			Guid subtype = DShowNET.MediaSubType.Asf;
 			// SetOutputFileName creates the ASF writer and returns it in Mux; the caller owns the
 			// returned filter.
-			DsError.ThrowExceptionForHR( capGraph.SetOutputFileName(ref subtype, szFileName, ref Mux, ref asf_file_sink) );
+			DsError.ThrowExceptionForHR( capGraph.SetOutputFileName(ref subtype, szFileName, ref Mux, out asf_file_sink) );
 
 			//
 			// Configure ASF Writer (necessary for the quality feature)
@@ -440,7 +444,7 @@ namespace AsfStream
 				// itself is not released here.
 				if(asf_file_sink != null)
 				{
-					Marshal.ReleaseComObject(asf_file_sink);
+					DsCom.ReleaseComObject(asf_file_sink);
 					asf_file_sink = null;
 				}
 			}
@@ -533,7 +537,7 @@ namespace AsfStream
 				Marshal.StructureToPtr(vBest, mtBest.formatPtr, true);
 				DsError.ThrowExceptionForHR(videoStreamCfg.SetFormat(mtBest));
 			}
-			Marshal.ReleaseComObject(videoStreamCfg);
+			DsCom.ReleaseComObject(videoStreamCfg);
 			Marshal.FreeHGlobal(ptr);
 
 		}
@@ -835,7 +839,7 @@ namespace AsfStream
 							pins[0] = null;
 						}
 					}while(cnt > 0);
-					Marshal.ReleaseComObject(ppEnum);
+					DsCom.ReleaseComObject(ppEnum);
 					ppEnum = null;
 				};
 				return ports;
@@ -877,7 +881,7 @@ namespace AsfStream
 			// Give the pointer to enumerator interface to our C# wrapped COMlib intyerface:
 			// (grabbing implementation from DSHOWlib:)
 			//
-			DShowNET.Device.ICreateDevEnum enumDev = (DShowNET.Device.ICreateDevEnum) System.Runtime.Remoting.Services.EnterpriseServicesHelper.WrapIUnknownWithComObject(ptrCreateDevEnum);
+			DShowNET.Device.ICreateDevEnum enumDev = (DShowNET.Device.ICreateDevEnum) Marshal.GetObjectForIUnknown(ptrCreateDevEnum);
 
 			//
 			// CreateClassEnumerator gives classEnum, selection of devices of a 
@@ -1240,7 +1244,7 @@ namespace AsfStream
 				{
 					hr = iamTv.get_InputType(0, ref lVal);
 				}
-				return lVal;
+				return (ETunerInputType)lVal;
 			}
 			set
 			{

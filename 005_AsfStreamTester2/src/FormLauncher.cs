@@ -14,7 +14,7 @@ namespace AsfStreamTester2
 		{
 			try 
 			{
-				EncodeSettingsForm form = new EncodeSettingsForm();
+				StreamSettingsForm form = new StreamSettingsForm();
 				Application.Run(form);
 				
 			} 
