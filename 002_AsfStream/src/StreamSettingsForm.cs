@@ -216,7 +216,8 @@ namespace AsfStream
 			this.lbl_streamurl.Name = "lbl_streamurl";
 			this.lbl_streamurl.Size = new System.Drawing.Size(392, 40);
 			this.lbl_streamurl.TabIndex = 0;
-			this.lbl_streamurl.TextAlign = System.Drawing.ContentAlignment.MiddleCenter;
+			// Mono draws a LinkLabel's text only when it is aligned top left.
+			this.lbl_streamurl.TextAlign = System.Drawing.ContentAlignment.TopLeft;
 			this.lbl_streamurl.Visible = false;
 			this.lbl_streamurl.LinkClicked += new System.Windows.Forms.LinkLabelLinkClickedEventHandler(this.lbl_streamurl_LinkClicked);
 			// 
@@ -701,9 +702,8 @@ namespace AsfStream
 				{
 					this.lbx_tvformat.SetItemChecked(i, false);
 				}
-				// The format's IntValue is used as the row index, so AllTVFormats must list
-				// formats in IntValue order starting at 0.
-				this.lbx_tvformat.SetItemChecked(this.streamerContainer.Streamer.CurrentTVFormat.IntValue, true);
+				// The rows are in the order of m_tvformat.
+				this.lbx_tvformat.SetItemChecked(this.m_tvformat.IndexOf(this.streamerContainer.Streamer.CurrentTVFormat), true);
 			}
 			catch(System.Exception)
 			{
@@ -750,7 +750,7 @@ namespace AsfStream
 				{
 					this.lbx_tvformat.SetItemChecked(i, false);
 				}
-				this.lbx_tvformat.SetItemChecked(this.streamerContainer.Streamer.CurrentTVFormat.IntValue, true);
+				this.lbx_tvformat.SetItemChecked(this.m_tvformat.IndexOf(this.streamerContainer.Streamer.CurrentTVFormat), true);
 			}
 			catch(System.Exception)
 			{
@@ -910,7 +910,11 @@ namespace AsfStream
 				str_cfg.audiodevice = ((AVDevice)audiodevs[cmb_audiodev.SelectedIndex]).ID;
 				str_cfg.videodevice = ((AVDevice)videodevs[cmb_videodev.SelectedIndex]).ID;
 				streamerContainer.Streamer = new Streamer(str_cfg);
-				// InitProperties only adds rows, so the list boxes keep their earlier rows here.
+				// The lists are cleared first because InitProperties only adds rows.
+				this.lbx_InputConnectors.Items.Clear();
+				this.lbx_inputconnectors2.Items.Clear();
+				this.lbx_quality.Items.Clear();
+				this.lbx_tvformat.Items.Clear();
 				this.InitProperties();
 			}
 			inside_selected = false;
@@ -941,7 +945,7 @@ namespace AsfStream
 				foreach(AudioInputConnector conn in this.connectors2)
 				{
 					string name = conn.Name;
-					if(str_cfg.audiodevice == i)
+					if(name == streamerContainer.Streamer.CurrentAudioInputConnector.Name)
 						this.lbx_inputconnectors2.Items.Add(name, true);
 					else
 						this.lbx_inputconnectors2.Items.Add(name, false);

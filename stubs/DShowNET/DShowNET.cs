@@ -1,7 +1,7 @@
 // Stand-in for the DirectShow wrapper DShowNET (namespace DShowNET): DirectShow, its capture devices and
 // Windows' COM runtime do not exist here. These are the interfaces, structures and GUIDs that AsfStream
-// calls; the COM calls that Mono lacks are in DsCom.cs, the objects behind them in Helper.cs and the
-// device enumeration in Device.cs.
+// calls (those that FindInterface looks up carry their IID); the COM calls that Mono lacks are in
+// DsCom.cs, the objects behind them in Helper.cs and the device enumeration in Device.cs.
 using System;
 using System.Drawing;
 using System.Runtime.InteropServices;
@@ -250,6 +250,7 @@ namespace DShowNET
         int SetWindowForeground(int focus);
     }
 
+    [Guid("C6E13340-30AC-11d0-A18C-00A0C9118956")]
     public interface IAMStreamConfig
     {
         int SetFormat(AMMediaType pmt);
@@ -262,6 +263,7 @@ namespace DShowNET
         int GetPages(ref DsCAUUID pPages);
     }
 
+    [Guid("C6E13380-30AC-11d0-A18C-00A0C9118956")]
     public interface IAMCrossbar
     {
         int get_PinCounts(ref int outputPinCount, ref int inputPinCount);
@@ -271,6 +273,7 @@ namespace DShowNET
         int get_CrossbarPinInfo(bool isInputPin, int pinIndex, ref int pinIndexRelated, ref PhysicalConnectorType physicalType);
     }
 
+    [Guid("211A8766-03AC-11d1-8D13-00AA00BD8339")]
     public interface IAMTVTuner
     {
         int put_Channel(int lChannel, AMTunerSubChannel lVideoSubChannel, AMTunerSubChannel lAudioSubChannel);

@@ -74,7 +74,11 @@ namespace DShowNET
                 frame.Text = lpszCaption ?? (ppUnk is Filter ? ((Filter)ppUnk).Name : ((Pin)ppUnk).Name) + " Properties";
                 frame.StartPosition = FormStartPosition.Manual;
                 frame.Location = new Point(x, y);
+                Button ok = new Button { Text = "OK", Dock = DockStyle.Bottom, DialogResult = DialogResult.OK };
                 frame.Controls.Add(new PropertyGrid { Dock = DockStyle.Fill, SelectedObject = ppUnk, ToolbarVisible = false });
+                frame.Controls.Add(ok);
+                frame.AcceptButton = ok;
+                frame.CancelButton = ok;
                 frame.ShowDialog();
             }
             return HResult.S_OK;

@@ -25,6 +25,7 @@ namespace WindowsMediaLib
         int Close();
     }
 
+    [Guid("96406BE3-2B2B-11d3-B36B-00C04F6108FF")]
     public interface IWMWriterAdvanced
     {
         int SetLiveSource(bool fIsLiveSource);
@@ -34,6 +35,7 @@ namespace WindowsMediaLib
         int RemoveSink(IWMWriterSink pSink);
     }
 
+    [Guid("962dc1ec-c046-4db8-9cc7-26ceae500817")]
     public interface IWMWriterAdvanced2 : IWMWriterAdvanced
     {
     }
