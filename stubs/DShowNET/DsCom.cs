@@ -20,7 +20,7 @@ namespace DShowNET
             { Clsid.CaptureGraphBuilder2, typeof(CaptureGraphBuilder) },
             { Clsid.SystemDeviceEnum, typeof(SystemDeviceEnum) },
             { new Guid("E30629D1-27E5-11CE-875D-00608CB78066"), typeof(AudioRenderer) },
-            { new Guid("F8388A40-D5BB-11D0-BE5A-0080C7068E8E"), typeof(InfTee) }
+            { new Guid("F8388A40-D5BB-11D0-BE5A-0080C706568E"), typeof(InfTee) }
         };
 
         /// <summary>The stand-in class registered under a CLSID.</summary>
