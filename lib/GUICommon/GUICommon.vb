@@ -22,6 +22,18 @@ Namespace GUICommon
         ICON_SMALL_GROUP_RANDOM = 84
         ICON_SMALL_GROUP_FIXED_DISABLED = 85
         ICON_SMALL_GROUP_RANDOM_DISABLED = 86
+        CLEAR = 87
+    End Enum
+
+    ''' <summary>The line the tutor monitors students on (the MonitorInputLine setting, 0 to 3).</summary>
+    Public Enum MonitorInputLineType
+        MICROPHONE = 0
+        STEREOMIX = 3
+    End Enum
+
+    ''' <summary>The utilities a session runs as external applications.</summary>
+    Public Enum etUtilType
+        BROWSER = 1
     End Enum
 
 End Namespace
