@@ -211,22 +211,25 @@ Namespace STM
 
         ''' <summary>Asks for the licence a_strSWID. The licence service refuses it.</summary>
         Public Sub GetLicense(ByVal a_strSWID As String)
-            Refuse()
+            Refuse("GetLicense")
         End Sub
 
         ''' <summary>Asks which licences the licence database holds. The licence service refuses it.</summary>
         Public Sub LicensesInDB()
-            Refuse()
+            Refuse("ListAvailableSwids")
         End Sub
 
         ''' <summary>Asks how many seats of a_strSWID are free. The licence service refuses it.</summary>
         Public Sub QueryLicenseCount(ByVal a_strSWID As String)
-            Refuse()
+            Refuse("ListAvailableSeats")
         End Sub
 
-        ''' <summary>The licence service's answer to every request: refused, no licence.</summary>
-        Private Sub Refuse()
-            Dim reply As New LicenseReply
+        ''' <summary>
+        ''' The licence service's answer to every request: refused, with no licence and no products.
+        ''' a_strCommand names the request (the licence library's ServerClientCommon.Command) answered.
+        ''' </summary>
+        Private Sub Refuse(ByVal a_strCommand As String)
+            Dim reply As New LicenseReply With {.Action = a_strCommand}
             Ev.Post(Sub() Ev.RaiseLicense(reply))
         End Sub
 
