@@ -33,12 +33,12 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing OrElse String.IsNullOrEmpty(a_strFile) Then Return False
-            Dim transfer As New FileTransfer(a_strFile, STM.Me_, target)
-            Dim receivers As List(Of User) = STM.Students(target)
+            Dim transfer As New FileTransfer(a_strFile, Manager.OwnUser, target)
+            Dim receivers As List(Of User) = Manager.Students(target)
             Ev.Post(Sub() Ev.RaiseFileStartSend(New FileStartEventArgs(TryCast(target, ISession), New TransferUpdatedEventArgs(transfer))))
             Ev.Post(Sub()
                         If transfer.Run(receivers.Count) Then
-                            STM.Record(room, target, Names.Concat(FILES, a_strShareName), IO.Path.GetFileName(a_strFile), a_strFile, Nothing, StateOperation.Create)
+                            Manager.Record(room, target, Names.Concat(FILES, a_strShareName), IO.Path.GetFileName(a_strFile), a_strFile, Nothing, StateOperation.Create)
                         End If
                     End Sub)
             Return True
@@ -49,7 +49,7 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing OrElse String.IsNullOrEmpty(a_strShareName) Then Return False
-            STM.Record(room, target, Names.Concat(FILES, SHARES), a_strShareName, a_strPath, Nothing, StateOperation.Create)
+            Manager.Record(room, target, Names.Concat(FILES, SHARES), a_strShareName, a_strPath, Nothing, StateOperation.Create)
             Ev.Post(Sub() Ev.RaiseFolderShare())
             Return True
         End Function
@@ -58,7 +58,7 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing Then Return False
-            Return STM.Unrecord(room, target, Names.Concat(FILES, SHARES), a_strShareName, StateOperation.Delete)
+            Return Manager.Unrecord(room, target, Names.Concat(FILES, SHARES), a_strShareName, StateOperation.Delete)
         End Function
 
     End Class

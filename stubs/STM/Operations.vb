@@ -11,15 +11,15 @@ Namespace STM
 
     ''' <summary>What every operation set shares: the state manager and its events.</summary>
     Public MustInherit Class Operations
-        Friend ReadOnly STM As StateManager
+        Friend ReadOnly Manager As StateManager
 
         Friend Sub New(ByVal a_pSTM As StateManager)
-            STM = a_pSTM
+            Manager = a_pSTM
         End Sub
 
         Friend ReadOnly Property Ev As ClientEvents
             Get
-                Return STM.ClientEvents
+                Return Manager.ClientEvents
             End Get
         End Property
     End Class
@@ -46,16 +46,16 @@ Namespace STM
         ''' created, then this user joined the classroom, then the corridor.
         ''' </summary>
         Public Function JoinClassRoom(ByVal a_strName As String, ByVal a_pProperties As PropertyBag) As Boolean
-            Dim pMe As User = STM.Me_
+            Dim pMe As User = Manager.OwnUser
             If pMe Is Nothing OrElse String.IsNullOrEmpty(a_strName) Then Return False
             For Each sName As String In a_pProperties.Names
                 Dim value As Object = a_pProperties.GetProperty(sName)
                 If sName = USER_TYPE AndAlso value IsNot Nothing AndAlso CInt(value) = UserType.Tutor Then value = UserType.TutorCandidate
                 pMe.State.Find(sName, True).Value = value
             Next
-            Dim room As ClassRoom = STM.Server.Room(a_strName, True)
+            Dim room As ClassRoom = Manager.Server.Room(a_strName, True)
             Dim rooms As New List(Of ClassRoom)
-            If STM.Server.Corridor IsNot Nothing AndAlso pMe.Type = UserType.Tutor Then rooms.Add(STM.Server.Corridor)
+            If Manager.Server.Corridor IsNot Nothing AndAlso pMe.Type = UserType.Tutor Then rooms.Add(Manager.Server.Corridor)
             If Not rooms.Contains(room) Then rooms.Add(room)
             For Each r As ClassRoom In rooms
                 Ev.Post(Sub() Ev.RaiseClassRoomChanged(r, StateOperation.CREATE_CLASSROOM))
@@ -71,10 +71,10 @@ Namespace STM
         ''' <summary>Removes a classroom; its students go back to the corridor.</summary>
         Public Function DeleteClassRoom(ByVal a_pClassRoom As IClassRoom) As Boolean
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
-            If room Is Nothing OrElse room Is STM.Server.Corridor Then Return False
-            STM.Server.Rooms.Remove(room)
-            If STM.Server.Corridor IsNot Nothing Then
-                STM.Server.Corridor.Users.AddRange(room.Users.FindAll(Function(u) u.Type = UserType.Student))
+            If room Is Nothing OrElse room Is Manager.Server.Corridor Then Return False
+            Manager.Server.Rooms.Remove(room)
+            If Manager.Server.Corridor IsNot Nothing Then
+                Manager.Server.Corridor.Users.AddRange(room.Users.FindAll(Function(u) u.Type = UserType.Student))
             End If
             Ev.Post(Sub() Ev.RaiseClassRoomChanged(room, StateOperation.Delete))
             Return True
@@ -126,7 +126,7 @@ Namespace STM
             If Not ses.Users.Contains(user) Then ses.Users.Add(user)
             If a_bForceInitialInherit Then
                 For Each sPath As String In Leaves(ses.State, "")
-                    STM.SetState(room, user, sPath, ses.State.GetProperty(sPath), StateOperation.Set)
+                    Manager.SetState(room, user, sPath, ses.State.GetProperty(sPath), StateOperation.Set)
                 Next
             End If
             Ev.Post(Sub() Ev.RaiseSessionUserChanged(room, ses, user, StateOperation.state_JOINED))
@@ -144,7 +144,7 @@ Namespace STM
             If room Is Nothing OrElse ses Is Nothing OrElse Not ses.Users.Remove(user) Then Return False
             If a_bForceInherit Then
                 For Each sPath As String In Leaves(ses.State, "")
-                    STM.RemoveState(room, user, sPath, StateOperation.Delete)
+                    Manager.RemoveState(room, user, sPath, StateOperation.Delete)
                 Next
             End If
             Ev.Post(Sub() Ev.RaiseSessionUserChanged(room, ses, user, StateOperation.state_LEFT))
@@ -166,9 +166,9 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing OrElse a_pProperties Is Nothing Then Return False
-            For Each it As Item In STM.Reach(room, target, a_pProperties)
+            For Each it As Item In Manager.Reach(room, target, a_pProperties)
                 For Each sName As String In a_pProperties.Names
-                    STM.SetState(room, it, sName, a_pProperties.GetProperty(sName), StateOperation.Set)
+                    Manager.SetState(room, it, sName, a_pProperties.GetProperty(sName), StateOperation.Set)
                     Workstation(it, sName, True)
                 Next
             Next
@@ -180,9 +180,9 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing OrElse a_pProperties Is Nothing Then Return False
-            For Each it As Item In STM.Reach(room, target, a_pProperties)
+            For Each it As Item In Manager.Reach(room, target, a_pProperties)
                 For Each sName As String In a_pProperties.Names
-                    If STM.RemoveState(room, it, sName, StateOperation.Delete) Then Workstation(it, sName, False)
+                    If Manager.RemoveState(room, it, sName, StateOperation.Delete) Then Workstation(it, sName, False)
                 Next
             Next
             Return True
@@ -270,9 +270,9 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim ses As Session = TryCast(a_pSession, Session)
             If room Is Nothing OrElse ses Is Nothing Then Return False
-            For Each it As Item In STM.Reach(room, ses, a_pProperties)
+            For Each it As Item In Manager.Reach(room, ses, a_pProperties)
                 For Each sName As String In a_pProperties.Names
-                    STM.SetState(room, it, Names.Concat(Names.Audio._Path, sName), a_pProperties.GetProperty(sName), StateOperation.Start)
+                    Manager.SetState(room, it, Names.Concat(Names.Audio._Path, sName), a_pProperties.GetProperty(sName), StateOperation.Start)
                 Next
             Next
             Return True
@@ -282,11 +282,11 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim ses As Session = TryCast(a_pSession, Session)
             If room Is Nothing OrElse ses Is Nothing Then Return False
-            For Each it As Item In STM.Reach(room, ses, New PropertyBag With {.Inherit = True})
+            For Each it As Item In Manager.Reach(room, ses, New PropertyBag With {.Inherit = True})
                 Dim audio As StateNode = it.State.Find(Names.Audio._Path, False)
                 If audio Is Nothing Then Continue For
                 For Each child As StateNode In audio.Children.ToArray
-                    STM.RemoveState(room, it, Names.Concat(Names.Audio._Path, child.Type), StateOperation.Delete)
+                    Manager.RemoveState(room, it, Names.Concat(Names.Audio._Path, child.Type), StateOperation.Delete)
                 Next
             Next
             Return True
@@ -345,7 +345,7 @@ Namespace STM
             For Each entry As DictionaryEntry In a_pStream
                 node.Child(entry.Key.ToString, True).Value = entry.Value
             Next
-            STM.SetState(room, target, Names.Streamer._Path, True, StateOperation.Start)
+            Manager.SetState(room, target, Names.Streamer._Path, True, StateOperation.Start)
             Return True
         End Function
 
@@ -358,7 +358,7 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing Then Return False
-            Return STM.RemoveState(room, target, Names.Streamer._Path, StateOperation.Delete)
+            Return Manager.RemoveState(room, target, Names.Streamer._Path, StateOperation.Delete)
         End Function
 
         ''' <summary>Where this workstation's own streamer keeps its configuration.</summary>
@@ -392,7 +392,7 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing Then Return False
-            STM.SetState(room, target, MARKER, a_pSource, StateOperation.Start)
+            Manager.SetState(room, target, MARKER, a_pSource, StateOperation.Start)
             Return True
         End Function
 
@@ -400,7 +400,7 @@ Namespace STM
         Public Function EndMarker(ByVal a_pClassRoom As IClassRoom, ByVal a_pSource As IUser, ByVal a_pTarget As IItem) As Boolean
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
-            If room Is Nothing OrElse target Is Nothing OrElse Not STM.RemoveState(room, target, MARKER, StateOperation.Delete) Then Return False
+            If room Is Nothing OrElse target Is Nothing OrElse Not Manager.RemoveState(room, target, MARKER, StateOperation.Delete) Then Return False
             Ev.Post(Sub() Ev.RaiseMarkerClosed())
             Return True
         End Function
@@ -418,7 +418,7 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing Then Return False
-            STM.SetState(room, target, Names.Whiteboard._Path, True, StateOperation.Start)
+            Manager.SetState(room, target, Names.Whiteboard._Path, True, StateOperation.Start)
             Return True
         End Function
 
@@ -436,7 +436,7 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing Then Return False
-            Return STM.RemoveState(room, target, Names.Whiteboard._Path, StateOperation.Delete)
+            Return Manager.RemoveState(room, target, Names.Whiteboard._Path, StateOperation.Delete)
         End Function
     End Class
 
@@ -496,7 +496,7 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing Then Return False
-            For Each user As User In STM.Students(target)
+            For Each user As User In Manager.Students(target)
                 Dim list As New CMCCommon.CMCApplicationList
                 Dim sources As New List(Of Item) From {user, room}
                 sources.AddRange(room.SessionsOf(user))
@@ -518,7 +518,7 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing OrElse String.IsNullOrEmpty(a_strName) Then Return False
-            STM.Record(room, target, a_strPath, a_strName, a_strName, a_pProperties, a_Operation)
+            Manager.Record(room, target, a_strPath, a_strName, a_strName, a_pProperties, a_Operation)
             Return True
         End Function
 
@@ -526,7 +526,7 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pTarget, Item)
             If room Is Nothing OrElse target Is Nothing Then Return False
-            Return STM.Unrecord(room, target, a_strPath, a_strName, a_Operation)
+            Return Manager.Unrecord(room, target, a_strPath, a_strName, a_Operation)
         End Function
     End Class
 

@@ -59,12 +59,12 @@ Namespace STM
             Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
             Dim target As Item = TryCast(a_pDestination, Item)
             If room Is Nothing OrElse target Is Nothing Then Return False
-            STM.SetState(room, target, EVENT_CALL, a_EventCall, StateOperation.Set)
+            Manager.SetState(room, target, EVENT_CALL, a_EventCall, StateOperation.Set)
             Return True
         End Function
 
         Public Function SetProperties(ByVal a_pClassRoom As IClassRoom, ByVal a_pDestination As IItem, ByVal a_pProperties As IPropertyBag) As Boolean Implements OperationInterfaces.IPlayerOperations.SetProperties
-            Return STM.CommonOperations.SetState(a_pClassRoom, a_pDestination, TryCast(a_pProperties, PropertyBag))
+            Return Manager.CommonOperations.SetState(a_pClassRoom, a_pDestination, TryCast(a_pProperties, PropertyBag))
         End Function
 
         Public Function GetCMCObject(ByRef cmc As Object) As Boolean Implements OperationInterfaces.IPlayerOperations.GetCMCObject

@@ -106,7 +106,7 @@ Namespace STM
         End Property
 
         ''' <summary>This client's own user, once connected.</summary>
-        Friend Me_ As User
+        Friend OwnUser As User
 
         ''' <summary>Every item below a_pTarget that a state set with a_pBag reaches, a_pTarget first.</summary>
         Friend Function Reach(ByVal a_pRoom As ClassRoom, ByVal a_pTarget As Item, ByVal a_pBag As PropertyBag) As List(Of Item)
@@ -222,6 +222,7 @@ Namespace STM
                         Corridor = Room(sValue, True)
                     Case "student"
                         Dim f As String() = sValue.Split(";"c)
+                        If f.Length < 6 Then Continue For
                         Dim info As New UserInfo With {.ComputerName = f(2), .DnsName = f(2), .UserName = f(3), .IP = f(4), .MAC = f(5)}
                         If Corridor IsNot Nothing Then Corridor.Users.Add(NewUser(UserType.Student, CInt(f(0)), f(1), info, "STUDY_STUDENT"))
                 End Select
@@ -287,14 +288,14 @@ Namespace STM
         ''' </summary>
         Public Function Connect(ByVal a_Type As UserType, ByVal a_strServer As String, ByVal a_strPostfix As String) As Boolean
             Dim ev As ClientEvents = m_STM.ClientEvents
-            Dim bReconnected As Boolean = m_STM.Me_ IsNot Nothing
+            Dim bReconnected As Boolean = m_STM.OwnUser IsNot Nothing
             m_strServer = a_strServer
             m_STM.Server.Load()
             If Not bReconnected Then
                 Dim info As New UserInfo With {.ComputerName = Environment.MachineName, .DnsName = Environment.MachineName, .UserName = Environment.UserName, .IP = "127.0.0.1"}
-                m_STM.Me_ = m_STM.Server.NewUser(a_Type, 0, Environment.UserDomainName, info, a_strPostfix)
+                m_STM.OwnUser = m_STM.Server.NewUser(a_Type, 0, Environment.UserDomainName, info, a_strPostfix)
             End If
-            Dim pMe As User = m_STM.Me_
+            Dim pMe As User = m_STM.OwnUser
             ev.Post(Sub() ev.RaiseConnected(pMe, bReconnected))
             ev.Post(Sub() ev.RaiseServerVersion(New VersionInfo))
             ev.Post(Sub() ev.RaiseLoginStatus(LoginStatus.LOGGING_IN))
@@ -304,7 +305,7 @@ Namespace STM
         End Function
 
         Public Function WhoAmI(ByRef a_pMe As IUser) As Boolean
-            a_pMe = m_STM.Me_
+            a_pMe = m_STM.OwnUser
             Return a_pMe IsNot Nothing
         End Function
 
@@ -323,9 +324,9 @@ Namespace STM
 
         Private Sub LeaveAll()
             For Each r As ClassRoom In m_STM.Server.Rooms
-                r.Users.Remove(m_STM.Me_)
+                r.Users.Remove(m_STM.OwnUser)
                 For Each s As Session In r.Sessions
-                    s.Users.Remove(m_STM.Me_)
+                    s.Users.Remove(m_STM.OwnUser)
                 Next
             Next
         End Sub
