@@ -9,10 +9,8 @@ Namespace STM.Events
     Public Delegate Sub STMSessionPropertyChanged(ByVal a_pClassRoom As IClassRoom, ByVal a_pSession As ISession, ByVal a_strName As String, ByVal a_pValue As IStateList, ByVal a_StateOperation As StateOperation)
     Public Delegate Sub STMClassRoomPropertyChanged(ByVal a_pClassRoom As IClassRoom, ByVal a_strName As String, ByVal a_pValue As IStateList, ByVal a_StateOperation As StateOperation)
 
-    ' The player's callbacks. Their argument types are the player library's (NCommon) TEventCallback,
-    ' TAnnotationCallType and IPlayerAnnotation.
-    Public Delegate Sub STMPlayerEventCallback(ByVal a_PlayerEvent As Object)
-    Public Delegate Sub STMPlayerAnnotationCallback(ByVal a_Type As Object, ByRef a_Annotation As Object)
+    Public Delegate Sub STMPlayerEventCallback(ByVal a_PlayerEvent As NCommon.TEventCallback)
+    Public Delegate Sub STMPlayerAnnotationCallback(ByVal a_Type As NCommon.TAnnotationCallType, ByRef a_Annotation As NCommon.IPlayerAnnotation)
     Public Delegate Sub STMPlayerAboutToOpenFile()
     Public Delegate Sub STMPlayerTimelineInfo()
 
@@ -21,16 +19,12 @@ Namespace STM.Events
         ReadOnly Property Minor As Integer
     End Interface
 
-    ''' <summary>
-    ''' The answer to a licence request. Action, Result, AvailableSWIDs and License are the licence
-    ''' library's (Pridelio.Licensing) ServerClientCommon.Command, ServerClientCommon.Result,
-    ''' List(Of SwidResult) and License.
-    ''' </summary>
+    ''' <summary>The licence service's answer to a request (Action).</summary>
     Public Class LicenseReply
-        Public Property Action As Object
-        Public Property Result As Object
-        Public Property AvailableSWIDs As Object
-        Public Property License As Object
+        Public Property Action As Pridelio.Licensing.ServerClientCommon.Command
+        Public Property Result As Pridelio.Licensing.ServerClientCommon.Result
+        Public Property AvailableSWIDs As New List(Of Pridelio.Licensing.SwidResult)
+        Public Property License As Pridelio.Licensing.License
     End Class
 
     Public Interface IStateManagerEvents

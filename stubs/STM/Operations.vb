@@ -6,6 +6,7 @@ Imports System.IO
 Imports STM.Enums
 Imports STM.Events
 Imports STM.Objects
+Imports Pridelio.Licensing.ServerClientCommon
 
 Namespace STM
 
@@ -211,25 +212,24 @@ Namespace STM
 
         ''' <summary>Asks for the licence a_strSWID. The licence service refuses it.</summary>
         Public Sub GetLicense(ByVal a_strSWID As String)
-            Refuse("GetLicense")
+            Refuse(New LicenseReply With {.Action = Command.GetLicense})
         End Sub
 
         ''' <summary>Asks which licences the licence database holds. The licence service refuses it.</summary>
         Public Sub LicensesInDB()
-            Refuse("ListAvailableSwids")
+            Refuse(New LicenseReply With {.Action = Command.ListAvailableSwids})
         End Sub
 
-        ''' <summary>Asks how many seats of a_strSWID are free. The licence service refuses it.</summary>
+        ''' <summary>Asks how many seats of a_strSWID are free. The licence service refuses it: it has none.</summary>
         Public Sub QueryLicenseCount(ByVal a_strSWID As String)
-            Refuse("ListAvailableSeats")
+            Dim reply As New LicenseReply With {.Action = Command.ListAvailableSeats}
+            reply.AvailableSWIDs.Add(New Pridelio.Licensing.SwidResult With {.SWID = a_strSWID})
+            Refuse(reply)
         End Sub
 
-        ''' <summary>
-        ''' The licence service's answer to every request: refused, with no licence and no products.
-        ''' a_strCommand names the request (the licence library's ServerClientCommon.Command) answered.
-        ''' </summary>
-        Private Sub Refuse(ByVal a_strCommand As String)
-            Dim reply As New LicenseReply With {.Action = a_strCommand}
+        ''' <summary>The licence service's answer to every request: no licence.</summary>
+        Private Sub Refuse(ByVal reply As LicenseReply)
+            reply.Result = Result.NoLicense
             Ev.Post(Sub() Ev.RaiseLicense(reply))
         End Sub
 
