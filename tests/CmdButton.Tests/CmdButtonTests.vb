@@ -1,5 +1,5 @@
 ' The click rules of the button: a toggle button flips before ButtonMouseClick, a push button stays up,
-' a release off the button is no click, and a click leaves the focus where it was.
+' and a release off the button is no click. (That a click leaves the focus alone is tested with TxtInput.)
 Public Class CmdButtonTests
 
     Private Const WM_LBUTTONDOWN As Integer = &H201
@@ -38,21 +38,6 @@ Public Class CmdButtonTests
             ClickAt(oButton, oButton.Width + 10)
             Assert.Equal({Global.CmdButton.CmdButton.ButtonStateType.Normal}, seen.ToArray())
             Assert.Equal(Global.CmdButton.CmdButton.ButtonStateType.Up, oButton.ButtonState)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ClickLeavesTheFocusWhereItWas()
-        Using oForm As New Form With {.ShowInTaskbar = False}
-            Dim oText As New TextBox
-            Dim oButton As New Global.CmdButton.CmdButton With {.Left = 120}
-            oForm.Controls.AddRange(New Control() {oText, oButton})
-            oForm.Show()
-            oText.Focus()
-            Application.DoEvents()
-            ClickAt(oButton, 5)
-            Application.DoEvents()
-            Assert.True(oText.Focused)
         End Using
     End Sub
 
