@@ -1,4 +1,4 @@
-Namespace Brand
+Namespace BrandPridelio
 ''' <summary>
 ''' Owns one hidden frmImages per instance; the image getters read its controls, so Dispose ends
 ''' their use.

@@ -628,11 +628,7 @@ Public Class frmBrand
         End Set
     End Property
 
-    ''' <summary>
-    ''' Not part of BrandCommon, so it can be reached only through a frmBrand reference. The same
-    ''' goes for ilstButton150_20_STS.
-    ''' </summary>
-    Property ilstButton150_20() As ImageList
+    Property ilstButton150_20() As ImageList Implements BrandCommon.ilstButton150_20
         Get
             Return _ilstButton150_20
         End Get
@@ -642,7 +638,7 @@ Public Class frmBrand
     End Property
 
     'cw521: add stereo spk mode button (Powerlight is using stand by image)
-    Property ilstButton150_20_STS() As ImageList
+    Property ilstButton150_20_STS() As ImageList Implements BrandCommon.ilstButton150_20_STS
         Get
             Return Me._ilistButton_STS_150_20
         End Get

@@ -59,7 +59,7 @@ Partial Class frmBrandFTE
     <System.Diagnostics.DebuggerStepThrough()> _
   Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmBrand))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmBrandFTE))
         Me._ilstSesPassiveTabs = New System.Windows.Forms.ImageList(Me.components)
         Me._ilstStudFailure = New System.Windows.Forms.ImageList(Me.components)
         Me._ilstStudSessionIcons = New System.Windows.Forms.ImageList(Me.components)

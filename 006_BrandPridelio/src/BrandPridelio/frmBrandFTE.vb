@@ -269,11 +269,19 @@ Public Class frmBrandFTE
         End Set
     End Property
 
+    Public Property ilstButton150_20() As System.Windows.Forms.ImageList Implements BrandCommon.ilstButton150_20
+        Get
+            Return _ilstButton150_20
+        End Get
+        Set(ByVal Value As System.Windows.Forms.ImageList)
+            _ilstButton150_20 = Value
+        End Set
+    End Property
+
     ''' <summary>
-    ''' This property implements no BrandCommon member. It is reachable only through a reference
-    ''' typed as frmBrandFTE, not through the branding interface.
+    ''' This brand has no separate STS button images, so the STS buttons use the 150x20 list.
     ''' </summary>
-    Public Property ilstButton150_20() As System.Windows.Forms.ImageList
+    Public Property ilstButton150_20_STS() As System.Windows.Forms.ImageList Implements BrandCommon.ilstButton150_20_STS
         Get
             Return _ilstButton150_20
         End Get

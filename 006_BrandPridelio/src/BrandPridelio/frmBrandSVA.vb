@@ -981,11 +981,21 @@ Public Class frmBrandSVA
 
 #Region "Public Property functions and image list"
 
+    Public Property ilstButton150_20() As System.Windows.Forms.ImageList _
+      Implements BrandCommon.ilstButton150_20
+        Get
+            Return _ilstButton150_20
+        End Get
+        Set(ByVal Value As System.Windows.Forms.ImageList)
+            _ilstButton150_20 = Value
+        End Set
+    End Property
+
     ''' <summary>
-    ''' This property has no Implements clause. Code holding only a BrandCommon reference cannot
-    ''' reach it, only code typed as frmBrandSVA.
+    ''' This brand has no separate STS button images, so the STS buttons use the 150x20 list.
     ''' </summary>
-    Public Property ilstButton150_20() As System.Windows.Forms.ImageList
+    Public Property ilstButton150_20_STS() As System.Windows.Forms.ImageList _
+      Implements BrandCommon.ilstButton150_20_STS
         Get
             Return _ilstButton150_20
         End Get

@@ -62,6 +62,8 @@ Namespace BrandPridelio
         Property ilstTabButton() As System.Windows.Forms.ImageList
         Property ilstStudSessionIconsN810() As System.Windows.Forms.ImageList
         Property ilstButton30_20_new() As System.Windows.Forms.ImageList
+        Property ilstButton150_20() As System.Windows.Forms.ImageList
+        Property ilstButton150_20_STS() As System.Windows.Forms.ImageList
 
         Property CurrentBrand() As BrandPridelio.CurrentBrand
 

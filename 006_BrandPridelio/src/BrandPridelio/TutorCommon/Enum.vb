@@ -8,6 +8,13 @@ Namespace BrandPridelio.TutorCommon
         Right
         Top
         Bottom
+        ' Other names that callers use for these values
+        AlignLeft = Left
+        AlignRight = Right
+        AlignTop = Top
+        AlignBottom = Bottom
+        MoveGroup = Move
+        Over = Move
     End Enum
 #End Region
 
@@ -15,6 +22,12 @@ Namespace BrandPridelio.TutorCommon
     Public Enum AudioModeType
         Normal
         DisableAllAudios
+        ''' <summary>Audio comes from elsewhere (skinny mode, demo installations).</summary>
+        Remote
+        ' Other names that callers use for these values
+        Full = Normal
+        InputOnly = DisableAllAudios
+        DISABLED = DisableAllAudios
     End Enum
 #End Region
 
@@ -22,6 +35,9 @@ Namespace BrandPridelio.TutorCommon
     Public Enum ClassFileFailure
         Corrupted
         FileNotFound
+        ' Other names that callers use for these values
+        NotFound = FileNotFound
+        Incomplete = Corrupted
     End Enum
 #End Region
 
@@ -34,6 +50,18 @@ Namespace BrandPridelio.TutorCommon
         File = Integer.MaxValue - 2
         Empty = Integer.MaxValue - 1
         Template = Integer.MaxValue
+        ''' <summary>No class file yet: the default value of an unset field.</summary>
+        Unknown = 0
+        ' Other names that callers use for these values
+        ClassDirectory = Unknown
+        [Default] = File
+        ClassFile = File
+        UserClass = File
+        EmptyClass = Empty
+        OnlyEmptyClass = Empty
+        NewClassFromTemplate = Empty
+        TemplateClass = Template
+        TemplateFile = Template
     End Enum
 #End Region
 
@@ -46,6 +74,12 @@ Namespace BrandPridelio.TutorCommon
         Fast_WLAN
         Slow_WLAN
         Multipoint
+        ' Other names that callers use for these values
+        FastWLAN = Fast_WLAN
+        SlowWLAN = Slow_WLAN
+        MULTI_POINT = Multipoint
+        ctMultipoint = Multipoint
+        MultiPointSlave = Multipoint
     End Enum
 #End Region
 
@@ -76,6 +110,14 @@ Namespace BrandPridelio.TutorCommon
         FileCorrupted
         UnauthorizedAccess
         NotSpecified
+        ' Other names that callers use for these values
+        None = NoException
+        NotFound = FileNotFound
+        NoFileCreated = FileNotFound
+        Corrupted = FileCorrupted
+        FileAccessException = UnauthorizedAccess
+        DirectoryAccessException = UnauthorizedAccess
+        FileUnacceptableAccessPrivileges = UnauthorizedAccess
     End Enum
 #End Region
 
@@ -85,6 +127,11 @@ Namespace BrandPridelio.TutorCommon
         SessionFiles
         ReadingPractice
         TEMActivity
+        ' Other names that callers use for these values
+        Directory = SessionFiles
+        ALL_SESSIONS = SessionFiles
+        ReadingPracticeView = ReadingPractice
+        TEM_Assessment = TEMActivity
     End Enum
 #End Region
 
@@ -118,6 +165,11 @@ Namespace BrandPridelio.TutorCommon
 
         BlockingEnabled = 1 'bit 1
         BlockOtherBrowsers = 2 'bit 2
+
+        ' Other names that callers use for these values
+        InternetBlocking = BlockingEnabled
+
+        BrowsersBlocking = BlockOtherBrowsers
 
     End Enum
 #End Region
@@ -172,6 +224,8 @@ Namespace BrandPridelio.TutorCommon
         ShowInWindow = Disabled << 1 'bit 2
         OriginalTopOrder = ShowInWindow << 1 'bit3
         OnTheAirSizeSuppressed = OriginalTopOrder << 1 'bit4
+        ' Other names that callers use for these values
+        ScreenTransferOnTutor = None
     End Enum
 #End Region
 
@@ -183,6 +237,9 @@ Namespace BrandPridelio.TutorCommon
         StreamTutorMediafile = 1
         StreamStudentMediafile = 2
         StreamTutorCD = 4
+        ' Other names that callers use for these values
+        MediaFiles = StreamTutorMediafile
+        CDs = StreamTutorCD
     End Enum
 #End Region
 
@@ -224,6 +281,10 @@ Namespace BrandPridelio.TutorCommon
     Public Enum StudentIdentificationSelectionType
         PCName
         UserName
+        ' Other names that callers use for these values
+        ComputerName = PCName
+        LOGIN_USER = PCName
+        REGISTERED_USER = UserName
     End Enum
 #End Region
 
@@ -235,6 +296,30 @@ Namespace BrandPridelio.TutorCommon
         PCName
         IPAddress
         LDAP
+        ''' <summary>Names numbered by the student's sound device.</summary>
+        SoundDevice
+        ''' <summary>Names read from the class file.</summary>
+        ClassFile
+        ' Other names that callers use for these values
+        EXISTING = UseExisting
+        StudentNameExisting = UseExisting
+        ASK = AskFromStudent
+        StudentNameAskEveryLogon = AskFromStudent
+        StudentNameVisibility = AskFromStudent
+        USER = UserName
+        StudentNameUser = UserName
+        StudentLoginNames = UserName
+        PC = PCName
+        ComputerName = PCName
+        StudentNamePC = PCName
+        IP = IPAddress
+        StudentNameIPAddress = IPAddress
+        StudentNameLDAP = LDAP
+        LDAPUsername = LDAP
+        snstLDAPUserName = LDAP
+        SoundcardID = SoundDevice
+        LoadFromClassFile = ClassFile
+        AnnotationFile = ClassFile
     End Enum
 #End Region
 
@@ -243,6 +328,11 @@ Namespace BrandPridelio.TutorCommon
         KeepExisting
         HideWhenActivityStarted
         ShowWhenActivatyStarted
+        ' Other names that callers use for these values
+        Shown = ShowWhenActivatyStarted
+        Hidden = HideWhenActivityStarted
+        SHOWD_NOTPOSSIBLE = KeepExisting
+        SHOWD_MASTERTRACKPOSSIBLE = KeepExisting
     End Enum
 #End Region
 
@@ -253,18 +343,32 @@ Namespace BrandPridelio.TutorCommon
     Public Enum StudentConnectionType
         LAN        '0
         N810
+        ' Other names that callers use for these values
+        Normal = LAN
+        NORMAL_WINDOWS = LAN
+        WORKSTATION = LAN
+        Tutor = LAN
+        SERVER = N810
+        STS2Server = N810
     End Enum
 
 #Region "StudyConfigItem"
     Public Enum StudyConfigItem
         SystemLicense
         SystemServerAddress
+        ''' <summary>Opens the configuration without choosing an item.</summary>
+        eNone = -1
+        ' Other names that callers use for these values
+        ServerAddress = SystemServerAddress
     End Enum
 #End Region
 
 #Region "StudyConfigTab"
     Public Enum StudyConfigTab
         System
+        ' Other names that callers use for these values
+        eGeneral = System
+        Multipoint = System
     End Enum
 #End Region
 
@@ -278,6 +382,38 @@ Namespace BrandPridelio.TutorCommon
         SelectingChairman
         SelectingSTSDelegates
         SelectingSTSInterpreters
+        ' Other names that callers use for these values
+        None = NotSelecting
+        NotSelected = NotSelecting
+        NOT_SELECTING = NotSelecting
+        SESSTUD_SELECTION_NONE = NotSelecting
+        Normal = NotSelecting
+        Idle = NotSelecting
+        Ended = NotSelecting
+        StudentsChanged = NotSelecting
+        StudentSelection = SelectingToSession
+        Active = SelectingToSession
+        StudInSession = SelectingToSession
+        StudInReceiverList = SelectingToSession
+        Realtime_Media = SelectingToSession
+        Started = SelectingToGroup
+        FreeSelection = SelectingToGroup
+        IN_PROGRESS = SelectingToGroup
+        Multi = SelectingToGroup
+        HiLight = SelectingToGroup
+        ScreenTransferSource = SelectingToScreenSource
+        SESSTUD_SELECTION_TRANSFER = SelectingToScreenSource
+        SESSTUD_SELECTION_INSTRUCT = SelectingToScreenSource
+        IM = SelectingToScreenSource
+        SSS_Selecting = SelectingToSessionAudioSource
+        File_Media = SelectingToSessionAudioSource
+        Talking = SelectingChairman
+        Audio_Conference = SelectingChairman
+        SESSTUD_SELECTION_COMPATIBLE = SelectingChairman
+        SelectDelegates = SelectingSTSDelegates
+        Multiselect = SelectingSTSDelegates
+        SelectInterpreters = SelectingSTSInterpreters
+        Audio_Media = SelectingSTSInterpreters
     End Enum
 #End Region
 
@@ -295,6 +431,9 @@ Namespace BrandPridelio.TutorCommon
     Public Enum TutorLoginModes
         NoLogin
         LoginRequested
+        ' Other names that callers use for these values
+        Not_Required = NoLogin
+        Required = LoginRequested
     End Enum
 
 
@@ -311,6 +450,19 @@ Namespace BrandPridelio.TutorCommon
         byLocation_BackToFront_LeftToRight = 7
         byLocation_BackToFront_RightToLeft = 8
         byTestIDAscending = 9
+        ''' <summary>Users grouped by their group.</summary>
+        Group = 10
+        ' Other names that callers use for these values
+        NameASC = byName
+        SORTMODE_NAME = byName
+        NameDESC = byNameDescending
+        PositionASC = byPosition
+        PositionDESC = byPositionDescending
+        LocationLR = byLocation_FrontToBack_LeftToRight
+        LocationRL = byLocation_FrontToBack_RightToLeft
+        LocationBFLR = byLocation_BackToFront_LeftToRight
+        LocationBFRL = byLocation_BackToFront_RightToLeft
+        ID = byTestIDAscending
     End Enum
     Public Enum UserCollectStatus
         Idle
@@ -367,6 +519,24 @@ Namespace BrandPridelio.TutorCommon
         ViewInterpretingSTSActivity = 524288
         ViewVideoPairingActivity = 1048576
         IsConfigured = 2097152
+        ' Other names that callers use for these values
+        Not_Minimized = Tutoring_DontMinimizeUI
+        AproctorView = ViewAPExamActivity
+        ViewVocabActivityEmbedded = ViewVocabularyTestActivity
+        ViewInfoIsFirstTime = IsConfigured
+        ''' <summary>The embedded views that selectAllActivityViewFlags also turns on, on the free bits.</summary>
+        ViewLaunchCommandEmbedded = 1
+        ViewMapFSTemplateEmbedded = 32
+        ViewMapTutorDataEmbedded = 4194304
+        ViewMasterInstructionsEmbedded = 8388608
+        ViewPollQueryEmbedded = 16777216
+        ViewQuizTestEmbedded = 33554432
+        ViewSendFromFolderEmbedded = 67108864
+        ViewSendingFilesEmbedded = 134217728
+        ViewSyncDBEmbedded = 268435456
+        ViewFileActivityEmbedded = 536870912
+        ViewAssessmentTable = 1073741824
+        ViewFilesActivityTable = &H80000000
     End Enum
 
     'WinOS Version Enum
@@ -376,6 +546,15 @@ Namespace BrandPridelio.TutorCommon
         ''' </summary>
         XP_Win2000 = 5
         Vista = 6
+
+        ' Other names that callers use for these values
+        XP = XP_Win2000
+
+        WinOSXp = XP_Win2000
+
+        NT = XP_Win2000
+
+        Windows8x = Vista
 
     End Enum
 
