@@ -298,8 +298,8 @@ Partial Public Class clsClassroomControlsView
     End Sub
 
     Private Sub tmrAudioLevel_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrAudioLevel.Tick
-        lblMicLevel.Width = Math.Max(0, Math.Min(VOLUME_MAX, m_iMicLevel)) * lblMicLevel.MaximumSize.Width \ VOLUME_MAX
-        lblSpeakerLevel.Width = Math.Max(0, Math.Min(VOLUME_MAX, m_iSpeakerLevel)) * lblSpeakerLevel.MaximumSize.Width \ VOLUME_MAX
+        lblMicLevel.Width = Math.Max(0, Math.Min(VOLUME_MAX, m_iMicLevel)) * lblVolScale.Width \ VOLUME_MAX
+        lblSpeakerLevel.Width = Math.Max(0, Math.Min(VOLUME_MAX, m_iSpeakerLevel)) * lblVolScale.Width \ VOLUME_MAX
     End Sub
 
 #End Region
