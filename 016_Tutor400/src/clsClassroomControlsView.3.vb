@@ -297,6 +297,13 @@ Partial Public Class clsClassroomControlsView
         m_iSpeakerLevel = iSpeakerLevel
     End Sub
 
+    ''' <summary>
+    ''' The mixer's new output volume, 0 to 100, moves the slider.
+    ''' </summary>
+    Friend Sub MixerVolumeChanged(ByVal oVolume As Object)
+        If oVolume IsNot Nothing AndAlso IsNumeric(oVolume) Then PlaceVolSlider(Math.Max(0, Math.Min(VOLUME_MAX, CInt(oVolume))))
+    End Sub
+
     Private Sub tmrAudioLevel_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrAudioLevel.Tick
         lblMicLevel.Width = Math.Max(0, Math.Min(VOLUME_MAX, m_iMicLevel)) * lblVolScale.Width \ VOLUME_MAX
         lblSpeakerLevel.Width = Math.Max(0, Math.Min(VOLUME_MAX, m_iSpeakerLevel)) * lblVolScale.Width \ VOLUME_MAX
