@@ -10,16 +10,12 @@ Partial Public Class frmAppView
 #Region " Window "
 
     ''' <summary>
-    ''' The window takes the placement stored at the last close and shows its title bar, resize
-    ''' handles and classroom.
+    ''' The window shows its title bar, resize handles and classroom; the model sizes it.
     ''' </summary>
     Private Sub frmAppView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.Text = BRAND.THISAPPLICATION_NAME
         Me.BackColor = BRAND.APPBG_COLOR
         NotifyIconBind.Text = Strings.Left(BRAND.THISAPPLICATION_NAME, 63)
-        If APPMODEL.Size.Width > 0 AndAlso APPMODEL.Size.Height > 0 Then Me.Size = APPMODEL.Size
-        Me.Location = APPMODEL.Location
-        Me.WindowState = APPMODEL.WinState
         picTitleStretch.Visible = True
         picResizeRight.Visible = True
         picResizeBottom.Visible = True
@@ -43,11 +39,9 @@ Partial Public Class frmAppView
     ''' </summary>
     Private Sub frmAppView_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         NotifyIconBind.Visible = False
-        RegCURRENTUSER.AppWinState = If(Me.WindowState = FormWindowState.Maximized, 1, 0)
-        If Me.WindowState = FormWindowState.Normal Then
-            RegCURRENTUSER.AppSize = Me.Size
-            RegCURRENTUSER.AppLocation = Me.Location
-        End If
+        RegCURRENTUSER.AppWinState = If(APPMODEL.WinState = FormWindowState.Maximized, 1, 0)
+        RegCURRENTUSER.AppSize = APPMODEL.Size
+        RegCURRENTUSER.AppLocation = APPMODEL.Location
     End Sub
 
     Private Sub tmrAppStart_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrAppStart.Tick
@@ -176,13 +170,14 @@ Partial Public Class frmAppView
     End Sub
 
     Private Sub TitleBar_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles picTitleStretch.MouseMove, picLogo.MouseMove
-        If e.Button = MouseButtons.Left AndAlso Me.WindowState = FormWindowState.Normal Then
+        If e.Button = MouseButtons.Left AndAlso APPMODEL.WinState = FormWindowState.Normal Then
             Me.Location = New Point(Cursor.Position.X - m_pMoveOffset.X, Cursor.Position.Y - m_pMoveOffset.Y)
         End If
     End Sub
 
     Private Sub TitleBar_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles picTitleStretch.MouseUp, picLogo.MouseUp
         m_pMoveOffset = Point.Empty
+        If APPMODEL.WinState = FormWindowState.Normal Then APPMODEL.Location = Me.Location
     End Sub
 
     Private Sub picTitleStretch_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles picTitleStretch.DoubleClick
@@ -198,8 +193,11 @@ Partial Public Class frmAppView
         TextRenderer.DrawText(e.Graphics, Me.Text, Me.Font, rect, BRAND.APPTEXT_COLOR, TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
     End Sub
 
+    ''' <summary>
+    ''' The window has no frame, so the model's layout maximises it to the screen and restores it.
+    ''' </summary>
     Private Sub ToggleMaximized()
-        Me.WindowState = If(Me.WindowState = FormWindowState.Maximized, FormWindowState.Normal, FormWindowState.Maximized)
+        AppResize(If(APPMODEL.WinState = FormWindowState.Maximized, FormWindowState.Normal, FormWindowState.Maximized), False)
     End Sub
 
     ''' <summary>
@@ -249,15 +247,17 @@ Partial Public Class frmAppView
     End Sub
 
     Private Sub ResizeHandle_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles picResizeRight.MouseMove, picResizeBottom.MouseMove, picResizeCorner.MouseMove
-        If e.Button <> MouseButtons.Left OrElse Me.WindowState <> FormWindowState.Normal Then Return
+        If e.Button <> MouseButtons.Left OrElse APPMODEL.WinState <> FormWindowState.Normal Then Return
         Dim iWidth As Integer = Me.Width
         Dim iHeight As Integer = Me.Height
-        If sender IsNot picResizeBottom Then iWidth = Math.Max(Me.MinimumSize.Width, Cursor.Position.X + m_pSizeOffset.X)
-        If sender IsNot picResizeRight Then iHeight = Math.Max(Me.MinimumSize.Height, Cursor.Position.Y + m_pSizeOffset.Y)
+        If sender IsNot picResizeBottom Then iWidth = Math.Max(AppMinSize.Width, Cursor.Position.X + m_pSizeOffset.X)
+        If sender IsNot picResizeRight Then iHeight = Math.Max(AppMinSize.Height, Cursor.Position.Y + m_pSizeOffset.Y)
         Me.Size = New Size(iWidth, iHeight)
+        AppResize(FormWindowState.Normal, True)
     End Sub
 
     Private Sub ResizeHandle_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles picResizeRight.MouseUp, picResizeBottom.MouseUp, picResizeCorner.MouseUp
+        If APPMODEL.WinState = FormWindowState.Normal Then APPMODEL.Size = Me.Size
         Me.Refresh()
     End Sub
 

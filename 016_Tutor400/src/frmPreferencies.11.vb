@@ -592,8 +592,11 @@ Partial Public Class frmPreferencies
         AddStreamer(sServer)
     End Sub
 
+    ''' <summary>
+    ''' The streamer joins the settings' streamers, which the state manager controller reads back
+    ''' as the known servers.
+    ''' </summary>
     Private Sub AddStreamer(ByVal sServer As String)
-        MySTM.AddServerAddress(sServer, "", "")
         If SettingsWritable() Then
             APPSETTINGS.AddStreamer(sServer, "", "", True)
             ShowSettingSucceededStatus()

@@ -10,16 +10,6 @@ Imports Logger
 Partial Public Class clsSTMController
 
     ''' <summary>
-    ''' The server's version, compared with this client's when the tutor joins its classroom.
-    ''' </summary>
-    Private Sub STM_eventServerVersion(ByVal a_pVersionInfo As STM.Events.IVersionInfo) Handles m_iSTM.eventServerVersion
-        STMServer_VersionInfo = a_pVersionInfo
-        If a_pVersionInfo IsNot Nothing Then
-            APPLOG.WriteLine("-> ServerVersion             " & a_pVersionInfo.Major.ToString & "." & a_pVersionInfo.Minor.ToString)
-        End If
-    End Sub
-
-    ''' <summary>
     ''' A class session that the tutor asked for has been created in the classroom: the tutor
     ''' joins it. A group session gets its state manager session.
     ''' </summary>
@@ -198,7 +188,9 @@ Partial Public Class clsSTMController
     ''' Closing the window of a student's screen ends the monitoring of that student.
     ''' </summary>
     Private Sub fScreenView_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles fScreenView.Closing
-        fScreenView.ScreenView.GetOut()
+        If APPMODEL.ApplicationShuttingDown Then Return
+        ' The view stays for the next student; ending the monitoring hides it.
+        e.Cancel = True
         If APPMODEL.MonitoredStudent IsNot Nothing Then APPMODEL.MonitoredStudent = Nothing
     End Sub
 

@@ -13,7 +13,6 @@ Partial Public Class clsClassroomControlsView
     Private m_oDelayedTarget As Object
     Private m_bDelayedStart As Boolean
     Private m_iVolumeBeforeMute As Integer = VOLUME_MAX
-    Private m_bAllCall As Boolean
 
     ''' <summary>
     ''' The classroom for an All button, the active session for a Session button.
@@ -37,9 +36,9 @@ Partial Public Class clsClassroomControlsView
     ''' The tutor speaks to the whole class; a second click ends it.
     ''' </summary>
     Private Sub btnAllCall_ButtonMouseClick(ByVal sender As Object) Handles btnAllCall.ButtonMouseClick
-        If Not m_bAllCall AndAlso Not APPMODEL.Controller.IsSessionCallPossible() Then Return
-        m_bAllCall = Not m_bAllCall
-        MySTM.AllCall(m_bAllCall)
+        Dim bOn As Boolean = Not MySTM.is_all_call
+        If bOn AndAlso Not APPMODEL.Controller.IsSessionCallPossible() Then Return
+        MySTM.AllCall(bOn)
         DisableAudioButtonsForAWhile()
     End Sub
 
@@ -59,7 +58,6 @@ Partial Public Class clsClassroomControlsView
     Private Sub DisableAudioButtonsForAWhile()
         btnAllCall.Enabled = False
         btnSessionCall.Enabled = False
-        tmrAudioButtonDisable.Interval = 1000
         tmrAudioButtonDisable.Enabled = True
     End Sub
 
@@ -162,7 +160,6 @@ Partial Public Class clsClassroomControlsView
     Private Sub StartDelayed(ByVal tmr As Timer, ByVal oTarget As Object, ByVal bStart As Boolean)
         m_oDelayedTarget = oTarget
         m_bDelayedStart = bStart
-        tmr.Interval = RegLOCALMACHINE.ThumbNailStartDelay
         tmr.Enabled = True
     End Sub
 
@@ -203,11 +200,11 @@ Partial Public Class clsClassroomControlsView
 #Region "Volume and audio level"
 
     ''' <summary>
-    ''' The tutor's output volume, 0 to 100, asked from the mixer through the workstation's state.
+    ''' The tutor's output volume, 0 to 100, asked from the mixer.
     ''' </summary>
     Private Sub SetVolume(ByVal iVolume As Integer)
         iVolume = Math.Max(0, Math.Min(VOLUME_MAX, iVolume))
-        MYWORKSTATION.SetSTMProperty(clsSTMController.PN_MIXER_WAVEOUT_RVOLUME, iVolume, False, False)
+        MySTM.MixerPlaybackVolume = iVolume
         PlaceVolSlider(iVolume)
     End Sub
 
@@ -305,8 +302,8 @@ Partial Public Class clsClassroomControlsView
     End Sub
 
     Private Sub tmrAudioLevel_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrAudioLevel.Tick
-        lblMicLevel.Width = Math.Max(0, Math.Min(VOLUME_MAX, m_iMicLevel)) * lblVolScale.Width \ VOLUME_MAX
-        lblSpeakerLevel.Width = Math.Max(0, Math.Min(VOLUME_MAX, m_iSpeakerLevel)) * lblVolScale.Width \ VOLUME_MAX
+        lblSpeakerLevel.Text = Math.Max(0, Math.Min(VOLUME_MAX, m_iSpeakerLevel)).ToString & " %"
+        lblMicLevel.Text = Math.Max(0, Math.Min(VOLUME_MAX, m_iMicLevel)).ToString & " %"
     End Sub
 
 #End Region
