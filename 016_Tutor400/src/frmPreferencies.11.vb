@@ -397,35 +397,35 @@ Partial Public Class frmPreferencies
     End Sub
 
     Private Sub mnuNameAsc_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuNameAsc.Click
-        UpdateAutoscanValue(TutorCommon.UserSortMode.NameASC)
+        UpdateAutoscanValue(UserSortMode.NameASC)
     End Sub
 
     Private Sub mnuNameDesc_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuNameDesc.Click
-        UpdateAutoscanValue(TutorCommon.UserSortMode.NameDESC)
+        UpdateAutoscanValue(UserSortMode.NameDESC)
     End Sub
 
     Private Sub mnuPositionAsc_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPositionAsc.Click
-        UpdateAutoscanValue(TutorCommon.UserSortMode.PositionASC)
+        UpdateAutoscanValue(UserSortMode.PositionASC)
     End Sub
 
     Private Sub mnuPositionDesc_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPositionDesc.Click
-        UpdateAutoscanValue(TutorCommon.UserSortMode.PositionDESC)
+        UpdateAutoscanValue(UserSortMode.PositionDESC)
     End Sub
 
     Private Sub mnuFrontToBackLeftToRight_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFrontToBackLeftToRight.Click
-        UpdateAutoscanValue(TutorCommon.UserSortMode.LocationLR)
+        UpdateAutoscanValue(UserSortMode.LocationLR)
     End Sub
 
     Private Sub mnuFrontToBackRightToLeft_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFrontToBackRightToLeft.Click
-        UpdateAutoscanValue(TutorCommon.UserSortMode.LocationRL)
+        UpdateAutoscanValue(UserSortMode.LocationRL)
     End Sub
 
     Private Sub mnuBackToFrntLeftToRight_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuBackToFrntLeftToRight.Click
-        UpdateAutoscanValue(TutorCommon.UserSortMode.LocationBFLR)
+        UpdateAutoscanValue(UserSortMode.LocationBFLR)
     End Sub
 
     Private Sub mnuBackToFrntRightToLeft_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuBackToFrntRightToLeft.Click
-        UpdateAutoscanValue(TutorCommon.UserSortMode.LocationBFRL)
+        UpdateAutoscanValue(UserSortMode.LocationBFRL)
     End Sub
 
 #End Region

@@ -36,7 +36,7 @@ Public Class frmProductSelection
         End If
         Me.pnlBottom.BackColor = BRAND.CurrentBrand.BackGroundColor
         Me.pnlTop.BackColor = pnlBottom.BackColor
-        If APPMODEL.OSVersion >= OSVER.VISTA_WIN7 Then
+        If APPMODEL.OSVersion >= BrandPridelio.TutorCommon.WinOSVersion.Vista Then
             VS.AddShieldToButton(btnOpenManager)
         End If
     End Sub
