@@ -37,6 +37,7 @@ Public Class frmCorridor
         Me.BackColor = BRAND.APPBG_COLOR
         pnlBottom.BackColor = BRAND.CurrentBrand.BackGroundColor
         CultureChanged()
+        UpdateButtons()
     End Sub
 
     Friend Sub CultureChanged()

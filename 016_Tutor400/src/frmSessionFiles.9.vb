@@ -16,7 +16,6 @@ Partial Public Class frmSessionFiles
     Private Sub frmSessionFiles_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.Icon = APPVIEW.Icon
         Me.BackColor = BRAND.APPBG_COLOR
-        Me.KeyPreview = True
         m_iFileLaunchMode = APPMODEL.FileLaunchMode
 
         SetupFileList(lstTutorFiles, TUTOR_ID.ToString)
