@@ -696,13 +696,13 @@ namespace ScreenTransfer {
 
 			DateTime tnow = DateTime.Now;
 			// The fallback redraws at most once per second, since converting to a Bitmap on each
-			// frame is costly.
-			if ((tnow - prevPicBoxDraw).TotalMilliseconds < 1000) {
+			// frame is costly; a null frame clears the picture at once.
+			if (bmp != null && (tnow - prevPicBoxDraw).TotalMilliseconds < 1000) {
 				return; 
 			}
 			prevPicBoxDraw = tnow;
 
-			mPicBuffer.Image = bmp.ToBitmap();
+			mPicBuffer.Image = bmp == null ? null : bmp.ToBitmap();
 			mPicBuffer.Refresh();
 			mPicBuffer.Invalidate();
 		}
