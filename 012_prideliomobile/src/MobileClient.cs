@@ -517,7 +517,7 @@ namespace pridelio.mobile
                     offset += bufferSize;
 
                     count = offset / formData.Length;
-                    if (count < 1)
+                    if (count < 1 && sendLessonProgress != null)
                         sendLessonProgress(filename, 100 * offset / formData.Length);	// progress
                 }
                 requestStream.Close();
@@ -530,7 +530,8 @@ namespace pridelio.mobile
             }
 
             lessonResponse = lessonRequest.GetResponse() as HttpWebResponse;
-            sendLessonProgress(filename, 100);   // complete	
+            if (sendLessonProgress != null)
+                sendLessonProgress(filename, 100);   // complete	
         }
 
         byte[] FormDataToBytes(Dictionary<string, object> postParameters, string boundary)

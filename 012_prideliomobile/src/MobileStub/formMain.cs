@@ -489,7 +489,7 @@ namespace MobileStub
                         // First throws when no entry matches the student, so a student with no
                         // work record for this lesson lands in the catch block and the row is
                         // reset to "Aucune" in every column.
-                        r = resp.data.First<pridelio.mobile.JSONStudentWorkStatus>(delegate(pridelio.mobile.JSONStudentWorkStatus w) { return w.studentID == sid; });
+                        r = resp.data.First<pridelio.mobile.JSONStudentWorkStatus>(delegate(pridelio.mobile.JSONStudentWorkStatus w) { return w.studentId == sid; });
                         lvi.SubItems[1].Text = pridelio.mobile.MobileTool.GetVerbalStatus(r.status);
                         lvi.SubItems[2].Text = r.reviewDate > 0 ? pridelio.mobile.MobileTool.ConvertJavaDate(r.reviewDate).ToString() : "Aucune";
                         lvi.SubItems[3].Text = r.completedDate > 0 ? pridelio.mobile.MobileTool.ConvertJavaDate(r.completedDate).ToString() : "Aucune";
