@@ -123,6 +123,7 @@ namespace pridelio.mobile
                 string responseStr = ReadStream(response.GetResponseStream());
                 WriteLog(FormatResponse((HttpWebResponse)response));
                 WriteLog(responseStr);
+                response.Close();
                 return responseStr;
             }
             catch (System.Net.WebException e)
@@ -132,7 +133,10 @@ namespace pridelio.mobile
                 if (responseStr == null && e.Response != null)
                     responseStr = ReadStream(e.Response.GetResponseStream());
                 if (e.Response != null)
+                {
                     WriteLog(FormatResponse((HttpWebResponse)e.Response));
+                    e.Response.Close();
+                }
                 return responseStr;
             }
         }
@@ -477,6 +481,8 @@ namespace pridelio.mobile
             }
 
             object[] parms = { sourceFile, filename, postUrl, userAgent, contentType, formData };
+            if (lessonResponse != null)
+                lessonResponse.Close();
             lessonResponse = null;
             sendThread = new Thread(this.SendLessonData);
             sendThread.Start(parms);
@@ -488,6 +494,8 @@ namespace pridelio.mobile
                 return null;
 
             JSONSimpleResponse response = JsonConvert.DeserializeObject<JSONSimpleResponse>(ReadStream(lessonResponse.GetResponseStream()));
+            lessonResponse.Close();
+            lessonResponse = null;
             return response;
         }
 
