@@ -418,7 +418,7 @@ Partial Public MustInherit Class clsActivityView
                         ' also need at least one accepted interpreter.
                         If (Session.Activity.RecordStudentTrack Or Session.Activity.CollectStudentTrack Or Session.Activity.CollectOtherTypes) AndAlso Session.Controller.GetAcceptedUsersCount() > 0 Then
                             'Don't allow aptest/tem test/content exercise report to be collected if no students have accepted participation
-                            If Not (Session.ActivityType = ActivityTypes.AudioCollect AndAlso Session.Controller.GetAcceptedInterpretersCount() = 0) Then
+                            If Not (Session.ActivityType = GUIActivityTypes.AudioCollect AndAlso Session.Controller.GetAcceptedInterpretersCount() = 0) Then
                                 Dim bNeedToCollect As Boolean = True
                                 Dim bNeedToAutoCollect As Boolean = False
                                 ' During a system test the test window decides, and an enabled
@@ -433,22 +433,22 @@ Partial Public MustInherit Class clsActivityView
                                         .Owner = APPVIEW
                                         .Session = Session
                                         Select Case Session.Activity.Type
-                                            Case ActivityTypes.AptAudioCollect
+                                            Case GUIActivityTypes.AptAudioCollect
                                                 .CollectType = frmFileCollect.FileCollectType.APTestFile
-                                            Case ActivityTypes.MMCEar
+                                            Case GUIActivityTypes.MMCEar
                                                 .CollectType = frmFileCollect.FileCollectType.StudentMasterAudioFile
-                                            Case ActivityTypes.TemTest, ActivityTypes.TemTemTest
+                                            Case GUIActivityTypes.TemTest, GUIActivityTypes.TemTemTest
                                                 .CollectType = frmFileCollect.FileCollectType.TEMTestFile
                                                 ' Tem tests are always auto-collected, whatever the
                                                 ' system-test setting above.
                                                 bNeedToAutoCollect = True
-                                            Case ActivityTypes.ContentExercise
+                                            Case GUIActivityTypes.ContentExercise
                                                 .CollectType = frmFileCollect.FileCollectType.ContentExerciseReport
-                                            Case ActivityTypes.PhoneticPronounceFile
+                                            Case GUIActivityTypes.PhoneticPronounceFile
                                                 .CollectType = frmFileCollect.FileCollectType.PronounceFiles
-                                            Case ActivityTypes.PhoneticFreeRecord
+                                            Case GUIActivityTypes.PhoneticFreeRecord
                                                 .CollectType = frmFileCollect.FileCollectType.GroupAudioFileFreeRecording
-                                            Case ActivityTypes.ScreenViewing
+                                            Case GUIActivityTypes.ScreenViewing
                                                 .CollectType = frmFileCollect.FileCollectType.ScreenRecording
                                             Case Else
                                                 ' student track is collected dialog

@@ -232,9 +232,9 @@ Public Class clsAppSettings
             Dim sRetval As String = ""
             If ReadAppSetting(PN_AUDIOMODE, sRetval, False) Then
                 m_iAudioMode = CInt(sRetval)
-                If VerifyIntegerSetting(m_iAudioMode, 0, 1) = False Then m_iAudioMode = BrandTutor.AudioMode.Mono
+                If VerifyIntegerSetting(m_iAudioMode, 0, 1) = False Then m_iAudioMode = AudioModeType.Normal
             Else
-                m_iAudioMode = BrandTutor.AudioMode.Mono
+                m_iAudioMode = AudioModeType.Normal
             End If
             Return m_iAudioMode
         End Get
@@ -273,9 +273,9 @@ Public Class clsAppSettings
             End If
             If bDefaultValue Then
                 If APPMODEL.OSVersion = WinOSVersion.NT Then
-                    m_iFileCollectType = BrandTutor.FileCollectType.FCTAddCheckForDuplicates
+                    m_iFileCollectType = BrandPridelio.TutorCommon.FileCollectType.CollectAsWav
                 Else
-                    m_iFileCollectType = BrandTutor.FileCollectType.FCTAddCheckIfModified
+                    m_iFileCollectType = BrandPridelio.TutorCommon.FileCollectType.CollectAsMff
                 End If
             End If
             Return m_iFileCollectType
@@ -290,9 +290,9 @@ Public Class clsAppSettings
             Dim sRetval As String = ""
             If ReadAppSetting(PN_FILELAUNCH_MODE, sRetval, False) Then
                 m_iFileLaunchMode = CInt(sRetval)
-                If VerifyIntegerSetting(m_iFileLaunchMode, 0, 1) = False Then m_iFileLaunchMode = BrandTutor.FileLaunchMode.Sync
+                If VerifyIntegerSetting(m_iFileLaunchMode, 0, 1) = False Then m_iFileLaunchMode = FileLaunchType.CopyAndLaunch
             Else
-                m_iFileLaunchMode = BrandTutor.FileLaunchMode.Sync
+                m_iFileLaunchMode = FileLaunchType.CopyAndLaunch
             End If
             Return m_iFileLaunchMode
         End Get
@@ -1078,7 +1078,7 @@ Public Class clsAppSettings
                         Or APPMODEL.License.ProductID = LicenseProduct.TOFEnglishBasic Or APPMODEL.License.ProductID = LicenseProduct.TOFEnglishPlus Then
                         .WriteAttributeString(PN_AUDIOMODE, m_iAudioMode.ToString)
                     Else
-                        .WriteAttributeString(PN_AUDIOMODE, CInt(BrandTutor.AudioMode.Mono).ToString)
+                        .WriteAttributeString(PN_AUDIOMODE, CInt(AudioModeType.Normal).ToString)
                     End If
                     .WriteAttributeString(PN_STUDENTNAME_SELECTION, CInt(m_StudentNameSelection).ToString)
                     .WriteAttributeString(PN_STUDENTIDENT_SELECTION, CInt(m_StudentIdentificationSelection).ToString)

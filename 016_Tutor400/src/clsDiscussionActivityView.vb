@@ -387,7 +387,7 @@ Private lblGroupSize As New Label
                 btnFreeLock.Enabled = False
                 btnReplay.Enabled = False
 
-                ' Unknown behaves like Idle, but without replay, collection or unlocking.
+                ' Unknown behaves like Stopped, but without replay, collection or unlocking.
                 btnStartActivity.Enabled = is_connection
                 btnStartActivity.ButtonText = LOCAL.Text("ACT_BTN_START", "Start")
                 btnEndActivity.Enabled = False
@@ -444,7 +444,7 @@ Private lblGroupSize As New Label
 
                 m_bContinue = True
 
-            Case Enums.SessionStates.Idle
+            Case Enums.SessionStates.Stopped
                 btnFreeLock.Enabled = is_connection
                 ' Replay is offered whenever either recording option was on. Otherwise
                 ' IsReplayPossible decides.
@@ -1036,7 +1036,7 @@ Private lblGroupSize As New Label
                 btnStartActivity.ButtonText = LOCAL.Text("ACT_BTN_PAUSE", "Pause")
             Case Enums.SessionStates.Pause
                 btnStartActivity.ButtonText = LOCAL.Text("ACT_BTN_CONTINUE", "Continue")
-            Case Enums.SessionStates.Idle
+            Case Enums.SessionStates.Stopped
                 btnStartActivity.ButtonText = LOCAL.Text("ACT_BTN_START", "Start")
         End Select
     End Sub
@@ -1381,7 +1381,7 @@ Private lblGroupSize As New Label
     Private Sub btnStartActivity_ButtonMouseClick(ByVal iSender As Object) Handles btnStartActivity.ButtonMouseClick
         Select Case Session.State
 
-            Case Enums.SessionStates.Unknown, Enums.SessionStates.Idle
+            Case Enums.SessionStates.Unknown, Enums.SessionStates.Stopped
 
                 ' AndAlso stops at the first failed check, so at most one check's prompt is
                 ' shown.
@@ -1402,9 +1402,9 @@ Private lblGroupSize As New Label
     End Sub
 
     Private Sub btnEndActivity_ButtonMouseClick(ByVal iSender As Object) Handles btnEndActivity.ButtonMouseClick
-        ' Going Idle triggers unlocking and, when recording was on, the collect window in
+        ' Stopping triggers unlocking and, when recording was on, the collect window in
         ' SessionStateChanged.
-        Session.State = Enums.SessionStates.Idle
+        Session.State = Enums.SessionStates.Stopped
     End Sub
 
 #End Region

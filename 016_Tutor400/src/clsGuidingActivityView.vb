@@ -60,7 +60,7 @@ Public Class clsGuidingActivityView
             .Parent = pnlFixedGroupSize
             .ButtonImageList = BRAND.ilstButton30_20
             .ButtonIconList = BRAND.ilstButtonIcons
-            .ButtonIconIndex = IconIndexes.ICON_SMALL_GROUP_FIXED
+            .ButtonIconIndex = IconIndex.ICON_SMALL_GROUP_FIXED
             .ButtonIconLocation = New Point(.ButtonIconLocation.X, 2)
             .ButtonBorderLeft = True
             .ButtonText = ""
@@ -76,7 +76,7 @@ Public Class clsGuidingActivityView
             .Parent = pnlFixedGroupSize
             .ButtonImageList = BRAND.ilstButton30_20
             .ButtonIconList = BRAND.ilstButtonIcons
-            .ButtonIconIndex = IconIndexes.ICON_SMALL_GROUP_RANDOM
+            .ButtonIconIndex = IconIndex.ICON_SMALL_GROUP_RANDOM
             .ButtonIconLocation = New Point(.ButtonIconLocation.X, 2)
             .ButtonBorderLeft = True
             .ButtonText = ""
@@ -938,12 +938,12 @@ Public Class clsGuidingActivityView
         btnRandom.Enabled = bEnable
 
         If bEnable Then
-            btnRandom.ButtonIconIndex = IconIndexes.ICON_SMALL_GROUP_RANDOM
-            btnFixed.ButtonIconIndex = IconIndexes.ICON_SMALL_GROUP_FIXED
+            btnRandom.ButtonIconIndex = IconIndex.ICON_SMALL_GROUP_RANDOM
+            btnFixed.ButtonIconIndex = IconIndex.ICON_SMALL_GROUP_FIXED
         Else
             ' The disabled icon variants are set explicitly and then redrawn with ButtonRefresh.
-            btnRandom.ButtonIconIndex = IconIndexes.ICON_SMALL_GROUP_RANDOM_DISABLED
-            btnFixed.ButtonIconIndex = IconIndexes.ICON_SMALL_GROUP_FIXED_DISABLED
+            btnRandom.ButtonIconIndex = IconIndex.ICON_SMALL_GROUP_RANDOM_DISABLED
+            btnFixed.ButtonIconIndex = IconIndex.ICON_SMALL_GROUP_FIXED_DISABLED
         End If
 
         btnRandom.ButtonRefresh()

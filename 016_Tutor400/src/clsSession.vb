@@ -229,7 +229,7 @@ Public Class clsSession
                 IPlayer.GetPropertyString(TProperty.ESymbolicError, sSymbolicError, 0)
                 IPlayer.GetPropertyInt(TProperty.EErrorCode, lErrorCode, 0)
                 PlayerState = iValue
-                APPLOG.WriteLine(LoggerModule, "-> EEventCallbackError        Error: " & sSymbolicError & " Errcode: " & Convert.ToString(CInt(lErrorCode)))
+                APPLOG.WriteLine(MessageLevel.Error, "-> EEventCallbackError        Error: " & sSymbolicError & " Errcode: " & Convert.ToString(CInt(lErrorCode)))
                 APPVIEW.AppStatusWriteRed(LOCAL.Text("APP_DLG_EXCEPTION", "Exception:") & sSymbolicError & " Code: " & Convert.ToString(CInt(lErrorCode)) & "!", False)
 
         End Select
@@ -485,7 +485,7 @@ Public Class clsSession
         Set(ByVal Value As Boolean)
             Me.m_bActivated = Value
             If View Is Nothing Then
-                APPLOG.WriteLine(LoggerModule, " Cannot activate session view <- Session view = Nothing")
+                APPLOG.WriteLine(MessageLevel.Warning, " Cannot activate session view <- Session view = Nothing")
             Else
                 View.Visible = Value
                 If Value Then View.BringToFront()

@@ -320,7 +320,7 @@ Public Class clsVideoPairingActivityView
 
     Private Sub UpdateStateButtonTexts(ByVal iState As GUICommon.Enums.SessionStates)
         Select Case iState
-            Case GUICommon.Enums.SessionStates.Stopped
+            Case GUICommon.Enums.SessionStates.Idle
                 btnStartActivity.ButtonText = LOCAL.Text("ACT_BTN_START", "Start")
             Case GUICommon.Enums.SessionStates.Running
                 btnStartActivity.ButtonText = LOCAL.Text("ACT_BTN_PAUSE", "Pause")
@@ -347,7 +347,7 @@ Public Class clsVideoPairingActivityView
         If APPMODEL.MonitoredStudent IsNot Nothing Then APPMODEL.MonitoredStudent = Nothing
 
         Select Case iState
-            Case GUICommon.Enums.SessionStates.Stopped
+            Case GUICommon.Enums.SessionStates.Idle
 
                 btnFreeLock.Enabled = False
                 btnReplay.Enabled = False
@@ -753,7 +753,7 @@ Public Class clsVideoPairingActivityView
                 EndActiveCalls()
                 'END SCR 1353
                 Session.State = GUICommon.Enums.SessionStates.Running
-            Case GUICommon.Enums.SessionStates.Stopped, GUICommon.Enums.SessionStates.Completed
+            Case GUICommon.Enums.SessionStates.Idle, GUICommon.Enums.SessionStates.Completed
 
                 ' Start needs students in session, a ready audio source and at least one group,
                 ' checked in that order. The first failure stops the start.

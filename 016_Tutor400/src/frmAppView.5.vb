@@ -125,11 +125,11 @@ Partial Public Class frmAppView
         mnuUserName.Enabled = intCount > 0
         mnuLDAPUserName.Enabled = intCount > 0
         mnuStudSettings.Enabled = True
-        mnuReadFromClassfile.Enabled = (APPMODEL.ClassFileType <> BrandPridelio.TutorCommon.ClassFileTypeType.None)
+        mnuReadFromClassfile.Enabled = (APPMODEL.ClassFileType <> BrandPridelio.TutorCommon.ClassFileType.Unknown)
         mnuUpdateStudSW.Enabled = (APPSETTINGS.StudentInstallPath.Length > 0)
         mnuUpdateStudSW.Visible = APPMODEL.UpdateEnabled
-        mnuTutorAdd.Visible = (Model.TutorLoginMode = TutorLoginModeType.Forced Or APPMODEL.SelectTutorAtStartup)
-        mnuLine.Visible = (Model.TutorLoginMode = TutorLoginModeType.Forced Or APPMODEL.SelectTutorAtStartup)
+        mnuTutorAdd.Visible = (Model.TutorLoginMode = TutorLoginModes.LoginRequested Or APPMODEL.SelectTutorAtStartup)
+        mnuLine.Visible = (Model.TutorLoginMode = TutorLoginModes.LoginRequested Or APPMODEL.SelectTutorAtStartup)
 
         MainMenu_SetHilight(lblMainMenuTools)
         ' The menu is shown just above the label, in the label's own coordinates. The highlight

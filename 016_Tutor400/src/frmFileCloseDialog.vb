@@ -106,7 +106,7 @@ Public Class frmFileCloseDialog
 
         ' Removing files only makes sense when files were copied to the student PC, so the box is
         ' enabled only in that launch mode.
-        chkDeleteFile.Enabled = APPMODEL.FileLaunchMode.Equals(GUICommon.eFlmFileLaunchMode.eFLMCopyFilesToClientAndDeleteOnClientQ)
+        chkDeleteFile.Enabled = APPMODEL.FileLaunchMode = GUICommon.eFlmFileLaunchMode.eFLMCopyFilesToClientAndDeleteOnClientQ
 
         ' The extra 80 leaves room for the bottom panel. With CloseOnly, the group box top is 76
         ' and its height is 68, so the height is 224.

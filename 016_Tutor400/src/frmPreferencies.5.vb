@@ -106,7 +106,7 @@ Partial Public Class frmPreferencies
             .Visible = APPMODEL.VideoStreamingEnabled
         End With
 
-        If APPMODEL.OSVersion >= WindowsOS.Vista Then
+        If APPMODEL.OSVersion >= WinOSVersion.Vista Then
             pnlTutor.Location = New System.Drawing.Point(GAP_X, btnTutor.Top + btnTutor.Height - 2)
         Else
             pnlTutor.Location = New System.Drawing.Point(GAP_X, btnTutor.Top + btnTutor.Height - 1)
@@ -407,7 +407,7 @@ Partial Public Class frmPreferencies
             .Enabled = Not APPMODEL.AnonymousTutor
         End With
 
-        If APPMODEL.OSVersion >= WindowsOS.Vista Then VS.AddShieldToButton(btnServerAddress)
+        If APPMODEL.OSVersion >= WinOSVersion.Vista Then VS.AddShieldToButton(btnServerAddress)
 
         'Student Name Selection
 
@@ -530,7 +530,7 @@ Partial Public Class frmPreferencies
             .Width = .Parent.Width - .Left
             ' Each activity checkbox is checked only when its own bit is set in the ViewInfo
             ' flags.
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.SCREENTRANSFER) = ViewInfoType.SCREENTRANSFER)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.Not_Minimized) = ViewFlag.Not_Minimized)
             .Enabled = True
         End With
 
@@ -540,7 +540,7 @@ Partial Public Class frmPreferencies
         With chkViewAPExam
             .Location = New Point(INDENT, lblSelectActivities.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.IS_EXAM) = ViewInfoType.IS_EXAM)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewAPExamActivity) = ViewFlag.ViewAPExamActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -548,7 +548,7 @@ Partial Public Class frmPreferencies
         With chkTEM4
             .Location = New Point(INDENT, chkViewAPExam.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.TEM4) = ViewInfoType.TEM4)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewTEM4Activity) = ViewFlag.ViewTEM4Activity)
             .Visible = True
             .Enabled = True
         End With
@@ -556,7 +556,7 @@ Partial Public Class frmPreferencies
         With chkTEM8
             .Location = New Point(INDENT, chkTEM4.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.TEM8) = ViewInfoType.TEM8)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewTEM8Activity) = ViewFlag.ViewTEM8Activity)
             .Visible = True
             .Enabled = True
         End With
@@ -564,7 +564,7 @@ Partial Public Class frmPreferencies
         With chkContentExercise
             .Location = New Point(INDENT, chkTEM8.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.CONTENTEXERCISE) = ViewInfoType.CONTENTEXERCISE)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewContentExerciseActivity) = ViewFlag.ViewContentExerciseActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -572,7 +572,7 @@ Partial Public Class frmPreferencies
         With chkDiscussion
             .Location = New Point(INDENT, chkContentExercise.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.DISCUSSION) = ViewInfoType.DISCUSSION)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewDiscussionActivity) = ViewFlag.ViewDiscussionActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -580,7 +580,7 @@ Partial Public Class frmPreferencies
         With chkExamActivity
             .Location = New Point(INDENT, chkDiscussion.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.IS_EXAM_ACTIVITY) = ViewInfoType.IS_EXAM_ACTIVITY)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewExamActivity) = ViewFlag.ViewExamActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -588,7 +588,7 @@ Partial Public Class frmPreferencies
         With chkListeningComprehension
             .Location = New Point(INDENT, chkExamActivity.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.LISTENING_COMPREHENSION) = ViewInfoType.LISTENING_COMPREHENSION)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewListeningComprehensionActivity) = ViewFlag.ViewListeningComprehensionActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -596,7 +596,7 @@ Partial Public Class frmPreferencies
         With chkModelImitation
             .Location = New Point(INDENT, chkListeningComprehension.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.MODEL_IMITATION) = ViewInfoType.MODEL_IMITATION)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewModelImitationActivity) = ViewFlag.ViewModelImitationActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -604,7 +604,7 @@ Partial Public Class frmPreferencies
         With chkPronunciationActivity
             .Location = New Point(INDENT, chkModelImitation.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.IS_PRONUNCIATION_ACTIVITY) = ViewInfoType.IS_PRONUNCIATION_ACTIVITY)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewPronunciationActivity) = ViewFlag.ViewPronunciationActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -612,7 +612,7 @@ Partial Public Class frmPreferencies
         With chkReadingPractice
             .Location = New Point(INDENT, chkPronunciationActivity.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.READING_PRACTICE) = ViewInfoType.READING_PRACTICE)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewReadingPracticeActivity) = ViewFlag.ViewReadingPracticeActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -620,7 +620,7 @@ Partial Public Class frmPreferencies
         With chkRoundTable
             .Location = New Point(INDENT, chkReadingPractice.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.ROUNDTABLE) = ViewInfoType.ROUNDTABLE)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewRoundTableActivity) = ViewFlag.ViewRoundTableActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -628,7 +628,7 @@ Partial Public Class frmPreferencies
         With chkTelephone
             .Location = New Point(INDENT, chkRoundTable.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.PHONE) = ViewInfoType.PHONE)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewTelephoneActivity) = ViewFlag.ViewTelephoneActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -636,7 +636,7 @@ Partial Public Class frmPreferencies
         With chkTutoring
             .Location = New Point(INDENT, chkTelephone.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.IS_TUTORING) = ViewInfoType.IS_TUTORING)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewTutoringActivity) = ViewFlag.ViewTutoringActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -644,7 +644,7 @@ Partial Public Class frmPreferencies
         With chkVocabularyTest
             .Location = New Point(INDENT, chkTutoring.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.IS_VOCABULARY_TEST) = ViewInfoType.IS_VOCABULARY_TEST)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewVocabularyTestActivity) = ViewFlag.ViewVocabularyTestActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -652,7 +652,7 @@ Partial Public Class frmPreferencies
         With chkInterpretingSTSActivity
             .Location = New Point(INDENT, chkVocabularyTest.Bottom + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.IS_INTERPRETING_STS) = ViewInfoType.IS_INTERPRETING_STS)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewInterpretingSTSActivity) = ViewFlag.ViewInterpretingSTSActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -660,7 +660,7 @@ Partial Public Class frmPreferencies
         With chkVideoPairing
             .Location = New Point(INDENT, chkInterpretingSTSActivity.Top + chkInterpretingSTSActivity.Height + 3)
             .Width = .Parent.Width - .Left
-            .Checked = ((APPMODEL.ViewInfo And ViewInfoType.VIDEO_PAIRING) = ViewInfoType.VIDEO_PAIRING)
+            .Checked = ((APPMODEL.ViewInfo And ViewFlag.ViewVideoPairingActivity) = ViewFlag.ViewVideoPairingActivity)
             .Visible = True
             .Enabled = True
         End With
@@ -1029,7 +1029,7 @@ Partial Public Class frmPreferencies
         End With
 
         With chkFileLaunchMode
-            .Checked = (APPMODEL.FileLaunchMode = CInt(FileLaunchModeType.SERVER))
+            .Checked = (APPMODEL.FileLaunchMode = CInt(FileLaunchType.LaunchFromSharedFolder))
         End With
 
         'Disable two options if the option of Always share all files is selected
@@ -1056,20 +1056,20 @@ Partial Public Class frmPreferencies
         End With
 
         rbMff.Location = New System.Drawing.Point(46, CInt(lblDefCollType.Top + lblDefCollType.Height + 3))
-        rbMff.Checked = (APPMODEL.FileCollectType = RecordingType.MFF)
-        rbMff.Tag = RecordingType.MFF
+        rbMff.Checked = (APPMODEL.FileCollectType = FileCollectType.CollectAsMff)
+        rbMff.Tag = FileCollectType.CollectAsMff
 
         rbWav.Location = New System.Drawing.Point(rbMff.Left + rbMff.Width + 3, rbMff.Top)
-        rbWav.Checked = (APPMODEL.FileCollectType = RecordingType.WAV)
-        rbWav.Tag = RecordingType.WAV
+        rbWav.Checked = (APPMODEL.FileCollectType = FileCollectType.CollectAsWav)
+        rbWav.Tag = FileCollectType.CollectAsWav
 
         rbMP3.Location = New System.Drawing.Point(rbWav.Left + rbWav.Width + 3, rbMff.Top)
-        rbMP3.Checked = (APPMODEL.FileCollectType = RecordingType.MP3)
-        rbMP3.Tag = RecordingType.MP3
+        rbMP3.Checked = (APPMODEL.FileCollectType = FileCollectType.CollectAsMp3)
+        rbMP3.Tag = FileCollectType.CollectAsMp3
 
         rbVMA.Location = New System.Drawing.Point(rbMP3.Left + rbMP3.Width + 3, rbMff.Top)
-        rbVMA.Checked = (APPMODEL.FileCollectType = RecordingType.VMA)
-        rbVMA.Tag = RecordingType.VMA
+        rbVMA.Checked = (APPMODEL.FileCollectType = FileCollectType.CollectAsWma)
+        rbVMA.Tag = FileCollectType.CollectAsWma
 
         'MP3 Option
         If APPMODEL.Mp3LicenseAvailable = False Then
@@ -1176,8 +1176,8 @@ Partial Public Class frmPreferencies
         End With
 
         ' The bitwise And yields an integer that converts to True only when nonzero. The link is
-        ' enabled only when the ANIMATION bit is set in ThumbNailMode.
-        lnkThumbNailInterval.Enabled = APPMODEL.ThumbNailMode And ThumbNailModeType.ANIMATION
+        ' enabled only when the ThumbnailView bit is set in ThumbNailMode.
+        lnkThumbNailInterval.Enabled = APPMODEL.ThumbNailMode And TutorCommon.ThumbNailMode.ThumbnailView
         lnkThumbNailInterval.Location = New Point(INDENT, lblThumbNail.Top + lblThumbNail.Height + 3)
 
         lnkSnapshotInterval.Location = New Point(INDENT, lnkThumbNailInterval.Top + lnkThumbNailInterval.Height + 3)
@@ -1447,7 +1447,7 @@ Partial Public Class frmPreferencies
             .AutoSize = True
             .BackColor = BRAND.CLASSROOM_BACK_COLOR
             .Location = New Point(INDENT, lblSystemConfigCaption.Top + lblSystemConfigCaption.Height + 5)
-            If APPMODEL.OSVersion >= WindowsOS.Vista Then VS.AddShieldToButton(btnSystemConfig)
+            If APPMODEL.OSVersion >= WinOSVersion.Vista Then VS.AddShieldToButton(btnSystemConfig)
         End With
 
         ' Streamserver
@@ -1463,7 +1463,7 @@ Partial Public Class frmPreferencies
         With btnStreamServerDeselect
             .ButtonImageList = BRAND.ilstButton30_20
             .ButtonIconList = BRAND.ilstButtonIcons
-            .ButtonIconIndex = ButtonIconType.CLEAR
+            .ButtonIconIndex = IconIndex.CLEAR
             .ButtonIconLocation = New Point(.ButtonIconLocation.X, 2)
             .ButtonText = ""
             .Top = lblSelectedStreamer.Top

@@ -338,7 +338,7 @@ Partial Public Class frmPreferencies
     If sFolder.Length > 0 Then
       ' The share requirement applies only in Windows launch mode. Other modes accept a local
       ' path.
-      If APPMODEL.FileLaunchMode.Equals(SessionFilesLaunchModeEnum.Windows) Then
+      If APPMODEL.FileLaunchMode = FileLaunchType.LaunchFromSharedFolder Then
         If clsAppController.IsUNCPath(sFolder, sServerName) Then
           APPLOG.WriteLine("Session-files directory SET  " & sFolder & "  Windows share name: " & sServerName)
           ' The share form returned by IsUNCPath is what gets saved and shown.

@@ -569,7 +569,7 @@ Partial Public Class frmSessionFiles
         btnPreview.ButtonToolTip = LOCAL.Text("SESFILES_TTIP_PREVIEW", "Open selected files to myself") & vbNewLine & sSource
         btnLaunch.ButtonToolTip = LOCAL.Text("SESFILES_TTIP_LAUNCH", "Launch selected files to students") & vbNewLine & sSource & vbNewLine & m_sSelectedTargetText
 
-        If APPMODEL.FileLaunchMode = FileLaunchMode.Archive Then        'Launch files from = Copy and launch files from
+        If APPMODEL.FileLaunchMode = FileLaunchType.CopyAndLaunch Then        'Launch files from = Copy and launch files from
             btnLaunchFrom.ButtonToolTip = LOCAL.Text("SESFILES_TTIP_COPYLAUNCH_FROM", "Copy and Launch files from...") & vbNewLine & m_sSelectedTargetText
         Else
             btnLaunchFrom.ButtonToolTip = LOCAL.Text("SESFILES_TTIP_LAUNCH_FROM", "Launch files from...") & vbNewLine & m_sSelectedTargetText

@@ -181,6 +181,13 @@ Namespace NPlayerApi
             Return -1
         End Function
 
+        ''' <summary>Stops the clock and drops its timer; a timer that still fires is let pass.</summary>
+        Public Sub Dispose()
+            SyncLock Me
+                Halt(0, 0)
+            End SyncLock
+        End Sub
+
         Private Function Position() As Long
             Dim pos As Long = m_lPosition + m_Clock.ElapsedMilliseconds
             Return If(m_lDuration >= 0, Math.Min(pos, m_lDuration), pos)

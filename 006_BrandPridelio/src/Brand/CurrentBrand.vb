@@ -41,6 +41,10 @@ Public Class CurrentBrand
     Public Enum BrandType
         Study = 0
         DSLL = 1
+        HP = 2
+        ' Other names that callers use for these values
+        Pridelio = Study
+        TUTOR = Study
     End Enum
 
     'Class variables based on current brand

@@ -188,6 +188,19 @@ Namespace BrandPridelio.TutorCommon
     End Enum
 #End Region
 
+#Region "LicenseProduct"
+    ''' <summary>
+    ''' Product IDs of the lines whose tutor keeps its own audio mode. The Study line uses 63 and
+    ''' 90 to 98, so none of its licences maps to these.
+    ''' </summary>
+    Public Enum LicenseProduct
+        DictateEnglishBasic = 1
+        DictateEnglishPlus = 2
+        TOFEnglishBasic = 3
+        TOFEnglishPlus = 4
+    End Enum
+#End Region
+
 #Region "LicenseMode"
     ''' <summary>
     ''' 0 and 1 match LicenseModeMin and LicenseModeMax in Constant.
