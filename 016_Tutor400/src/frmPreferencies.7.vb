@@ -167,11 +167,11 @@ Partial Public Class frmPreferencies
         Dim sOrgClassFileName As String = ""
         ' The files are taken from the class directory in use when the form opened or was last
         ' changed, not from sDirectory.
-        oSLFiles = oConfFiles.GetFilesOfDirectory(m_sOrgClassDir)
-        ' This matches only when ClassFileType holds the absolute value of CUSTOM. If it does not
+        oSLFiles = oConfFiles.ClassFiles(m_sOrgClassDir)
+        ' This matches only when ClassFileType holds UserClass. If it does not
         ' match, sOrgClassFileName stays empty and no copied file is treated as the current class
         ' file.
-        If CInt(APPMODEL.ClassFileType) = Math.Abs(PresetFileEnum.CUSTOM) Then
+        If CInt(APPMODEL.ClassFileType) = Math.Abs(ClassFileType.UserClass) Then
           oFile = New System.IO.FileInfo(APPMODEL.ClassFileName)
           If oFile.Exists Then
             sOrgClassFileName = oFile.Name
@@ -188,7 +188,7 @@ Partial Public Class frmPreferencies
             oFile.CopyTo(oDir.FullName & System.IO.Path.DirectorySeparatorChar & oFile.Name, True)
             APPLOG.WriteLine("  Copied class file to       " & oDir.FullName & System.IO.Path.DirectorySeparatorChar & oFile.Name)
             'If current class file is copied -> update its Name too
-            If CInt(APPMODEL.ClassFileType) = Math.Abs(PresetFileEnum.CUSTOM) Then
+            If CInt(APPMODEL.ClassFileType) = Math.Abs(ClassFileType.UserClass) Then
               If oFile.Name.Equals(sOrgClassFileName) Then
                 APPMODEL.ClassFileName = sDirectory & System.IO.Path.DirectorySeparatorChar & sOrgClassFileName
               End If

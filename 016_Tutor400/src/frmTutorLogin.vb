@@ -549,7 +549,7 @@ Public Class frmTutorLogin
          ShowWaitMessage(True)
 
          clsSettings = New clsConfFiles
-         ClassFiles = clsSettings.Item(CStr(oTutor.Tag))
+         ClassFiles = clsSettings.ClassFiles(CStr(oTutor.Tag))
 
          'Reading class files
          For Each oInfoData In ClassFiles.Values
@@ -560,7 +560,7 @@ Public Class frmTutorLogin
             ' Files whose folder check or class name read fails are left out of the list.
             If clsAppController.VerifyTutorClassDirExistence(oInfoData.Directory.FullName, False, True) _
             AndAlso clsClassFileHandler.ReadItem(oInfoData.FullName, _
-                                                 ClassFileKeys.General.ClassName, _
+                                                 "ClassName", _
                                                  sClassName) Then
 
                If sClassName.Length = 0 Then
@@ -599,7 +599,7 @@ Public Class frmTutorLogin
             ShowWaitMessage(True)
 
             clsSettings = New clsConfFiles
-            ClassFiles = clsSettings.Item(CStr(TutorPrefs.ClassDirectory))
+            ClassFiles = clsSettings.ClassFiles(CStr(TutorPrefs.ClassDirectory))
 
             'Reading class files
             For Each oInfoData In ClassFiles.Values
@@ -609,7 +609,7 @@ Public Class frmTutorLogin
 
                If clsAppController.VerifyTutorClassDirExistence(oInfoData.Directory.FullName, False, True) _
                AndAlso clsClassFileHandler.ReadItem(oInfoData.FullName, _
-                                                    ClassFileKeys.General.ClassName, _
+                                                    "ClassName", _
                                                     sClassName) Then
 
                   If sClassName Is Nothing Then
