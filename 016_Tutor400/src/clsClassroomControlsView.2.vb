@@ -27,41 +27,8 @@ Partial Public Class clsClassroomControlsView
     Private picSpeaker As New PictureBox
     Private picVolumeBG As New PictureBox
 
-    ''' <summary>
-    ''' Auto-properties with New initializers are assigned only after the clsMenuServer constructor
-    ''' returns, so code run from the base constructor sees Nothing here.
-    ''' </summary>
-    Private Property picVolSlider As New PictureBox
-    Private Property picMute As New PictureBox
-    Private Property lblVolScale As New Label
     Private ttip As New ToolTip
     Private picUserFollowingStatus As New PictureBox
-    ''' <summary>
-    ''' Each action has an All button and a Session button; add new actions as a pair.
-    ''' </summary>
-    Private Property btnAllCall As New CmdButton.CmdButton
-    Private Property btnSessionCall As New CmdButton.CmdButton
-    Private Property btnAllPCControls As New CmdButton.CmdButton
-    Private Property btnSessionPCControls As New CmdButton.CmdButton
-    Private Property btnAllScreenControls As New CmdButton.CmdButton
-    Private Property btnSessionScreenControls As New CmdButton.CmdButton
-    Private Property btnAllHomeWork As New CmdButton.CmdButton
-    Private Property btnSessionHomeWork As New CmdButton.CmdButton
-    Private Property btnAllWebBrowser As New CmdButton.CmdButton
-    Private Property btnSessionWebBrowser As New CmdButton.CmdButton
-    Private Property btnAllMessages As New CmdButton.CmdButton
-    Private Property btnSessionMessages As New CmdButton.CmdButton
-    Private Property btnAllChat As New CmdButton.CmdButton
-    Private Property btnSessionChat As New CmdButton.CmdButton
-    Private Property btnAllTimer As New CmdButton.CmdButton
-    Private Property btnSessionTimer As New CmdButton.CmdButton
-    Private Property btnAllWhiteBoard As New CmdButton.CmdButton
-    Private Property btnSessionWhiteBoard As New CmdButton.CmdButton
-    Private Property tmrThumbNailStartDelay As New Timer()
-    'the following timer is used as a delay when whiteboard is activated
-    Private Property tmrWhiteBoardStartDelay As New Timer()
-    'the following timer is used as a delay when web browser is activated
-    Private Property tmrWebBrowserStartDelay As New Timer()
     ''' <summary>
     ''' Assigning a new Timer to a WithEvents field moves its Handles-clause handlers to the new
     ''' instance and detaches them from the old one.

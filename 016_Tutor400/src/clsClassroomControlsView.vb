@@ -30,34 +30,34 @@ Partial Public Class clsClassroomControlsView
     ''' Only controls declared WithEvents can be wired with Handles clauses. picBG, picSpeaker
     ''' and the plain labels raise no events handled that way here.
     ''' </summary>
-    Private WithEvents picVolSlider As System.Windows.Forms.PictureBox
-    Private WithEvents picMute As System.Windows.Forms.PictureBox
-    Private WithEvents lblVolScale As System.Windows.Forms.Label
-    Private WithEvents btnAllCall As CmdButton.CmdButton
-    Private WithEvents btnSessionCall As CmdButton.CmdButton
-    Private WithEvents btnAllPCControls As CmdButton.CmdButton
-    Private WithEvents btnSessionPCControls As CmdButton.CmdButton
-    Private WithEvents btnAllScreenControls As CmdButton.CmdButton
-    Private WithEvents btnSessionScreenControls As CmdButton.CmdButton
-    Private WithEvents btnAllHomeWork As CmdButton.CmdButton
-    Private WithEvents btnSessionHomeWork As CmdButton.CmdButton
-    Private WithEvents btnAllWebBrowser As CmdButton.CmdButton
-    Private WithEvents btnSessionWebBrowser As CmdButton.CmdButton
-    Private WithEvents btnAllMessages As CmdButton.CmdButton
-    Private WithEvents btnSessionMessages As CmdButton.CmdButton
-    Private WithEvents btnAllChat As CmdButton.CmdButton
-    Private WithEvents btnSessionChat As CmdButton.CmdButton
-    Private WithEvents btnAllTimer As CmdButton.CmdButton
-    Private WithEvents btnSessionTimer As CmdButton.CmdButton
-    Private WithEvents btnAllWhiteBoard As CmdButton.CmdButton
-    Private WithEvents btnSessionWhiteBoard As CmdButton.CmdButton
+    Private WithEvents picVolSlider As New System.Windows.Forms.PictureBox
+    Private WithEvents picMute As New System.Windows.Forms.PictureBox
+    Private WithEvents lblVolScale As New System.Windows.Forms.Label
+    Private WithEvents btnAllCall As New CmdButton.CmdButton
+    Private WithEvents btnSessionCall As New CmdButton.CmdButton
+    Private WithEvents btnAllPCControls As New CmdButton.CmdButton
+    Private WithEvents btnSessionPCControls As New CmdButton.CmdButton
+    Private WithEvents btnAllScreenControls As New CmdButton.CmdButton
+    Private WithEvents btnSessionScreenControls As New CmdButton.CmdButton
+    Private WithEvents btnAllHomeWork As New CmdButton.CmdButton
+    Private WithEvents btnSessionHomeWork As New CmdButton.CmdButton
+    Private WithEvents btnAllWebBrowser As New CmdButton.CmdButton
+    Private WithEvents btnSessionWebBrowser As New CmdButton.CmdButton
+    Private WithEvents btnAllMessages As New CmdButton.CmdButton
+    Private WithEvents btnSessionMessages As New CmdButton.CmdButton
+    Private WithEvents btnAllChat As New CmdButton.CmdButton
+    Private WithEvents btnSessionChat As New CmdButton.CmdButton
+    Private WithEvents btnAllTimer As New CmdButton.CmdButton
+    Private WithEvents btnSessionTimer As New CmdButton.CmdButton
+    Private WithEvents btnAllWhiteBoard As New CmdButton.CmdButton
+    Private WithEvents btnSessionWhiteBoard As New CmdButton.CmdButton
     ''' <summary>
     ''' These are Windows Forms timers, so each Tick runs on the UI thread. Tick handlers can
     ''' update controls directly without Invoke.
     ''' </summary>
-    Private WithEvents tmrThumbNailStartDelay As System.Windows.Forms.Timer
-    Private WithEvents tmrWhiteBoardStartDelay As System.Windows.Forms.Timer
-    Private WithEvents tmrWebBrowserStartDelay As System.Windows.Forms.Timer
+    Private WithEvents tmrThumbNailStartDelay As New System.Windows.Forms.Timer
+    Private WithEvents tmrWhiteBoardStartDelay As New System.Windows.Forms.Timer
+    Private WithEvents tmrWebBrowserStartDelay As New System.Windows.Forms.Timer
 
     ''' <summary>
     ''' Every lock and role flag below starts as False.

@@ -18,9 +18,6 @@ Imports System.Threading
 Partial Public Class clsSTMController
   Implements IDisposable
 
-#Region "Declarations -----------------------------------------------------------------------------------"
-  Public WithEvents Classroom As STM.Objects.IClassRoom
-#End Region
 
 #Region "Public methods----------------------------------------------------------------------------------------------"
 

@@ -13,7 +13,7 @@ Imports CMCCommon
 ''' relays media player events to the session views.
 ''' </summary>
 Public Class clsSession
-    Implements iSTMItem, IDisposable, iClassRoomControls, iStudentSelection, iAutomonitor
+    Implements iSTMItem, IDisposable, iClassRoomControls, iStudentSelection, iAutomonitor, iSessionBasic
 
 #Region "Public enums"
 

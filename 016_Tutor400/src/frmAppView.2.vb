@@ -29,12 +29,6 @@ Partial Public Class frmAppView
 #Region "Variables"
 
     ''' <summary>
-    ''' These two timers are neither WithEvents nor added to components, so their Tick handlers need
-    ''' AddHandler and components.Dispose() does not release them.
-    ''' </summary>
-    Private tmrTutorPlayerWatchDog As New System.Windows.Forms.Timer
-    Private tmrSTMInitWatchDog As New System.Windows.Forms.Timer
-    ''' <summary>
     ''' WithEvents lets this timer's Tick be bound by a Handles clause.
     ''' </summary>
     Private WithEvents tmrMenuRestore As New System.Windows.Forms.Timer
@@ -73,9 +67,9 @@ Partial Public Class frmAppView
 
     Public Sub New()
         InitializeComponent()
-        ' The model is created after InitializeComponent, so the form's controls already exist
-        ' when this form is handed to it as its View.
-        Model = New clsAppModel() With {.View = Me}
+        ' The form's controls already exist when this form is handed to the model as its View.
+        APPMODEL.View = Me
+        Model = APPMODEL
     End Sub
 
     ''' <summary>

@@ -67,8 +67,8 @@ Partial Public Class frmAppView : Inherits System.Windows.Forms.Form
     ''' Windows Forms timers raise Tick on the UI thread, so their handlers may touch controls
     ''' directly, but a slow handler stalls the whole window.
     ''' </summary>
-    Private WithEvents tmrTutorPlayerWatchDog As System.Windows.Forms.Timer
-    Private WithEvents tmrSTMInitWatchDog As System.Windows.Forms.Timer
+    Private WithEvents tmrTutorPlayerWatchDog As New System.Windows.Forms.Timer
+    Private WithEvents tmrSTMInitWatchDog As New System.Windows.Forms.Timer
 
     ''' <summary>
     ''' Every icon handle that ExtractIconEx writes into largeIcon or smallIcon is owned by the

@@ -108,8 +108,8 @@ Module modMain
         LOCAL = New clsLocalization
         AUDIOSOURCES = New clsAudioSources
         ACTIVITIES = New clsActivities
-        APPVIEW = New frmAppView
         APPMODEL = New clsAppModel
+        APPVIEW = New frmAppView
         MySTM = New clsSTMController
 
         MYWORKSTATION = New clsUser
@@ -2415,8 +2415,9 @@ Module modMain
     ''' <summary>
     ''' Only a DemoInstallation value of exactly 1 under the study registry root counts.
     ''' </summary>
-    Private Function IsDemoInstallation() As Boolean
+    Friend Function IsDemoInstallation() As Boolean
         Dim rKeySetting As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(CMCCommon.CMCCommonDefs.GetStudyRegistryRoot(), False)
+        If rKeySetting Is Nothing Then Return False
         Dim iDemoIntallation As Integer = CInt(rKeySetting.GetValue("DemoInstallation", 0))
         rKeySetting.Close()
         Return iDemoIntallation = 1

@@ -1,0 +1,2 @@
+Public Class clsMenuServer
+End Class
