@@ -75,13 +75,14 @@ Public Class clsAppModel
 #Region " Start and end "
 
     ''' <summary>
-    ''' Creates the controller and the classroom controls, initializes the state manager, creates
-    ''' the session objects, lets the tutor log in (or takes the anonymous tutor), fills sessions,
-    ''' students and activities, connects and then runs the message loop until the main window
-    ''' closes. A failed state manager start or connect ends the start here.
+    ''' Creates the controller, lays the main window out with its classroom controls, initializes
+    ''' the state manager, builds the sessions and their tabs, lets the tutor log in (or takes the
+    ''' anonymous tutor), fills students and activities, connects and then runs the message loop
+    ''' until the main window closes. A failed state manager start or connect ends the start here.
     ''' </summary>
     Public Sub InitializeAppView()
         Controller = New clsAppController With {.Model = Me, .View = APPVIEW}
+        APPVIEW.AppResize(WinState, False)
         ClassroomControls = New clsClassroomControlsModel
         ClassroomControls.Initialize()
 
@@ -91,6 +92,8 @@ Public Class clsAppModel
             Return
         End If
         Controller.PopulateSessions()
+        APPVIEW.SesTabView = New clsSesTabsView With {.Model = Me}
+        APPVIEW.SesTabView.Initialize(New Point(Sessions.Values(0).View.Size.Width + 9, 12))
 
         If TutorLoginMode = 1 OrElse SelectTutorAtStartup Then
             CloseWaitScreen()
@@ -177,7 +180,8 @@ Public Class clsAppModel
     End Property
 
     ''' <summary>
-    ''' The first session set has no predecessor, so the change is announced only from then on.
+    ''' Shows the new session's panel instead of the old one's. The first session set has no
+    ''' predecessor, so it is announced as its own.
     ''' </summary>
     Public Property ActiveSession As clsSession
         Get
@@ -185,9 +189,12 @@ Public Class clsAppModel
         End Get
         Set(ByVal Value As clsSession)
             Dim oOld As clsSession = m_oActiveSession
+            If oOld Is Value Then Return
             m_oActiveSession = Value
             ActiveSessionID = Value.ID
-            If oOld IsNot Nothing AndAlso oOld IsNot Value Then RaiseEvent ActiveSessionChanged(oOld, Value)
+            If oOld IsNot Nothing Then oOld.Activited = False
+            Value.Activited = True
+            RaiseEvent ActiveSessionChanged(If(oOld, Value), Value)
         End Set
     End Property
 

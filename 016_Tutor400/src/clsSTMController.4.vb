@@ -593,6 +593,7 @@ Partial Public Class clsSTMController
                     APPLOG.WriteLine(" Session found               ID: " & oSes.ID.ToString & _
                                      "  Label: " & oSes.Label)
                     m_STM.CommonOperations.AddUserToSession(Classroom, oSessionInterface, MYWORKSTATION.STMUser)
+                    oSes.STMSession = oSessionInterface
                     bFound = True
                     Exit For
                 End If

@@ -458,7 +458,7 @@ Partial Public Class clsSTMController
         If Classroom Is Nothing Then Return False
         If Msg Is Nothing Then Return False
         APPLOG.WriteLine("<- SendRequestMessage to all Type: " & Msg.Type.ToString)
-        bOK = STMGUI.Statemanager.CommonOperations.SendObject(Classroom, Classroom, Msg)
+        bOK = MySTM.Statemanager.CommonOperations.SendObject(Classroom, Classroom, Msg)
         If bOK Then
             If APPMODEL.ExtremeLogging Then
                 APPLOG.WriteLine("SendRequestMessage/SendObject returned")
@@ -475,7 +475,7 @@ Partial Public Class clsSTMController
         If Msg Is Nothing Then Return False
         APPLOG.WriteLine("<- SendRequestMessage ses    ID: " & oSes.ID.ToString & _
                          "  Type: " & Msg.Type.ToString)
-        bOK = STMGUI.Statemanager.CommonOperations.SendObject(Classroom, oSes.STMSession, Msg)
+        bOK = MySTM.Statemanager.CommonOperations.SendObject(Classroom, oSes.STMSession, Msg)
         If bOK Then
             If APPMODEL.ExtremeLogging Then
                 APPLOG.WriteLine("SendRequestMessage/SendObject returned")
@@ -492,7 +492,7 @@ Partial Public Class clsSTMController
         If Msg Is Nothing Then Return False
         APPLOG.WriteLine("<- SendRequestMessage user   ID: " & oUser.ID.ToString & _
                          "  Type: " & Msg.Type.ToString)
-        bOK = STMGUI.Statemanager.CommonOperations.SendObject(Classroom, oUser.STMUser, Msg)
+        bOK = MySTM.Statemanager.CommonOperations.SendObject(Classroom, oUser.STMUser, Msg)
         If bOK Then
             If APPMODEL.ExtremeLogging Then
                 APPLOG.WriteLine("SendRequestMessage/SendObject returned")
@@ -542,7 +542,7 @@ Partial Public Class clsSTMController
 
     Private Function SendChat(ByVal oDest As Object, ByVal Msg As GUIMessages.ChatMessage) As Boolean
         Dim sd As STM.Objects.IItem = oDest
-        bOK = STMGUI.Statemanager.CommonOperations.SendObject(Classroom, sd, Msg)
+        bOK = MySTM.Statemanager.CommonOperations.SendObject(Classroom, sd, Msg)
         If bOK Then
             If APPMODEL.ExtremeLogging Then
                 APPLOG.WriteLine("SendChat/SendObject returned")

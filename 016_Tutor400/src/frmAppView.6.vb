@@ -35,7 +35,7 @@ Partial Public Class frmAppView
         If APPMODEL.IconAlignView Then
             ' Erases the last frame drawn by MouseMove before the icons are aligned.
             ControlPaint.DrawReversibleFrame(m_rectRubberBand, Color.Empty, FrameStyle.Dashed)
-            If APPMODEL.StudentAlignmentMode <> StudentAlignmentMode.DoNotAlign Then
+            If APPMODEL.StudentAlignmentMode <> AlignmentMode.None Then
                 ' Align selected student icons and then clear area selection
                 Model.Controller.AlignSelectedStudentIcons()
                 Model.StudentSelectionArea = New clsRectangleArea
@@ -253,7 +253,7 @@ Partial Public Class frmAppView
                 ShowWaitMessage(LOCAL.Text("CLASS_FILE_SAVING", "Saving class file, please wait..."), APPVIEW)
                 ' When no class file type is defined, nothing is written. Only a successful write
                 ' is logged.
-                If Not Model.ClassFileType = enuClassFileType.ClassFileNotDefined Then
+                If Not Model.ClassFileType = ClassFileType.Unknown Then
                     ' Try to save class + write error message on failure
 
                     If WriteClassFile(Model.ClassFileName) Then
