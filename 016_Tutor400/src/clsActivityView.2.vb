@@ -303,7 +303,7 @@ Partial Public MustInherit Class clsActivityView
                 Dim sUNCPathIfNetDriveInUse As String = ""
                 If clsAppController.IsUNCPath(oFileInfo.Directory.FullName, sUNCPathIfNetDriveInUse) Then
                     oFileInfo = New FileInfo(sUNCPathIfNetDriveInUse & IO.Path.DirectorySeparatorChar & oFileInfo.Name)
-                ElseIf APPMODEL.FileLaunchMode.Equals(AudioFileLaunchType.Name) Then
+                ElseIf APPMODEL.FileLaunchMode.Equals(FileLaunchType.LaunchFromSharedFolder) Then
 
                     MessageBox.Show(LOCAL.Text("ACT_DLG_FOLDER_ERR", "Selected file cannot be accepted, because students does not have access to the selected file's folder.") & " " &
                                     LOCAL.Text("ACT_DLG_SELECTFROM_SERVER", "Please select file from shared network folder.") & _

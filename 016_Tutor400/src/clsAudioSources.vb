@@ -269,7 +269,7 @@ Public Class clsAudioSources
     Public Sub Initialize()
         ' The flag is Shared, so every instance sees the value from the last Initialize call. On
         ' Vista and later it is False, and then no source reports ReserveMixer True.
-        If APPMODEL.OSVersion >= WinOSVersion.Vista Then
+        If APPMODEL.OSVersion >= BrandPridelio.TutorCommon.WinOSVersion.Vista Then
             AUDIOSOURCEPARAM_RESERVE_MIXER = False
         Else
             AUDIOSOURCEPARAM_RESERVE_MIXER = True

@@ -90,7 +90,7 @@ Public Class clsSessionView
             .ButtonBorderTop = True
             .ButtonIconList = BRAND.ilstButtonIcons
             .ButtonIconIndex = 63
-            If APPMODEL.OSVersion >= WinOSVersion.Vista Then
+            If APPMODEL.OSVersion >= BrandPridelio.TutorCommon.WinOSVersion.Vista Then
                 .ButtonIconLocation = New Point(.ButtonIconLocation.X, 2)
             Else
                 .ButtonIconLocation = New Point(.ButtonIconLocation.X, 4)

@@ -49,6 +49,7 @@ Public Class clsUser
     Private m_bChairman As Boolean
     Private m_sCulture As String = ""
     Private m_bThumbNailView As Boolean
+    Private m_bMonitorView As Boolean
     Private m_oView As clsStudentView
     Private m_oThumbView As ScreenTransfer.ScreenView
     Private m_szThumbnailView As Size
@@ -90,7 +91,6 @@ Public Class clsUser
     Public Property Failure As Boolean
     Public Property FailureText As String = ""
     Public Property FileTransferredText As String = ""
-    Public Property MonitorView As Boolean
     Public Property IsHost As Boolean
     Public Property PairTestID As String = ""
     Public Property PlayerFileFullName As String
@@ -310,7 +310,22 @@ Public Class clsUser
     End Property
 #End Region
 
-#Region " Thumbnail "
+#Region " Monitor and thumbnail "
+    ''' <summary>The student's screen shows in the tutor's screen view.</summary>
+    Public Property MonitorView As Boolean
+        Get
+            Return m_bMonitorView
+        End Get
+        Set(ByVal Value As Boolean)
+            m_bMonitorView = Value
+            MySTM.Monitor(Me, Value)
+        End Set
+    End Property
+
+    Public Sub MonitorView_BringToFront()
+        If m_bMonitorView Then MySTM.Monitor(Me, True)
+    End Sub
+
     ''' <summary>
     ''' Shows the student's screen thumbnail over its icon in the classroom.
     ''' </summary>

@@ -20,7 +20,7 @@ Public Class frmLicenseErrrorDialog
     Me.pnlTop.BackColor = pnlBottom.BackColor
 
     'AddShieldToButton for OpenLicMan Button
-    If APPMODEL.OSVersion >= WinOSVersion.Vista Then
+    If APPMODEL.OSVersion >= BrandPridelio.TutorCommon.WinOSVersion.Vista Then
       VS.AddShieldToButton(btnOpenLicMan)
     End If
   End Sub

@@ -106,7 +106,7 @@ Partial Public Class frmPreferencies
             .Visible = APPMODEL.VideoStreamingEnabled
         End With
 
-        If APPMODEL.OSVersion >= WinOSVersion.Vista Then
+        If APPMODEL.OSVersion >= BrandPridelio.TutorCommon.WinOSVersion.Vista Then
             pnlTutor.Location = New System.Drawing.Point(GAP_X, btnTutor.Top + btnTutor.Height - 2)
         Else
             pnlTutor.Location = New System.Drawing.Point(GAP_X, btnTutor.Top + btnTutor.Height - 1)
@@ -407,7 +407,7 @@ Partial Public Class frmPreferencies
             .Enabled = Not APPMODEL.AnonymousTutor
         End With
 
-        If APPMODEL.OSVersion >= WinOSVersion.Vista Then VS.AddShieldToButton(btnServerAddress)
+        If APPMODEL.OSVersion >= BrandPridelio.TutorCommon.WinOSVersion.Vista Then VS.AddShieldToButton(btnServerAddress)
 
         'Student Name Selection
 
@@ -1447,7 +1447,7 @@ Partial Public Class frmPreferencies
             .AutoSize = True
             .BackColor = BRAND.CLASSROOM_BACK_COLOR
             .Location = New Point(INDENT, lblSystemConfigCaption.Top + lblSystemConfigCaption.Height + 5)
-            If APPMODEL.OSVersion >= WinOSVersion.Vista Then VS.AddShieldToButton(btnSystemConfig)
+            If APPMODEL.OSVersion >= BrandPridelio.TutorCommon.WinOSVersion.Vista Then VS.AddShieldToButton(btnSystemConfig)
         End With
 
         ' Streamserver

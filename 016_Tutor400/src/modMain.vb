@@ -478,7 +478,7 @@ Module modMain
                 .SnapShotInterval = APPSETTINGS.SnapShotInterval
                 ' Screen transfer is on only when the Disabled bit of APPSETTINGS.ScreenTransfer
                 ' is clear, and never in a demo installation.
-                .ScreenTransferEnabled = (APPSETTINGS.ScreenTransfer And clsAppSettings.ScreenTransferSetting.Disabled) = 0 And Not APPMODEL.IsDemoInstallation
+                .ScreenTransferEnabled = (APPSETTINGS.ScreenTransfer And BrandPridelio.TutorCommon.ScreenTransferFlag.Disabled) = 0 And Not APPMODEL.IsDemoInstallation
 
                 ' Major version 6 and above count as Vista, which takes in every later Windows
                 ' version as well.
@@ -493,8 +493,8 @@ Module modMain
                 '''<summary>
                 ''' On the air screen transfer
                 '''</summary>
-                .ScreenTransferFullScreen = (APPSETTINGS.ScreenTransfer And clsAppSettings.ScreenTransferSetting.UseSameViewSizeAsOnTheAir) = 0
-                .ScreenTransferStayOnTop = (APPSETTINGS.ScreenTransfer And clsAppSettings.ScreenTransferSetting.KeepOnTop) = 0
+                .ScreenTransferFullScreen = (APPSETTINGS.ScreenTransfer And BrandPridelio.TutorCommon.ScreenTransferFlag.ShowInWindow) = 0
+                .ScreenTransferStayOnTop = (APPSETTINGS.ScreenTransfer And BrandPridelio.TutorCommon.ScreenTransferFlag.OriginalTopOrder) = 0
 
                 .TutorPlayerInstalled = RegLOCALMACHINE.IsTutorPlayerInstalled
                 .TutorPlayer = APPSETTINGS.TutorPlayer
@@ -506,7 +506,7 @@ Module modMain
 
                 .ExamWizardInstalled = clsRegLocalMachine.ExamWizardInstalled
 
-                .OnTheAirSizeExpanded = (APPSETTINGS.ScreenTransfer And clsAppSettings.ScreenTransferSetting.UseOnTheAirSize) = 0
+                .OnTheAirSizeExpanded = (APPSETTINGS.ScreenTransfer And BrandPridelio.TutorCommon.ScreenTransferFlag.OnTheAirSizeSuppressed) = 0
 
                 .ConnectionMode = APPSETTINGS.ConnectionMode
                 .UseUnicast = APPSETTINGS.UseUnicast
