@@ -95,7 +95,7 @@ Public Class clsAppModel
         APPVIEW.SesTabView = New clsSesTabsView With {.Model = Me}
         APPVIEW.SesTabView.Initialize(New Point(Sessions.Values(0).View.Size.Width + 9, 12))
 
-        If TutorLoginMode = 1 OrElse SelectTutorAtStartup Then
+        If TutorLoginMode = TutorLoginModeType.Forced OrElse SelectTutorAtStartup Then
             CloseWaitScreen()
             Using fLogin As New frmTutorLogin(frmTutorLogin.ShowMode.Login)
                 fLogin.ShowDialog()

@@ -1197,7 +1197,7 @@ Private lblGroupSize As New Label
 
             Me.Session.StudentSelectionState = BrandPridelio.TutorCommon.StudSelectionState.FreeSelection
             ' Loads the cursor from the resource embedded alongside this type.
-            Me.APPVIEW.Cursor = New Cursor(Me.GetType, "Selecting.cur")
+            APPVIEW.Cursor = New Cursor(Me.GetType, "Selecting.cur")
 
             ' - Create new group - for next group
             m_oCurrentGroup = New clsGroup With {
@@ -1210,7 +1210,7 @@ Private lblGroupSize As New Label
             btnSelect.ButtonText = LOCAL.Text("ACT_DISC_BTN_SELECT", "Select")
 
             Me.Session.StudentSelectionState = BrandPridelio.TutorCommon.StudSelectionState.NotSelected
-            Me.APPVIEW.Cursor = Cursors.Default
+            APPVIEW.Cursor = Cursors.Default
 
             ' With orphans off, the partly selected group is discarded and its students become
             ' ungrouped.

@@ -58,7 +58,7 @@ Public Class clsLocalization
         Next
     End Sub
 
-    Public Function Text(ByVal sKey As String, ByVal sDefault As String) As String
+    Public Function Text(ByVal sKey As String, Optional ByVal sDefault As String = "") As String
         Dim sText As String = Nothing
         If sKey IsNot Nothing AndAlso m_Texts.TryGetValue(sKey, sText) AndAlso sText.Length > 0 Then Return sText
         Return sDefault

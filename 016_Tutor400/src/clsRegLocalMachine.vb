@@ -631,9 +631,9 @@ Public Class clsRegLocalMachine
                             Dim filePathWithoutQuotes As String = ""
                             ' Every double quote is dropped, not just enclosing ones. For example,
                             ' "C:\Prog\app.exe" with quotes becomes C:\Prog\app.exe without them.
-                            For j = 0 To CType(sFilePath.ToCharArray, Array).Length - 1
-                                If Not CType(sFilePath.ToCharArray, Array).GetValue(j).Equals(""""c) Then
-                                    filePathWithoutQuotes &= CType(sFilePath.ToCharArray, Array).GetValue(j).ToString
+                            For j = 0 To CType(sFilePath.ToCharArray, System.Array).Length - 1
+                                If Not CType(sFilePath.ToCharArray, System.Array).GetValue(j).Equals(""""c) Then
+                                    filePathWithoutQuotes &= CType(sFilePath.ToCharArray, System.Array).GetValue(j).ToString
                                 End If
                             Next
                             sFilePath = filePathWithoutQuotes

@@ -338,7 +338,7 @@ Partial Public Class clsSTMController
         PlayerCall(MYWORKSTATION.STMUser, CType(IIf(bPause, NCommon.TEventCall.Pause, NCommon.TEventCall.Stop), NCommon.TEventCall))
     End Sub
 
-    Public Sub PlayerStop(ByVal oSes As clsSession, ByVal bPause As Boolean)
+    Public Sub PlayerStop(ByVal oSes As clsSession, Optional ByVal bPause As Boolean = False)
         PlayerCall(oSes.STMSession, CType(IIf(bPause, NCommon.TEventCall.Pause, NCommon.TEventCall.Stop), NCommon.TEventCall))
     End Sub
 
@@ -373,9 +373,10 @@ Partial Public Class clsSTMController
         oSes.SetSTMProperty(PN_PLAYER_SEEK, lPosition, True, False)
     End Sub
 
-    ''' <summary>The session's students record their own voice.</summary>
-    Public Sub PlayerRecOwnVoice(ByVal oSes As clsSession)
+    ''' <summary>The session's students record their own voice, with bVoip also the voice channel.</summary>
+    Public Sub PlayerRecOwnVoice(ByVal oSes As clsSession, Optional ByVal bVoip As Boolean = False)
         oSes.SetSTMProperty(PN_PLAYER_RECORD, True, True, False)
+        If bVoip Then PlayerRecVoip(oSes)
     End Sub
 
     Public Sub PlayerRecOwnVoiceStop(ByVal oSes As clsSession, ByVal bPause As Boolean)
@@ -434,7 +435,7 @@ Partial Public Class clsSTMController
     End Function
 
     ''' <summary>Thumbnails of the target's students are sent to oReceiver.</summary>
-    Public Sub ThumbNail(ByVal oTarget As Object, ByVal oReceiver As clsUser, ByVal bStart As Boolean, ByVal bSnapShot As Boolean)
+    Public Sub ThumbNail(ByVal oTarget As Object, ByVal oReceiver As clsUser, ByVal bStart As Boolean, Optional ByVal bSnapShot As Boolean = False)
         APPLOG.WriteLine("<- ThumbNail                 Start: " & bStart.ToString & "  Snapshot: " & bSnapShot.ToString)
         SetOrRemoveItemState(oTarget, STM.Names.Screen.Thumbnail.Send._Path, oReceiver.STMUser, bStart)
     End Sub

@@ -49,7 +49,7 @@ Partial Public Class clsSTMController
     Private Sub UserLeftClassroom(ByVal a_pClassRoom As STM.Objects.IClassRoom, ByVal a_pUser As STM.Objects.IUser)
         ' Only this tutor's own leaving of the corridor clears the corridor list. Other tutors
         ' leaving are only logged.
-        If a_pUser.Type = Pridelio.STM.Enums.UserType.USER_TUTOR Then
+        If a_pUser.Type = STM.Enums.UserType.USER_TUTOR Then
             If a_pUser.Equals(MYWORKSTATION.STMUser) Then
                 ' Outside shutdown the corridor list is still cleared, and the event is logged as
                 ' an exception.
@@ -68,7 +68,7 @@ Partial Public Class clsSTMController
                 APPLOG.WriteLine("Another Tutor left           Classroom: " & a_pClassRoom.Name & "  " & a_pUser.ToString & " -> No operations")
                 'Another tutor has left the classroom or corridor
             End If
-        ElseIf a_pUser.Type = Pridelio.STM.Enums.UserType.USER_STUDENT Then
+        ElseIf a_pUser.Type = STM.Enums.UserType.USER_STUDENT Then
             'Student is leaving class, corridor or working with Tutor
             StudentLeftClassroom(a_pUser, a_pClassRoom)
 
@@ -580,13 +580,13 @@ Partial Public Class clsSTMController
         oPB.SetProperty(PN_VER_MAJOR, iVerMaj)
         oPB.SetProperty(PN_VER_MINOR, iVerMin)
         oPB.SetProperty(PN_VER_BUILD, iVerBuild.ToString)    '2007-05-023 BUILD CHANGED FROM INTEGER TO STRING !!!!!!!!
-        oPB.SetProperty(PN_USER_TYPE, Pridelio.STM.Enums.UserType.USER_TUTOR)
+        oPB.SetProperty(PN_USER_TYPE, STM.Enums.UserType.USER_TUTOR)
 
         APPLOG.WriteLine("<- JoinClassroom             " & m_sContext)
         APPLOG.WriteLine("   version/major             " & iVerMaj.ToString)
         APPLOG.WriteLine("   version/minor             " & iVerMin.ToString)
         APPLOG.WriteLine("   version/build             " & iVerBuild.ToString)
-        APPLOG.WriteLine("   user_type                 " & Pridelio.STM.Enums.UserType.USER_TUTOR.ToString.ToUpper(CultureInfo.InvariantCulture))
+        APPLOG.WriteLine("   user_type                 " & STM.Enums.UserType.USER_TUTOR.ToString.ToUpper(CultureInfo.InvariantCulture))
 
         'JMSD-364 Warning about STM and client version mismatch
         If CheckStatemanagerVersions() = False Then

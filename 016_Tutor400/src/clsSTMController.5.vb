@@ -209,7 +209,7 @@ Partial Public Class clsSTMController
             m_STM.Interface.Events.HookProperty(Concat(Workstation.Documents._Path, Wildcards._Any), New STM.Events.STMSessionPropertyChanged(AddressOf Session_LaunchFile_Changed))
             'Others
             m_STM.Interface.Events.HookProperty(Whiteboard._Path, New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
-            m_STM.Interface.Events.HookProperty(Streamer._Path, New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
+            m_STM.Interface.Events.HookProperty(STM.Names.Streamer._Path, New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
             m_STM.Interface.Events.HookProperty(STM.Names.Screen.Receive._Path, New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
             m_STM.Interface.Events.HookProperty(Concat(Workstation.Handouts._Path, Wildcards._Any), New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
             m_STM.Interface.Events.HookProperty(Concat(ExternalApp._Path, Wildcards._Any, Wildcards._Any), New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
@@ -217,7 +217,7 @@ Partial Public Class clsSTMController
             ' PN_PLAYER_LOCKED is hooked at both session and user level, each with its own
             ' handler.
             m_STM.Interface.Events.HookProperty(PN_PLAYER_LOCKED, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
-            m_STM.Interface.Events.HookProperty(Streamer._Path, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
+            m_STM.Interface.Events.HookProperty(STM.Names.Streamer._Path, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
             m_STM.Interface.Events.HookProperty(Whiteboard._Path, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
             m_STM.Interface.Events.HookProperty(STM.Names.Screen.Receive._Path, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
             m_STM.Interface.Events.HookProperty(Concat(Workstation.Handouts._Path, Wildcards._Any), New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
@@ -249,7 +249,7 @@ Partial Public Class clsSTMController
             m_STM.Interface.Events.HookProperty(PN_MIXER_MIC_RVOLUME, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
             m_STM.Interface.Events.HookProperty(PN_MIXER_WAVEOUT_RVOLUME, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
             m_STM.Interface.Events.HookProperty(PN_MIXER_RECORDINGLINE, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
-            m_STM.Interface.Events.HookProperty(Streamer._Path, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
+            m_STM.Interface.Events.HookProperty(STM.Names.Streamer._Path, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
             m_STM.Interface.Events.HookProperty(Whiteboard._Path, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
             m_STM.Interface.Events.HookProperty(PN_WANTEDCLASS, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
             m_STM.Interface.Events.HookProperty(PN_NET_DISABLED, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
@@ -285,13 +285,13 @@ Partial Public Class clsSTMController
                 m_STM.Interface.Events.UnhookProperty(Concat(Workstation.Documents._Path, Wildcards._Any), New STM.Events.STMSessionPropertyChanged(AddressOf Session_LaunchFile_Changed))
                 'Other
                 m_STM.Interface.Events.UnhookProperty(Whiteboard._Path, New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
-                m_STM.Interface.Events.UnhookProperty(Streamer._Path, New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
+                m_STM.Interface.Events.UnhookProperty(STM.Names.Streamer._Path, New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
                 m_STM.Interface.Events.UnhookProperty(STM.Names.Screen.Receive._Path, New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
                 m_STM.Interface.Events.UnhookProperty(Concat(Workstation.Handouts._Path, Wildcards._Any), New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
                 m_STM.Interface.Events.UnhookProperty(Concat(ExternalApp._Path, Wildcards._Any, Wildcards._Any), New STM.Events.STMClassRoomPropertyChanged(AddressOf ClassroomPropertyChanged))
 
                 m_STM.Interface.Events.UnhookProperty(PN_PLAYER_LOCKED, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
-                m_STM.Interface.Events.UnhookProperty(Streamer._Path, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
+                m_STM.Interface.Events.UnhookProperty(STM.Names.Streamer._Path, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
                 m_STM.Interface.Events.UnhookProperty(Whiteboard._Path, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
                 m_STM.Interface.Events.UnhookProperty(STM.Names.Screen.Receive._Path, New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
                 m_STM.Interface.Events.UnhookProperty(Concat(Workstation.Handouts._Path, Wildcards._Any), New STM.Events.STMSessionPropertyChanged(AddressOf SessionPropertyChanged))
@@ -322,7 +322,7 @@ Partial Public Class clsSTMController
                 m_STM.Interface.Events.UnhookProperty(PN_MIXER_MIC_RVOLUME, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
                 m_STM.Interface.Events.UnhookProperty(PN_MIXER_WAVEOUT_RVOLUME, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
                 m_STM.Interface.Events.UnhookProperty(PN_MIXER_RECORDINGLINE, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
-                m_STM.Interface.Events.UnhookProperty(Streamer._Path, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
+                m_STM.Interface.Events.UnhookProperty(STM.Names.Streamer._Path, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
                 m_STM.Interface.Events.UnhookProperty(Whiteboard._Path, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
                 m_STM.Interface.Events.UnhookProperty(PN_WANTEDCLASS, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
                 m_STM.Interface.Events.UnhookProperty(PN_NET_DISABLED, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))

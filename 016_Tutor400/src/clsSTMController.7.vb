@@ -58,7 +58,7 @@ Partial Public Class clsSTMController
           APPMODEL.ClassroomControls.View.WhiteboardChanged()
         End If
 
-      Case Streamer._Path
+      Case STM.Names.Streamer._Path
         APPMODEL.ClassroomControls.View.StreamChanged()
         If a_StateOperation = STM.Enums.StateOperation.Start Then
           APPLOG.WriteLine("-> Stream to classroom       STARTED")
@@ -161,7 +161,7 @@ Partial Public Class clsSTMController
           End If
         End If
 
-      Case Streamer._Path
+      Case STM.Names.Streamer._Path
 
         ' Stream changes of a session other than the active one are ignored entirely, without
         ' logging.

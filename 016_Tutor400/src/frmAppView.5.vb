@@ -125,7 +125,7 @@ Partial Public Class frmAppView
         mnuUserName.Enabled = intCount > 0
         mnuLDAPUserName.Enabled = intCount > 0
         mnuStudSettings.Enabled = True
-        mnuReadFromClassfile.Enabled = (APPMODEL.ClassFileType <> BrandPridelio.TutorCommon.ClassFileTypeType.None)
+        mnuReadFromClassfile.Enabled = (APPMODEL.ClassFileType <> ClassFileType.Unknown)
         mnuUpdateStudSW.Enabled = (APPSETTINGS.StudentInstallPath.Length > 0)
         mnuUpdateStudSW.Visible = APPMODEL.UpdateEnabled
         mnuTutorAdd.Visible = (Model.TutorLoginMode = TutorLoginModeType.Forced Or APPMODEL.SelectTutorAtStartup)

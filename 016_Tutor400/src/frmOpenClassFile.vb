@@ -165,7 +165,7 @@ Public Class frmOpenClassFile
         Dim lCFiles As New clsConfFiles
         Dim lHandler As New clsClassFileHandler
         Dim lClassName As String = ""
-        ClassFiles = lCFiles.GetFiles(APPMODEL.TutorPreference.ClassDirectory)
+        ClassFiles = lCFiles.ClassFiles(APPMODEL.TutorPreference.ClassDirectory)
         For Each lifi In ClassFiles.Values
             lvi = New ListViewItem()
             ' Read "ClassName" property from class file

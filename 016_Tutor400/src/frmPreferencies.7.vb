@@ -167,7 +167,7 @@ Partial Public Class frmPreferencies
         Dim sOrgClassFileName As String = ""
         ' The files are taken from the class directory in use when the form opened or was last
         ' changed, not from sDirectory.
-        oSLFiles = oConfFiles.GetFilesOfDirectory(m_sOrgClassDir)
+        oSLFiles = oConfFiles.ClassFiles(m_sOrgClassDir)
         ' This matches only when ClassFileType holds the absolute value of CUSTOM. If it does not
         ' match, sOrgClassFileName stays empty and no copied file is treated as the current class
         ' file.

@@ -549,7 +549,7 @@ Public Class frmTutorLogin
          ShowWaitMessage(True)
 
          clsSettings = New clsConfFiles
-         ClassFiles = clsSettings.Item(CStr(oTutor.Tag))
+         ClassFiles = clsSettings.ClassFiles(CStr(oTutor.Tag))
 
          'Reading class files
          For Each oInfoData In ClassFiles.Values
@@ -599,7 +599,7 @@ Public Class frmTutorLogin
             ShowWaitMessage(True)
 
             clsSettings = New clsConfFiles
-            ClassFiles = clsSettings.Item(CStr(TutorPrefs.ClassDirectory))
+            ClassFiles = clsSettings.ClassFiles(CStr(TutorPrefs.ClassDirectory))
 
             'Reading class files
             For Each oInfoData In ClassFiles.Values

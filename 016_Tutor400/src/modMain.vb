@@ -977,7 +977,7 @@ Module modMain
         ''' Sort users based on UserSortMode
         '''</summary>
         Select Case eMode
-            Case SortUsers_By_StudentName
+            Case BrandPridelio.TutorCommon.UserSortMode.byName
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -991,7 +991,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_TestID
+            Case BrandPridelio.TutorCommon.UserSortMode.byTestIDAscending
                 For Each oUser In oSourceList.Values
                     ' Users with the same TestID share one key. Only the first one found is
                     ' returned and the others are left out of the result.
@@ -1001,7 +1001,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_Descending_StudentName
+            Case BrandPridelio.TutorCommon.UserSortMode.byNameDescending
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1025,7 +1025,7 @@ Module modMain
                     oRetList.Add(sKey, oUser)
                 Next
 
-            Case SortUsers_By_ClassroomPosition
+            Case BrandPridelio.TutorCommon.UserSortMode.byPosition
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1067,7 +1067,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_Descending_ClassroomPosition
+            Case BrandPridelio.TutorCommon.UserSortMode.byPositionDescending
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1110,7 +1110,7 @@ Module modMain
                     oRetList.Add(sKey, oUser)
                 Next
 
-            Case SortUsers_By_YX
+            Case BrandPridelio.TutorCommon.UserSortMode.byLocation_FrontToBack_LeftToRight
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = CStr(iCount.ToString(System.Globalization.CultureInfo.InvariantCulture))
@@ -1133,7 +1133,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_YXDescending
+            Case BrandPridelio.TutorCommon.UserSortMode.byLocation_FrontToBack_RightToLeft
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1154,7 +1154,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_XY
+            Case BrandPridelio.TutorCommon.UserSortMode.byLocation_BackToFront_LeftToRight
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1175,7 +1175,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_XYDescending
+            Case BrandPridelio.TutorCommon.UserSortMode.byLocation_BackToFront_RightToLeft
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)

@@ -30,6 +30,7 @@ namespace Logger
         mlWarning = warning,
         Minor = information,
         Debug_ = debug,
+        Debug_0_General = debug,
         Detailed = debug
     }
 
