@@ -108,8 +108,8 @@ Module modMain
         LOCAL = New clsLocalization
         AUDIOSOURCES = New clsAudioSources
         ACTIVITIES = New clsActivities
-        APPVIEW = New frmAppView
         APPMODEL = New clsAppModel
+        APPVIEW = New frmAppView
         MySTM = New clsSTMController
 
         MYWORKSTATION = New clsUser
@@ -478,7 +478,7 @@ Module modMain
                 .SnapShotInterval = APPSETTINGS.SnapShotInterval
                 ' Screen transfer is on only when the Disabled bit of APPSETTINGS.ScreenTransfer
                 ' is clear, and never in a demo installation.
-                .ScreenTransferEnabled = (APPSETTINGS.ScreenTransfer And clsAppSettings.ScreenTransferSetting.Disabled) = 0 And Not APPMODEL.IsDemoInstallation
+                .ScreenTransferEnabled = (APPSETTINGS.ScreenTransfer And BrandPridelio.TutorCommon.ScreenTransferFlag.Disabled) = 0 And Not APPMODEL.IsDemoInstallation
 
                 ' Major version 6 and above count as Vista, which takes in every later Windows
                 ' version as well.
@@ -493,8 +493,8 @@ Module modMain
                 '''<summary>
                 ''' On the air screen transfer
                 '''</summary>
-                .ScreenTransferFullScreen = (APPSETTINGS.ScreenTransfer And clsAppSettings.ScreenTransferSetting.UseSameViewSizeAsOnTheAir) = 0
-                .ScreenTransferStayOnTop = (APPSETTINGS.ScreenTransfer And clsAppSettings.ScreenTransferSetting.KeepOnTop) = 0
+                .ScreenTransferFullScreen = (APPSETTINGS.ScreenTransfer And BrandPridelio.TutorCommon.ScreenTransferFlag.ShowInWindow) = 0
+                .ScreenTransferStayOnTop = (APPSETTINGS.ScreenTransfer And BrandPridelio.TutorCommon.ScreenTransferFlag.OriginalTopOrder) = 0
 
                 .TutorPlayerInstalled = RegLOCALMACHINE.IsTutorPlayerInstalled
                 .TutorPlayer = APPSETTINGS.TutorPlayer
@@ -506,7 +506,7 @@ Module modMain
 
                 .ExamWizardInstalled = clsRegLocalMachine.ExamWizardInstalled
 
-                .OnTheAirSizeExpanded = (APPSETTINGS.ScreenTransfer And clsAppSettings.ScreenTransferSetting.UseOnTheAirSize) = 0
+                .OnTheAirSizeExpanded = (APPSETTINGS.ScreenTransfer And BrandPridelio.TutorCommon.ScreenTransferFlag.OnTheAirSizeSuppressed) = 0
 
                 .ConnectionMode = APPSETTINGS.ConnectionMode
                 .UseUnicast = APPSETTINGS.UseUnicast
@@ -977,7 +977,7 @@ Module modMain
         ''' Sort users based on UserSortMode
         '''</summary>
         Select Case eMode
-            Case SortUsers_By_StudentName
+            Case BrandPridelio.TutorCommon.UserSortMode.byName
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -991,7 +991,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_TestID
+            Case BrandPridelio.TutorCommon.UserSortMode.byTestIDAscending
                 For Each oUser In oSourceList.Values
                     ' Users with the same TestID share one key. Only the first one found is
                     ' returned and the others are left out of the result.
@@ -1001,7 +1001,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_Descending_StudentName
+            Case BrandPridelio.TutorCommon.UserSortMode.byNameDescending
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1025,7 +1025,7 @@ Module modMain
                     oRetList.Add(sKey, oUser)
                 Next
 
-            Case SortUsers_By_ClassroomPosition
+            Case BrandPridelio.TutorCommon.UserSortMode.byPosition
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1067,7 +1067,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_Descending_ClassroomPosition
+            Case BrandPridelio.TutorCommon.UserSortMode.byPositionDescending
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1110,7 +1110,7 @@ Module modMain
                     oRetList.Add(sKey, oUser)
                 Next
 
-            Case SortUsers_By_YX
+            Case BrandPridelio.TutorCommon.UserSortMode.byLocation_FrontToBack_LeftToRight
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = CStr(iCount.ToString(System.Globalization.CultureInfo.InvariantCulture))
@@ -1133,7 +1133,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_YXDescending
+            Case BrandPridelio.TutorCommon.UserSortMode.byLocation_FrontToBack_RightToLeft
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1154,7 +1154,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_XY
+            Case BrandPridelio.TutorCommon.UserSortMode.byLocation_BackToFront_LeftToRight
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -1175,7 +1175,7 @@ Module modMain
                     End If
                 Next
 
-            Case SortUsers_By_XYDescending
+            Case BrandPridelio.TutorCommon.UserSortMode.byLocation_BackToFront_RightToLeft
                 For Each oUser In oSourceList.Values
                     iCount += 1
                     sNum = iCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -2415,8 +2415,9 @@ Module modMain
     ''' <summary>
     ''' Only a DemoInstallation value of exactly 1 under the study registry root counts.
     ''' </summary>
-    Private Function IsDemoInstallation() As Boolean
+    Friend Function IsDemoInstallation() As Boolean
         Dim rKeySetting As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(CMCCommon.CMCCommonDefs.GetStudyRegistryRoot(), False)
+        If rKeySetting Is Nothing Then Return False
         Dim iDemoIntallation As Integer = CInt(rKeySetting.GetValue("DemoInstallation", 0))
         rKeySetting.Close()
         Return iDemoIntallation = 1
