@@ -244,13 +244,6 @@ Public Class clsAudioSources
     ''
     Friend Items As New SortedList   ' Hold the available audiosources
 
-    ''' <summary>The audiosource whose ID, as text, is sKey; Nothing when there is none.</summary>
-    Default Public ReadOnly Property Item(ByVal sKey As String) As clsAudioSource
-        Get
-            Return CType(Items(sKey), clsAudioSource)
-        End Get
-    End Property
-
     '' 
     '' Properties
     ''

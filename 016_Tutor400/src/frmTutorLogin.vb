@@ -560,7 +560,7 @@ Public Class frmTutorLogin
             ' Files whose folder check or class name read fails are left out of the list.
             If clsAppController.VerifyTutorClassDirExistence(oInfoData.Directory.FullName, False, True) _
             AndAlso clsClassFileHandler.ReadItem(oInfoData.FullName, _
-                                                 "ClassName", _
+                                                 ClassFileKeys.General.ClassName, _
                                                  sClassName) Then
 
                If sClassName.Length = 0 Then
@@ -609,7 +609,7 @@ Public Class frmTutorLogin
 
                If clsAppController.VerifyTutorClassDirExistence(oInfoData.Directory.FullName, False, True) _
                AndAlso clsClassFileHandler.ReadItem(oInfoData.FullName, _
-                                                    "ClassName", _
+                                                    ClassFileKeys.General.ClassName, _
                                                     sClassName) Then
 
                   If sClassName Is Nothing Then
