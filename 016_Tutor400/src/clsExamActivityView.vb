@@ -281,7 +281,7 @@ Public Class clsExamActivityView
                     Session.SetSTMProperty("player_locked", 0)
 
                     'Do not close result viewer! progress bar still running
-                    MySTM.CloseProgram(Session, BRAND.DEFAULT_EXAM_EXE)
+                    MySTM.CloseProgram(Session, BRAND.DEFAULT_EXAM_EXE, True)
                 End If
                 _IsActivityPaused = False
 

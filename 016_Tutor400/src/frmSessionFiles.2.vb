@@ -13,6 +13,9 @@ Partial Public Class frmSessionFiles
     ''' </summary>
     ''' <param name="sender">Object that callled the event handler</param>
     ''' <remarks>Updates view according to the button that is clicked</remarks>
+    ''' <summary>The tab button clicked last.</summary>
+    Private db As CmdButton.CmdButton
+
     Private Sub TabClicked(sender As Object) Handles btnAll.ButtonMouseClick
 
         Dim btnTab As CmdButton.CmdButton

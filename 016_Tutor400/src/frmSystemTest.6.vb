@@ -134,7 +134,7 @@ Partial Public Class frmSystemTest
 
     Private Sub UtilTestLoop()
 
-        Dim oState As IURLState
+        Dim oState As STM.Objects.IStateList
         Dim bOpen As Boolean
 
         If chkWebMaster.Checked = True Then

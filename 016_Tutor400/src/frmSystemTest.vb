@@ -127,4 +127,15 @@ Partial Public Class frmSystemTest
     Private AudioTestState As AudioTestStates
     Private StudAudioTestState As StudAudioTestStates
     Private m_lThumbNailStartTime As Long
+
+    ''' <summary>When each test was started (text shown and logged, and ticks) and how long it ran.</summary>
+    Private m_sActivityTestStarted As String = ""
+    Private l_lActivityTestStart As Long
+    Private m_sActivityTestTime As String = ""
+    Private m_sAudioTestStarted As String = ""
+    Private l_lAudioTestStart As Long
+    Private m_sAudioTestTime As String = ""
+    Private m_sThumbTestStarted As String = ""
+    ''' <summary>The index, in scan order, of the student whose audio is tested next.</summary>
+    Private m_iStudentAudioTestLoop As Integer
 End Class

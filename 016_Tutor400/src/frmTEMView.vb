@@ -421,7 +421,7 @@ Public Class frmTEMView
     ''' tmrDocumentLaunch_Tick calls it once every accepted user has the file.
     ''' </summary>
     Private Sub DocumentLaunched()
-        RaiseEvent DocumentStateChanged(RROBJ_DOCSTATE_NAME_OPENED)
+        RaiseEvent DocumentStateChanged(CMCCommon.CMCCommonDefs.RROBJ_DOCSTATE_NAME_OPENED)
         ' Disabling START stops the reading period from being restarted.
         btnDocumentRead.Enabled = False
 
@@ -866,8 +866,8 @@ Public Class frmTEMView
             If rbDocFile.Checked Then
                 With m_DocumentInfo
                     .FileWinFullName = lblDocument.Text
-                    .DocState = RROBJ_DOCSTATE_NAME_OPENED
-                    .WinState = RROBJ_WNDSTATE_NAME_MAXIMIZED
+                    .DocState = CMCCommon.CMCCommonDefs.RROBJ_DOCSTATE_NAME_OPENED
+                    .WinState = CMCCommon.CMCCommonDefs.RROBJ_WNDSTATE_NAME_MAXIMIZED
                     .PlayerFile = False
                     .Args = ""
                     .LaunchFileWhenCopied = True

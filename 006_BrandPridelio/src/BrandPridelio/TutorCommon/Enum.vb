@@ -211,6 +211,17 @@ Namespace BrandPridelio.TutorCommon
     End Enum
 #End Region
 
+#Region "MessageCommands"
+    ''' <summary>
+    ''' What a student does with the tutor's message (Message/Tutor/Command): TutorShow shows it for
+    ''' its ShowTime, TutorShowOnce shows it until the student closes it.
+    ''' </summary>
+    Public Enum MessageCommands
+        TutorShow
+        TutorShowOnce
+    End Enum
+#End Region
+
 #Region "MessageType"
     Public Enum MessageType
         ShowStatic = 1
