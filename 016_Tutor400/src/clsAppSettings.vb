@@ -675,7 +675,7 @@ Public Class clsAppSettings
             Dim sRetval As String = ""
             If ReadAppSetting(PN_STUDENTNAME_SELECTION, sRetval, False) Then
                 m_StudentNameSelection = CInt(sRetval)
-                If VerifyIntegerSetting(m_StudentNameSelection, [Enum].GetValues(GetType(StudentNameSelectionType)).GetLowerBound(0), [Enum].GetValues(GetType(StudentNameSelectionType)).GetUpperBound(0)) = False Then m_StudentNameSelection = 0
+                If VerifyIntegerSetting(m_StudentNameSelection, [Enum].GetValues(GetType(StudentNameSelectionType)).GetLowerBound(0), [Enum].GetValues(GetType(StudentNameSelectionType)).Cast(Of Integer).Distinct.Count - 1) = False Then m_StudentNameSelection = 0
             Else
                 m_StudentNameSelection = 0
             End If
@@ -691,7 +691,7 @@ Public Class clsAppSettings
             Dim sRetval As String = ""
             If ReadAppSetting(PN_STUDENTIDENT_SELECTION, sRetval, False) Then
                 m_StudentIdentificationSelection = CInt(sRetval)
-                If VerifyIntegerSetting(m_StudentIdentificationSelection, [Enum].GetValues(GetType(StudentIdentificationSelectionType)).GetLowerBound(0), [Enum].GetValues(GetType(StudentIdentificationSelectionType)).GetUpperBound(0)) = False Then m_StudentIdentificationSelection = 0
+                If VerifyIntegerSetting(m_StudentIdentificationSelection, [Enum].GetValues(GetType(StudentIdentificationSelectionType)).GetLowerBound(0), [Enum].GetValues(GetType(StudentIdentificationSelectionType)).Cast(Of Integer).Distinct.Count - 1) = False Then m_StudentIdentificationSelection = 0
             Else
                 m_StudentIdentificationSelection = 0
             End If

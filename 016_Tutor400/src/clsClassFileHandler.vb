@@ -325,12 +325,12 @@ Friend Class clsClassFileHandler
                                 ' CInt parses with the current culture. Non-numeric text throws,
                                 ' which ends the whole load through the Catch below.
                                 oUsr.ConnectionType = CType(CInt(oDt.Rows(i)(PN_CONNTYPE).ToString), StudentConnectionType)
-                                ' GetValues returns an array, so these bounds are its indexes 0 to
-                                ' count-1. This equals the enum's value range only while members
+                                ' The bounds are 0 and the count of distinct values - 1 (other names
+                                ' of one value count once). This equals the enum's value range only while members
                                 ' are numbered 0, 1, 2 ... in order; e.g. with three members, 3 or
                                 ' -1 becomes Normal.
                                 If oUsr.ConnectionType < System.Enum.GetValues(GetType(StudentConnectionType)).GetLowerBound(0) _
-                                        Or oUsr.ConnectionType > System.Enum.GetValues(GetType(StudentConnectionType)).GetUpperBound(0) Then
+                                        Or oUsr.ConnectionType > System.Enum.GetValues(GetType(StudentConnectionType)).Cast(Of Integer).Distinct.Count - 1 Then
                                     oUsr.ConnectionType = StudentConnectionType.Normal
                                 End If
                             End If

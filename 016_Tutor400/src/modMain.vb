@@ -1832,9 +1832,9 @@ Module modMain
             End If
 
             iValue = .AutoScanOrder
-            ' The upper bound follows the member count of UserSortMode, so adding members widens
-            ' the accepted range.
-            iMax = [Enum].GetValues(GetType(BrandPridelio.TutorCommon.UserSortMode)).Length
+            ' The upper bound follows the count of UserSortMode's values (other names of one value
+            ' count once), so adding members widens the accepted range.
+            iMax = [Enum].GetValues(GetType(BrandPridelio.TutorCommon.UserSortMode)).Cast(Of Integer).Distinct.Count
             If iValue < 1 Or iValue > iMax Then
                 .AutoScanOrder = 1
             End If
