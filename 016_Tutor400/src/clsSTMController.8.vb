@@ -615,7 +615,7 @@ Partial Public Class clsSTMController
                     If Not msg.MessageString Is Nothing Then
                         ' The student ID is kept only while the session activity is a test; in
                         ' any other activity it is discarded.
-                        If oUser.Session.Activity.Type.Equals(ActivityType.atTest) Then
+                        If oUser.Session.Activity.Type = ActivityType.atTest Then
                             oUser.TestID = msg.MessageString
                             If oUser.Session.Controller.ActivityView IsNot Nothing Then
                                 oUser.Session.Controller.ActivityView.StudentIDChanged()
