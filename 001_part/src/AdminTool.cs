@@ -4,9 +4,6 @@ using System.Diagnostics;
 using System.Drawing;
 using System.Reflection;
 using System.Windows.Forms;
-using STMCommon;
-using ScreenTransfer;
-using LicHelper;
 
 #pragma warning disable 1591
 
