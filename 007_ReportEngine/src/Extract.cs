@@ -16,7 +16,7 @@ namespace ReportEngine
         public void ExtractContents(string sourceZip, string destinationPath)
         {
             // Each ExtractZip call unpacks only the archive entries whose names match its filter.
-            ICSharpCode.SharpZipLibPridelio.Zip.FastZip fastZip = new ICSharpCode.SharpZipLibPridelio.Zip.FastZip();
+            ICSharpCode.SharpZipLib.Zip.FastZip fastZip = new ICSharpCode.SharpZipLib.Zip.FastZip();
             fastZip.ExtractZip(sourceZip, destinationPath, "exercisescores.json");
             fastZip.ExtractZip(sourceZip, destinationPath, "studentscores.json");
 
