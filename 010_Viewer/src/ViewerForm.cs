@@ -88,6 +88,11 @@ namespace Viewer
 					{
 						components.Dispose();
 					}
+					// A closed viewer stops watching, or it would reload and report on its folder.
+					if (fileWatcher != null)
+					{
+						fileWatcher.Dispose();
+					}
 				}
 			}
 			finally
@@ -499,12 +504,8 @@ namespace Viewer
 					string fileName = null;
 					for(int i = 0; i < this.listViewFiles.SelectedItems.Count; i++)
 					{
-						// ListViewItem.ToString() gives "ListViewItem: {text}", so the name is
-						// read between the last "{" and the last "}". A file name that itself
-						// contains braces would be cut at the wrong place.
-						int fileNameIndex = this.listViewFiles.SelectedItems[i].ToString().LastIndexOf("{") + 1;
-						int fileNameLength = this.listViewFiles.SelectedItems[i].ToString().LastIndexOf("}") - fileNameIndex;
-						fileName = this.watcherPath + "\\" + this.listViewFiles.SelectedItems[i].ToString().Substring(fileNameIndex, fileNameLength);
+						// The item's text is the file name.
+						fileName = Path.Combine(this.watcherPath, this.listViewFiles.SelectedItems[i].Text);
 						Process aProcess = new Process();
 						if(File.Exists(fileName))
 						{
@@ -590,7 +591,7 @@ namespace Viewer
 						if(radioButtonAll.Checked == true)
 						{
 							filesCount++;
-							newListViewItem = new ListViewItem(test_ArchiveFiles[i].Substring(test_ArchiveFiles[i].LastIndexOf("\\") + 1));
+							newListViewItem = new ListViewItem(Path.GetFileName(test_ArchiveFiles[i]));
 							// The Received column shows the later of the creation and last write
 							// times. A copied file keeps its old write time but gets a new
 							// creation time, so the later value is the one closer to receipt.
@@ -621,7 +622,7 @@ namespace Viewer
 								if(currentFileTicks < lastCreateTime || currentFileTicks < lastWriteTime)
 								{
 									filesCount++;
-									newListViewItem = new ListViewItem(test_ArchiveFiles[i].Substring(test_ArchiveFiles[i].LastIndexOf("\\") + 1));
+									newListViewItem = new ListViewItem(Path.GetFileName(test_ArchiveFiles[i]));
 									if(lastCreateTime > lastWriteTime)
 									{
 										newListViewItem.SubItems.Add(File.GetCreationTime(test_ArchiveFiles[i]).ToString());
@@ -659,11 +660,8 @@ namespace Viewer
 			{
 				for(int i=0; i < this.listViewFiles.SelectedItems.Count; i++)
 				{
-					// The file name is recovered from ListViewItem.ToString(), whose text is
-					// wrapped in braces, and is then joined to the watched folder.
-					int fileNameIndex = this.listViewFiles.SelectedItems[i].ToString().LastIndexOf("{") + 1;
-					int fileNameLength = this.listViewFiles.SelectedItems[i].ToString().LastIndexOf("}") - fileNameIndex;
-					sourceFiles[i] = this.watcherPath + "\\" + this.listViewFiles.SelectedItems[i].ToString().Substring(fileNameIndex, fileNameLength);
+					// The item's text is the file name, joined to the watched folder.
+					sourceFiles[i] = Path.Combine(this.watcherPath, this.listViewFiles.SelectedItems[i].Text);
 				}
 
 			}
@@ -691,9 +689,7 @@ namespace Viewer
 						sourceFiles = new string[this.listViewFiles.SelectedItems.Count];
 						for(int i=0; i < this.listViewFiles.SelectedItems.Count; i++)
 						{
-							int fileNameIndex = this.listViewFiles.SelectedItems[i].ToString().LastIndexOf("{") + 1;
-							int fileNameLength = this.listViewFiles.SelectedItems[i].ToString().LastIndexOf("}") - fileNameIndex;
-							fileName = (string) this.listViewFiles.SelectedItems[i].ToString().Substring(fileNameIndex, fileNameLength);
+							fileName = this.listViewFiles.SelectedItems[i].Text;
 							sourceFilePath = this.watcherPath + "\\" + fileName;
 							destinationFilePath = dialog.SelectedPath + "\\" + fileName;
 							// Existing files in the destination are overwritten. A failure partway
@@ -733,9 +729,7 @@ namespace Viewer
 						sourceFiles = new string[this.listViewFiles.SelectedItems.Count];
 						for(int i=0; i < this.listViewFiles.SelectedItems.Count; i++)
 						{
-							int fileNameIndex = this.listViewFiles.SelectedItems[i].ToString().LastIndexOf("{") + 1;
-							int fileNameLength = this.listViewFiles.SelectedItems[i].ToString().LastIndexOf("}") - fileNameIndex;
-							fileName = (string) this.listViewFiles.SelectedItems[i].ToString().Substring(fileNameIndex, fileNameLength);
+							fileName = this.listViewFiles.SelectedItems[i].Text;
 							sourceFilePath = this.watcherPath + "\\" + fileName;
 							destinationFilePath = dialog.SelectedPath + "\\" + fileName;
 							// File.Move throws when the destination already exists. Files moved
