@@ -302,6 +302,9 @@ namespace NMediaLauncher{
 		public FormMediaLauncher(){
 			InitializeComponent();
 			MainForm = this;
+			bmpLibrary = new BitMapLibrary.BitMapLibraryControl();
+			LoadUIComponentGraphics();
+			SetUIComponents();
 		}
 
 		/// <summary>
