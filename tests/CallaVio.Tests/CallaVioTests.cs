@@ -7,6 +7,7 @@ using Xunit;
 
 namespace CallaVio.Tests
 {
+    [Collection("Forms")]
     public class FooBarTests
     {
         private static void Click(Control control)
@@ -61,6 +62,7 @@ namespace CallaVio.Tests
         }
     }
 
+    [Collection("Forms")]
     public class FileInfoManagerTests
     {
         [Fact]
@@ -107,6 +109,7 @@ namespace CallaVio.Tests
         }
     }
 
+    [Collection("Forms")]
     public class WorkerAndImageTests
     {
         private class Receiver : Form

@@ -6,8 +6,9 @@ using Xunit;
 
 namespace CallaVio.Tests
 {
-    // MessageHandler is one for the process: the login tests run one at a time.
-    [Collection("LMS")]
+    // Mono's Windows Forms and drawing are not safe across threads, and MessageHandler is one for the
+    // process: every test class here runs in this one collection, one test at a time.
+    [Collection("Forms")]
     public class LmsLoginTests : IDisposable
     {
         private readonly List<string> m_Posted = new List<string>();
