@@ -1,62 +1,41 @@
-// The suite's text lookup for its smaller programs (namespace StudentLocalization), named by the
-// exam result viewer (010). Texts come from "<name>.<culture>.txt" in the given folder, one
-// KEY=Text line each (lines starting with # are comments), the format of Tutor400's language files.
+// The suite's text lookup (namespace StudentLocalization), named by the Viewer: the texts of one
+// culture come from the resource files <baseName>.<culture>.resources in a folder; a key that no file
+// holds gives the caller's default.
 using System;
-using System.Collections.Generic;
-using System.IO;
+using System.Globalization;
+using System.Resources;
 
 namespace StudentLocalization
 {
     public class Localization
     {
-        private string name = "";
-        private string folder = "";
-        private string culture = "";
-        private readonly Dictionary<string, string> texts = new Dictionary<string, string>();
+        private ResourceManager m_Resources;
+        private CultureInfo m_Culture = CultureInfo.CurrentUICulture;
 
-        /// <summary>Names the language files: name is their base name, folder where they are.</summary>
-        public void Init(string aName, string aFolder)
+        public void Init(string baseName, string folder)
         {
-            name = aName ?? "";
-            folder = aFolder ?? "";
-            Load();
+            m_Resources = ResourceManager.CreateFileBasedResourceManager(baseName, folder, null);
         }
 
-        /// <summary>
-        /// Setting it loads that culture's file; without one, its neutral culture's ("fi" for
-        /// "fi-FI"); without either, every text is its default.
-        /// </summary>
+        /// <summary>The culture name, such as "de-DE"; empty is the invariant culture.</summary>
         public string Culture
         {
-            get { return culture; }
-            set { culture = value ?? ""; Load(); }
+            get { return m_Culture.Name; }
+            set { m_Culture = CultureInfo.GetCultureInfo(value ?? string.Empty); }
         }
 
-        /// <summary>The text of key in the culture, or sDefault where the file has none.</summary>
-        public string GetString(string key, string sDefault)
+        public string GetString(string key, string defaultText)
         {
-            string text;
-            return key != null && texts.TryGetValue(key, out text) ? text : sDefault;
-        }
-
-        private void Load()
-        {
-            texts.Clear();
-            if (name.Length == 0 || culture.Length == 0) return;
-            string file = FileOf(culture);
-            if (!File.Exists(file) && culture.Contains("-")) file = FileOf(culture.Substring(0, culture.IndexOf('-')));
-            if (!File.Exists(file)) return;
-            foreach (string line in File.ReadAllLines(file))
+            string text = null;
+            try
             {
-                int i = line.IndexOf('=');
-                if (line.StartsWith("#") || i <= 0) continue;
-                texts[line.Substring(0, i).Trim()] = line.Substring(i + 1);
+                text = m_Resources.GetString(key, m_Culture);
             }
-        }
-
-        private string FileOf(string aCulture)
-        {
-            return Path.Combine(folder, name + "." + aCulture + ".txt");
+            catch (MissingManifestResourceException)
+            {
+                // No file for this culture or the neutral one: the defaults stand.
+            }
+            return string.IsNullOrEmpty(text) ? defaultText : text;
         }
     }
 }
