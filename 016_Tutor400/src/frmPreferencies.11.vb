@@ -59,10 +59,10 @@ Partial Public Class frmPreferencies
     ''' </summary>
     Private Sub SaveScreenTransferSettings()
         Dim iFlags As Integer = 0
-        If Not APPMODEL.ScreenTransferEnabled Then iFlags = iFlags Or clsAppSettings.ScreenTransferSetting.Disabled
-        If Not APPMODEL.ScreenTransferFullScreen Then iFlags = iFlags Or clsAppSettings.ScreenTransferSetting.UseSameViewSizeAsOnTheAir
-        If Not APPMODEL.ScreenTransferStayOnTop Then iFlags = iFlags Or clsAppSettings.ScreenTransferSetting.KeepOnTop
-        If Not APPMODEL.OnTheAirSizeExpanded Then iFlags = iFlags Or clsAppSettings.ScreenTransferSetting.UseOnTheAirSize
+        If Not APPMODEL.ScreenTransferEnabled Then iFlags = iFlags Or ScreenTransferFlag.Disabled
+        If Not APPMODEL.ScreenTransferFullScreen Then iFlags = iFlags Or ScreenTransferFlag.ShowInWindow
+        If Not APPMODEL.ScreenTransferStayOnTop Then iFlags = iFlags Or ScreenTransferFlag.OriginalTopOrder
+        If Not APPMODEL.OnTheAirSizeExpanded Then iFlags = iFlags Or ScreenTransferFlag.OnTheAirSizeSuppressed
         If SettingsWritable() Then
             APPSETTINGS.ScreenTransfer = iFlags
             ShowSettingSucceededStatus()
@@ -109,24 +109,24 @@ Partial Public Class frmPreferencies
                 chkInterpretingSTSActivity.CheckedChanged, chkVideoPairing.CheckedChanged
         If Not m_bFormLoaded Then Return
         Dim chk As CheckBox = CType(sender, CheckBox)
-        Dim iFlag As ViewInfoType
+        Dim iFlag As ViewFlag
         Select Case True
-            Case chk Is chkViewAPExam : iFlag = ViewInfoType.IS_EXAM
-            Case chk Is chkTEM4 : iFlag = ViewInfoType.TEM4
-            Case chk Is chkTEM8 : iFlag = ViewInfoType.TEM8
-            Case chk Is chkContentExercise : iFlag = ViewInfoType.CONTENTEXERCISE
-            Case chk Is chkDiscussion : iFlag = ViewInfoType.DISCUSSION
-            Case chk Is chkExamActivity : iFlag = ViewInfoType.IS_EXAM_ACTIVITY
-            Case chk Is chkListeningComprehension : iFlag = ViewInfoType.LISTENING_COMPREHENSION
-            Case chk Is chkModelImitation : iFlag = ViewInfoType.MODEL_IMITATION
-            Case chk Is chkPronunciationActivity : iFlag = ViewInfoType.IS_PRONUNCIATION_ACTIVITY
-            Case chk Is chkReadingPractice : iFlag = ViewInfoType.READING_PRACTICE
-            Case chk Is chkRoundTable : iFlag = ViewInfoType.ROUNDTABLE
-            Case chk Is chkTelephone : iFlag = ViewInfoType.PHONE
-            Case chk Is chkTutoring : iFlag = ViewInfoType.IS_TUTORING
-            Case chk Is chkVocabularyTest : iFlag = ViewInfoType.IS_VOCABULARY_TEST
-            Case chk Is chkInterpretingSTSActivity : iFlag = ViewInfoType.IS_INTERPRETING_STS
-            Case Else : iFlag = ViewInfoType.VIDEO_PAIRING
+            Case chk Is chkViewAPExam : iFlag = ViewFlag.ViewAPExamActivity
+            Case chk Is chkTEM4 : iFlag = ViewFlag.ViewTEM4Activity
+            Case chk Is chkTEM8 : iFlag = ViewFlag.ViewTEM8Activity
+            Case chk Is chkContentExercise : iFlag = ViewFlag.ViewContentExerciseActivity
+            Case chk Is chkDiscussion : iFlag = ViewFlag.ViewDiscussionActivity
+            Case chk Is chkExamActivity : iFlag = ViewFlag.ViewExamActivity
+            Case chk Is chkListeningComprehension : iFlag = ViewFlag.ViewListeningComprehensionActivity
+            Case chk Is chkModelImitation : iFlag = ViewFlag.ViewModelImitationActivity
+            Case chk Is chkPronunciationActivity : iFlag = ViewFlag.ViewPronunciationActivity
+            Case chk Is chkReadingPractice : iFlag = ViewFlag.ViewReadingPracticeActivity
+            Case chk Is chkRoundTable : iFlag = ViewFlag.ViewRoundTableActivity
+            Case chk Is chkTelephone : iFlag = ViewFlag.ViewTelephoneActivity
+            Case chk Is chkTutoring : iFlag = ViewFlag.ViewTutoringActivity
+            Case chk Is chkVocabularyTest : iFlag = ViewFlag.ViewVocabularyTestActivity
+            Case chk Is chkInterpretingSTSActivity : iFlag = ViewFlag.ViewInterpretingSTSActivity
+            Case Else : iFlag = ViewFlag.ViewVideoPairingActivity
         End Select
         If chk.Checked Then
             APPMODEL.ViewInfo = APPMODEL.ViewInfo Or iFlag
@@ -253,7 +253,7 @@ Partial Public Class frmPreferencies
     ''' </summary>
     Private Sub chkFileLaunchMode_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkFileLaunchMode.CheckedChanged
         If Not m_bFormLoaded Then Return
-        APPMODEL.FileLaunchMode = If(chkFileLaunchMode.Checked, CInt(FileLaunchModeType.SERVER), CInt(BrandTutor.FileLaunchMode.Sync))
+        APPMODEL.FileLaunchMode = If(chkFileLaunchMode.Checked, CInt(FileLaunchType.LaunchFromSharedFolder), CInt(FileLaunchType.CopyAndLaunch))
         If SettingsWritable() Then
             APPSETTINGS.FileLaunchMode = APPMODEL.FileLaunchMode
             ShowSettingSucceededStatus()
