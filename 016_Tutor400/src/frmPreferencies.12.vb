@@ -223,8 +223,9 @@ Partial Public Class frmPreferencies
         lnkApplicationException.Text = LOCAL.Text("PREFS_LNK_SETTINGS_ERR", "Settings cannot be written. Click to try again.")
         lnkClassFileException.Text = LOCAL.Text("PREFS_LNK_CLASSDIR_ERR", "Class files folder is not available. Click to check it again.")
 
-        ' The edit links show their path, kept in the Tag, or that none is defined.
-        For Each oPair As LinkLabel() In New LinkLabel()() {
+        ' The edit links show their path, kept in the Tag, or that none is defined; in each panel
+        ' they start in one column after the longest caption, whatever its length in this language.
+        Dim aPairs()() As LinkLabel = {
                 New LinkLabel() {lnkClassDir, lnkClassDirEdit}, New LinkLabel() {lnkStudCollPath, lnkStudCollPathEdit},
                 New LinkLabel() {lnkSessionFolder, lnkSessionFolderEdit}, New LinkLabel() {lnkMediaFileDir, lnkMediaFileDirEdit},
                 New LinkLabel() {lnkWebFilePath, lnkWebFilePathEdit}, New LinkLabel() {lnkAppListPath, lnkAppListPathEdit},
@@ -232,16 +233,28 @@ Partial Public Class frmPreferencies
                 New LinkLabel() {lnkExamTestFolder, lnkExamTestFolderEdit}, New LinkLabel() {lnkExamColFolder, lnkExamColFolderEdit},
                 New LinkLabel() {lnkInternetBrowser, lnkInternetBrowserEdit}, New LinkLabel() {lnkTutorPlayer, lnkTutorPlayerEdit},
                 New LinkLabel() {lnkStudentUpdatePath, lnkStudUpdPathEdit}}
+        Dim oColumns As New Dictionary(Of Control, Integer)
+        For Each oPair As LinkLabel() In aPairs
             Dim sValue As String = CStr(oPair(1).Tag)
             If String.IsNullOrEmpty(sValue) Then
                 oPair(1).Text = LOCAL.Text("PREFS_LNK_NOTDEFINED", "Not defined. Click to edit.")
             Else
                 oPair(1).Text = sValue
             End If
-            ' The path starts after its caption, whatever the caption's length in this language.
-            If oPair(1).Left < oPair(0).Right + 5 Then oPair(1).Left = oPair(0).Right + 5
+            If Not oColumns.ContainsKey(oPair(0).Parent) OrElse oColumns(oPair(0).Parent) < oPair(0).Right + 5 Then oColumns(oPair(0).Parent) = oPair(0).Right + 5
         Next
-        If lnkTutorNameEdit.Left < lblTutorName.Right + 5 Then lnkTutorNameEdit.Left = lblTutorName.Right + 5
+        For Each oPair As LinkLabel() In aPairs
+            oPair(1).Left = oColumns(oPair(0).Parent)
+        Next
+        lnkTutorNameEdit.Left = Math.Max(lnkTutorNameEdit.Left, lblTutorName.Right + 5)
+        lblThumbnailMax.Left = thumbSlider.Right
+
+        ' The video streamer in use, by the address the streamer buttons compare.
+        If APPMODEL.VideoStreamServer Is Nothing Then
+            lblSelectedStreamer.Text = ""
+        Else
+            lblSelectedStreamer.Text = CStr(APPMODEL.VideoStreamServer.Server(Streamer.Properties.Address))
+        End If
     End Sub
 
     ''' <summary>
