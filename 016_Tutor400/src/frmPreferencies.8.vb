@@ -626,7 +626,8 @@ Partial Public Class frmPreferencies
 #Region "Editing folder names"
 
     ''' <summary>
-    ''' Accepts paths starting with "\\" or having exactly one colon after a single character. For
+    ''' Accepts paths starting with "\\", paths from the root where "/" separates the folders (Mono on
+    ''' Linux), or paths having exactly one colon after a single character. For
     ''' example, "C:\Data" is accepted, while "Data" and "C:\a:b" are rejected. Only rejections show
     ''' a message.
     ''' </summary>
@@ -634,8 +635,8 @@ Partial Public Class frmPreferencies
 
         Dim astrRoot() As String
 
-        'Check if network path
-        If sPath.StartsWith("\\") Then
+        'Check if network path, or a rooted path where "/" separates the folders
+        If sPath.StartsWith("\\") OrElse (IO.Path.DirectorySeparatorChar = "/"c AndAlso sPath.StartsWith("/")) Then
             Return True
 
             'Check if valid local path
