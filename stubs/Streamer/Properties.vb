@@ -1,6 +1,7 @@
 ' Stand-in for the video streamer client library (Streamer.Properties): the keys of a streamer
 ' server's, stream's and file's property tables and of the tutor's stream setup. Names that the
-' callers use for one meaning share one value.
+' callers use for one meaning share one value. The stream setup keys have the numbers the
+' preferences form indexes the setup with (6 quality, 14 size, 16 deinterlace, 22 norm, 27 input).
 Namespace Streamer
 
     Public Enum Properties
@@ -19,13 +20,13 @@ Namespace Streamer
         SERVER_ISCONNECTED = IsConnected
         UserName
         Password
-        URI
+        URI = 40
         AppPath
         VideoCardID
         LocalStreamer
         SMIP_UDPPORT
         ' Stream and file
-        StreamType
+        StreamType = 30
         STREAM_SOURCE = StreamType
         StreamName
         STREAM_NAME = StreamName
@@ -33,15 +34,15 @@ Namespace Streamer
         Filename
         STREAM_FILENAME = Filename
         ' Stream setup
-        Quality
+        Quality = 6
         STREAM_VIDEO_QUALITY = Quality
-        Size
+        Size = 14
         STREAM_VIDEO_SIZE = Size
-        Norm
+        Norm = 22
         STREAM_NORM = Norm
-        Deinterlace
+        Deinterlace = 16
         STREAM_VIDEO_DEINTERLACE = Deinterlace
-        Input
+        Input = 27
         STREAM_VIDEO_INPUT = Input
     End Enum
 
