@@ -76,7 +76,12 @@ Public Class clsLocalization
                 Dim oInfo As New clsCultureInfo
                 With oInfo
                     .CultureID = oCulture.Name
-                    .SpecificCulture = If(oCulture.IsNeutralCulture, CultureInfo.CreateSpecificCulture(oCulture.Name).Name, oCulture.Name)
+                    .SpecificCulture = oCulture.Name
+                    Try
+                        If oCulture.IsNeutralCulture Then .SpecificCulture = CultureInfo.CreateSpecificCulture(oCulture.Name).Name
+                    Catch ex As NotImplementedException
+                        ' Mono knows no specific culture for a few neutral ones: the neutral name stands.
+                    End Try
                     .LangName = oCulture.NativeName
                     .LangNameInEnglish = oCulture.EnglishName
                     .ListName = oCulture.NativeName & " (" & oCulture.EnglishName & ")"
