@@ -81,6 +81,7 @@ Public Class clsLocalization
                         If oCulture.IsNeutralCulture Then .SpecificCulture = CultureInfo.CreateSpecificCulture(oCulture.Name).Name
                     Catch ex As NotImplementedException
                         ' Mono knows no specific culture for a few neutral ones: the neutral name stands.
+                    Catch ex As CultureNotFoundException
                     End Try
                     .LangName = oCulture.NativeName
                     .LangNameInEnglish = oCulture.EnglishName
