@@ -2,7 +2,7 @@ using System;
 using System.Diagnostics;
 using System.Threading;
 
-internal class Module1
+internal partial class Module1
  {
     [STAThreadAttribute()]
     private static int Main()
@@ -55,7 +55,6 @@ internal class Module1
         else
         {
             // Normal flow, starting application
-            System.Threading.Thread.CurrentThread.ApartmentState = System.Threading.ApartmentState.STA;
             // Blocks until the main form closes.
             System.Windows.Forms.Application.Run(new TeacherBrowser.Form1());
             if (cbMutex.WaitOne(0, false))

@@ -5,7 +5,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Runtime.InteropServices;
 using System.Resources;
-using ExternalApplicationUtil;
+using Pridelio.ExternalApplicationUtil;
 
 namespace NFrameList
 {

@@ -988,7 +988,7 @@ namespace NSessionInformation
 
 
 
-		public WebBrowser GetBrowser()
+		public WebBrowserInterfaceForm GetBrowser()
 		{
 			return browser;
 		}

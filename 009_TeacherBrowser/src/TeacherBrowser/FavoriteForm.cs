@@ -356,7 +356,7 @@ namespace TeacherBrowser
             result = new TreeNode();
             // The node text is the part between the last backslash and the last dot, so
             // "...\News\Site.url" becomes "Site".
-            i = aName.LastIndexOf("\\")+1;            
+            i = aName.LastIndexOf(Path.DirectorySeparatorChar)+1;            
             int substringLenght = aName.LastIndexOf(".") - i;
             fileName = aName.Substring(i, substringLenght);
             result.Text = fileName;
@@ -451,7 +451,7 @@ namespace TeacherBrowser
 
             try
             {
-                path = Environment.GetFolderPath(Environment.SpecialFolder.Favorites);
+                path = Module1.GetFavoritesFolder();
                 
                 paths = new string[6];               
                 paths[0] = path;
@@ -502,7 +502,7 @@ namespace TeacherBrowser
 
             aTreeNode = new TreeNode();
             
-            aTreeNode.Text = aName.Substring(aName.LastIndexOf("\\")+1);
+            aTreeNode.Text = aName.Substring(aName.LastIndexOf(Path.DirectorySeparatorChar)+1);
 
             GC.KeepAlive(this);
             return aTreeNode;
@@ -600,9 +600,9 @@ namespace TeacherBrowser
                 // the root's text, to a path relative to the Favorites folder. The root's text is
                 // the last segment of the Favorites path, so selecting the root gives "" here. For
                 // "Favorites\News\Site" the leading segment is dropped, leaving "News\Site".
-                if (Environment.GetFolderPath(Environment.SpecialFolder.Favorites).EndsWith(selectedNodeFullPath) == tmpIsDefault)
+                if (Module1.GetFavoritesFolder().EndsWith(selectedNodeFullPath) == tmpIsDefault)
                     selectedNodeFullPath = "";
-                else if (!selectedNodeFullPath.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.Favorites)))
+                else if (!selectedNodeFullPath.StartsWith(Module1.GetFavoritesFolder()))
                     selectedNodeFullPath = selectedNodeFullPath.Remove(0, selectedNodeFullPath.IndexOf("\\") + 1);
 
                 selectedNodeName = treeViewFavorite.SelectedNode.Text.ToString();
@@ -620,9 +620,9 @@ namespace TeacherBrowser
                 // This is the same mapping as for bookmarks: the root gives "" and
                 // "Favorites\News" gives "News". buttonNewFolder_Click and
                 // buttonDeleteFolder_Click append this to the Favorites path.
-                if (Environment.GetFolderPath(Environment.SpecialFolder.Favorites).EndsWith(selectedNodeFullPath) == tmpIsDefault)
+                if (Module1.GetFavoritesFolder().EndsWith(selectedNodeFullPath) == tmpIsDefault)
                     selectedNodeFullPath = "";
-                else if (!selectedNodeFullPath.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.Favorites)))
+                else if (!selectedNodeFullPath.StartsWith(Module1.GetFavoritesFolder()))
                     selectedNodeFullPath = selectedNodeFullPath.Remove(0, selectedNodeFullPath.IndexOf("\\") + 1);
                 
                 treeViewFavorite.SelectedNode.SelectedImageIndex = 0;
@@ -644,7 +644,7 @@ namespace TeacherBrowser
                 // becomes Favorites\News\Site.url. When that file is missing, neither the file nor
                 // the node changes and no message is shown.
                 path = selectedNodeFullPath + ".url";
-                path=Environment.GetFolderPath(Environment.SpecialFolder.Favorites) + "\\" + path;
+                path=Module1.GetFavoritesFolder() + "\\" + path;
 
                 if (File.Exists(path)==true)
                 {
@@ -687,10 +687,10 @@ namespace TeacherBrowser
             // Rebuilds the whole tree on each load. The root node stands for the Favorites folder
             // and holds the shortcuts stored directly in it.
             treeViewFavorite.Nodes.Clear();
-            curRoot = createFolderTreeNode(Environment.GetFolderPath(Environment.SpecialFolder.Favorites));
+            curRoot = createFolderTreeNode(Module1.GetFavoritesFolder());
             treeViewFavorite.Nodes.Add(curRoot);
-            UpdateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), curRoot);
-            UpdateFiles(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), curRoot);
+            UpdateDirectory(Module1.GetFavoritesFolder(), curRoot);
+            UpdateFiles(Module1.GetFavoritesFolder(), curRoot);
             treeViewFavorite.Nodes[0].Expand();
             GC.KeepAlive(this);
         }
@@ -725,7 +725,7 @@ namespace TeacherBrowser
                 {
                     folderName = RemoveIllegalFileNameChars(folderName);
 
-                    path = Environment.GetFolderPath(Environment.SpecialFolder.Favorites) + "\\" + selectedNodeFullPath;
+                    path = Module1.GetFavoritesFolder() + "\\" + selectedNodeFullPath;
                 
                     // With the root selected, selectedNodeFullPath is "", so the path already ends
                     // in a backslash and no second one is added.
@@ -786,7 +786,7 @@ namespace TeacherBrowser
                     // With the root selected, selectedNodeFullPath is "", so this path is the
                     // Favorites folder itself. The delete is recursive and removes every subfolder
                     // and shortcut below it.
-                    path = Environment.GetFolderPath(Environment.SpecialFolder.Favorites) + "\\" + selectedNodeFullPath;
+                    path = Module1.GetFavoritesFolder() + "\\" + selectedNodeFullPath;
 
                     if (Directory.Exists(path) == true)
                     {

@@ -885,8 +885,8 @@ namespace TeacherBrowser
 			}
 			menuItemOrganize.Click += new EventHandler(this.favoritesMenuOrganize_Click);
 			MainMenuItemFavorites.MenuItems.Add(menuItemOrganize);
-			UpdateDirectory(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Favorites),null);
-			UpdateFiles(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Favorites),null);			
+			UpdateDirectory(Module1.GetFavoritesFolder(),null);
+			UpdateFiles(Module1.GetFavoritesFolder(),null);			
 			GC.KeepAlive(this);
 		}
 
@@ -3583,7 +3583,7 @@ namespace TeacherBrowser
 		{	
 			MenuItem retval = null;
 			retval = new MenuItem();
-			retval.Text = aName.Substring(aName.LastIndexOf("\\")+1);
+			retval.Text = aName.Substring(aName.LastIndexOf(Path.DirectorySeparatorChar)+1);
 			GC.KeepAlive(this);
 			return retval;
 		}
@@ -3594,7 +3594,7 @@ namespace TeacherBrowser
 			int nameStart;
 			String cutName = null;
 			retval = new MenuItem();
-			nameStart = aName.LastIndexOf("\\") + 1;
+			nameStart = aName.LastIndexOf(Path.DirectorySeparatorChar) + 1;
 			MenuItem tmpMenuItem;
 			int nameLen = aName.LastIndexOf(".") - nameStart;
 			cutName = aName.Substring(nameStart,nameLen);
