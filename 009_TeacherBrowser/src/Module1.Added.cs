@@ -1,3 +1,4 @@
+// SendMessageW here stands in for Windows' SendMessageW (user32), which Mono lacks.
 using System;
 using System.IO;
 using System.Windows.Forms;

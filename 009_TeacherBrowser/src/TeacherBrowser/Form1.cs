@@ -1668,6 +1668,7 @@ namespace TeacherBrowser
 					{
 						if(((TabPage)(tabControlSessions.TabPages[j])).Tag.Equals(aSession) == trueValue)
 						{
+							tabControlSessions.Focus(); // Mono cannot remove a page that holds the focus
 							tabControlSessions.TabPages.RemoveAt(j);
 							break;
 						}
@@ -1875,9 +1876,11 @@ namespace TeacherBrowser
 			{
 				try
 				{
+					ArrangeSessions();
 					this.SuspendLayout();
 					try
 					{
+						tabControlSessions.Focus(); // Mono cannot clear pages that hold the focus
 						tabControlSessions.TabPages.Clear();
 						if(GetSessionObject("ALL") != null)
 						{
