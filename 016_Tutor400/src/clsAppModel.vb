@@ -105,12 +105,15 @@ Public Class clsAppModel
             TutorPreference.Name = LOCAL.Text("LOGIN_ANONYMOUS", "Anonymous")
             TutorPreference.ClassDirectory = ClassDirectoryForAnonymousTutor
             ClassFileType = ClassFileType.Empty
+            ClassName = ""
         End If
         If AnonymousTutor Then
             ' A missing tutor file on a fresh machine is created with the defaults.
             Dim sTutorFile As String = TutorConfPath & IO.Path.DirectorySeparatorChar & BRAND.ANONYMOUS_TUTOR_TUTORFILE
             If IO.File.Exists(sTutorFile) Then ReadTutorConfigFile(sTutorFile) Else WriteTutorConfigFile(sTutorFile)
         End If
+        ' The tutor's language is known now: every view takes its texts.
+        Controller.CultureChanged()
 
         clsAppController.PopulateStudents()
         Controller.PopulateActivities(TutorPreference.Activities, True)

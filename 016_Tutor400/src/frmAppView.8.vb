@@ -138,6 +138,7 @@ Partial Public Class frmAppView
     ''' shows when it is taller than its frame.
     ''' </summary>
     Friend Sub AppResizeClassroomPanels(ByVal bGrow As Boolean)
+        If Model Is Nothing Then Return ' the designer sizes the panels before the view has its model
         Dim iNeeded As Integer = pnlClassroomBG.Height
         If Model.Controller IsNot Nothing Then iNeeded = Math.Max(iNeeded, Model.Controller.GetBottomMostStudLocation().Y + 100)
         If bGrow OrElse iNeeded <> pnlClassroom.Height Then
