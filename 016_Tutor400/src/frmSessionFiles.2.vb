@@ -13,6 +13,9 @@ Partial Public Class frmSessionFiles
     ''' </summary>
     ''' <param name="sender">Object that callled the event handler</param>
     ''' <remarks>Updates view according to the button that is clicked</remarks>
+    ''' <summary>The tab button clicked last.</summary>
+    Private db As CmdButton.CmdButton
+
     Private Sub TabClicked(sender As Object) Handles btnAll.ButtonMouseClick
 
         Dim btnTab As CmdButton.CmdButton
@@ -569,7 +572,7 @@ Partial Public Class frmSessionFiles
         btnPreview.ButtonToolTip = LOCAL.Text("SESFILES_TTIP_PREVIEW", "Open selected files to myself") & vbNewLine & sSource
         btnLaunch.ButtonToolTip = LOCAL.Text("SESFILES_TTIP_LAUNCH", "Launch selected files to students") & vbNewLine & sSource & vbNewLine & m_sSelectedTargetText
 
-        If APPMODEL.FileLaunchMode = FileLaunchMode.Archive Then        'Launch files from = Copy and launch files from
+        If APPMODEL.FileLaunchMode = FileLaunchType.CopyAndLaunch Then        'Launch files from = Copy and launch files from
             btnLaunchFrom.ButtonToolTip = LOCAL.Text("SESFILES_TTIP_COPYLAUNCH_FROM", "Copy and Launch files from...") & vbNewLine & m_sSelectedTargetText
         Else
             btnLaunchFrom.ButtonToolTip = LOCAL.Text("SESFILES_TTIP_LAUNCH_FROM", "Launch files from...") & vbNewLine & m_sSelectedTargetText
