@@ -39,6 +39,7 @@ Public Class clsAppModel
     Public Event STSSessionChanged(ByVal a_pSession As STM.Objects.ISession, ByVal a_StateOperation As STM.Enums.StateOperation)
     Public Event ClassRoomBordersChanged()
     Public Event ClassNameChanged()
+    Public Event ModuleInfoChanged()
 #End Region
 
 #Region " Members "
@@ -49,7 +50,9 @@ Public Class clsAppModel
     Private m_oHomeWorkTarget As Object
     Private m_oBlockAppTarget As Object
     Private m_bConnected As Boolean
+    Private m_bFeedbackEnabled As Boolean
     Private m_bIconAlignView As Boolean
+    Private m_iModuleInfo As Integer
     Private m_oMessageReceiver As Object
     Private m_oMonitoredStudent As clsUser
     Private m_oMonitoredUsers As SortedList
@@ -249,6 +252,17 @@ Public Class clsAppModel
         Set(ByVal Value As Boolean)
             m_bConnected = Value
             RaiseEvent ConnectionChanged(Value)
+        End Set
+    End Property
+
+    ''' <summary>Whether the students report how well they follow (idle, confused, lost).</summary>
+    Public Property FeedbackEnabled As Boolean
+        Get
+            Return m_bFeedbackEnabled
+        End Get
+        Set(ByVal Value As Boolean)
+            m_bFeedbackEnabled = Value
+            RaiseEvent FeedbackEnabledChanged(Value)
         End Set
     End Property
 
@@ -590,6 +604,14 @@ Public Class clsAppModel
 #Region " Licensed modules "
     ''' <summary>Bit field of the licensed modules that the students are told about.</summary>
     Public Property ModuleInfo As Integer
+        Get
+            Return m_iModuleInfo
+        End Get
+        Set(ByVal Value As Integer)
+            m_iModuleInfo = Value
+            RaiseEvent ModuleInfoChanged()
+        End Set
+    End Property
     Public Property AllSessionsEnabled As Boolean = True
     Public Property SingleSessionID As Integer
     Public Property AdvancedLanguageModuleEnabled As Boolean
