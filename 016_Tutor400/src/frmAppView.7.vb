@@ -21,6 +21,14 @@ Partial Public Class frmAppView
         picResizeBottom.Visible = True
         picResizeCorner.Visible = True
         pnlClassroomBG.Visible = True
+        picLeft.Visible = True
+        picBottom.Visible = True
+        picLogo.Visible = True
+        lblMainMenuFile.Visible = True
+        lblMainMenuTools.Visible = True
+        lblMainMenuHelp.Visible = True
+        lblAppStatus.Visible = True
+        lnkCorridor.Visible = True
     End Sub
 
     ''' <summary>
