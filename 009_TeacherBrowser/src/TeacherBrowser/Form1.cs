@@ -885,8 +885,8 @@ namespace TeacherBrowser
 			}
 			menuItemOrganize.Click += new EventHandler(this.favoritesMenuOrganize_Click);
 			MainMenuItemFavorites.MenuItems.Add(menuItemOrganize);
-			UpdateDirectory(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Favorites),null);
-			UpdateFiles(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Favorites),null);			
+			UpdateDirectory(Module1.GetFavoritesFolder(),null);
+			UpdateFiles(Module1.GetFavoritesFolder(),null);			
 			GC.KeepAlive(this);
 		}
 
@@ -1668,6 +1668,7 @@ namespace TeacherBrowser
 					{
 						if(((TabPage)(tabControlSessions.TabPages[j])).Tag.Equals(aSession) == trueValue)
 						{
+							tabControlSessions.Focus(); // Mono cannot remove a page that holds the focus
 							tabControlSessions.TabPages.RemoveAt(j);
 							break;
 						}
@@ -1875,9 +1876,11 @@ namespace TeacherBrowser
 			{
 				try
 				{
+					ArrangeSessions();
 					this.SuspendLayout();
 					try
 					{
+						tabControlSessions.Focus(); // Mono cannot clear pages that hold the focus
 						tabControlSessions.TabPages.Clear();
 						if(GetSessionObject("ALL") != null)
 						{
@@ -3583,7 +3586,7 @@ namespace TeacherBrowser
 		{	
 			MenuItem retval = null;
 			retval = new MenuItem();
-			retval.Text = aName.Substring(aName.LastIndexOf("\\")+1);
+			retval.Text = aName.Substring(aName.LastIndexOf(Path.DirectorySeparatorChar)+1);
 			GC.KeepAlive(this);
 			return retval;
 		}
@@ -3594,7 +3597,7 @@ namespace TeacherBrowser
 			int nameStart;
 			String cutName = null;
 			retval = new MenuItem();
-			nameStart = aName.LastIndexOf("\\") + 1;
+			nameStart = aName.LastIndexOf(Path.DirectorySeparatorChar) + 1;
 			MenuItem tmpMenuItem;
 			int nameLen = aName.LastIndexOf(".") - nameStart;
 			cutName = aName.Substring(nameStart,nameLen);
