@@ -70,8 +70,11 @@ Public Class PreferencesTests
     <Fact>
     Public Sub TutorNameFoldersAutoscanOrderAndThumbnailSizeAreSavedInTheTutorFile()
         Dim sMedia As String = Directory.CreateDirectory(Path.Combine(m_sDir, "media")).FullName
+        Dim sSessionFiles As String = Directory.CreateDirectory(Path.Combine(m_sDir, "sessions")).FullName
         Edit("lnkTutorNameEdit", "Bea Moss")
         Edit("lnkMediaFileDirEdit", sMedia & Path.DirectorySeparatorChar)
+        TutorState.Model.FileLaunchMode = FileLaunchType.CopyAndLaunch
+        Edit("lnkSessionFolderEdit", sSessionFiles)
         Ctl(Of MenuItem)("mnuNameDesc").PerformClick()
         Dim thumbSlider As TrackBar = Ctl(Of TrackBar)("thumbSlider")
         thumbSlider.Value = thumbSlider.Maximum
@@ -79,10 +82,13 @@ Public Class PreferencesTests
 
         With ReadTutorFile()
             Assert.Equal({"Bea Moss", sMedia}, {.Name, .MediaFileFolder})
+            Assert.Equal(sSessionFiles, TutorState.Model.SessionFilesPath)
             Assert.Equal(CInt(UserSortMode.NameDESC), .AutoScanOrder)
             Assert.Equal(thumbSlider.Maximum, .ThumbNailSizeClassroom.Height)
         End With
         Assert.Equal(sMedia, Ctl(Of LinkLabel)("lnkMediaFileDirEdit").Text)
+        ' Each session has its own folder under the session files folder.
+        Assert.Equal({"A", "B", "C", "D", "E", "F", "TUTOR"}, Directory.GetDirectories(sSessionFiles).Select(AddressOf Path.GetFileName).OrderBy(Function(s) s))
         Assert.Contains("Students' names in descending order", Ctl(Of LinkLabel)("lnkAutoscanScanOrder").Text)
     End Sub
 
