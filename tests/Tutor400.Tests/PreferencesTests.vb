@@ -21,8 +21,8 @@ Public Class PreferencesTests
             .AnonymousTutor = False
             .TutorPreference = New clsTutorPreferencies With {.Name = "Ann", .ClassDirectory = m_sDir, .ConfigFileName = Path.Combine(m_sDir, "Ann.TCF")}
             .ActiveSession = .Sessions("0")
-            .Controller.OpenPreferencesView(frmPreferencies.TabID.Settings)
         End With
+        CType(Member(AppGlobal("APPVIEW"), "mnuPreferencies"), MenuItem).PerformClick()
         m_oPrefs = Application.OpenForms.OfType(Of frmPreferencies).Single()
     End Sub
 
@@ -117,6 +117,7 @@ Public Class PreferencesTests
 
     <Fact>
     Public Sub AudioOptionsAndTheTutorPlayerAreSaved()
+        Press("btnSettings")
         Click("chkMediaFileTransferMode")
         Click("chkVADCustomSettingsEnabled")
         Click("rbVADOn")
