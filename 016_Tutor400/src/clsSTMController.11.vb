@@ -584,6 +584,8 @@ Partial Public Class clsSTMController
                 If oUser.View IsNot Nothing Then oUser.View.SetRecPicture(CInt(Val(oValue)))
             Case PN_ACT_APTEST_USERID, "Activities/TEM/UserID"
                 If oValue IsNot Nothing Then oUser.TestID = CStr(oValue)
+                ' The test activity checks the IDs, as for an ID sent as a message.
+                If oUser.Session IsNot Nothing AndAlso oUser.Session.Controller.ActivityView IsNot Nothing Then oUser.Session.Controller.ActivityView.StudentIDChanged()
             Case STM.Names.License._Error
                 If oValue Is Nothing Then oUser.LicenseResult = Pridelio.Licensing.ServerClientCommon.Result.Succesful Else oUser.LicenseResult = CType(oValue, Pridelio.Licensing.ServerClientCommon.Result)
             Case Else

@@ -67,7 +67,6 @@ Public Class CmdButton
         Normal = 0
         ToggleButton = 1
 
-        PushButtonOnly = Normal
         PushButtonWithImage = Normal
         MouseClick = Normal
         SingleClick = Normal
@@ -78,6 +77,7 @@ Public Class CmdButton
         BEHAVE_PUSH = Normal
 
         Toggle = ToggleButton
+        PushButtonOnly = ToggleButton
         ToggledClicks = ToggleButton
         SemiToggleButton = ToggleButton
         StatePress = ToggleButton

@@ -1,0 +1,232 @@
+' Session A's activities as the tutor runs them from the activity list: the exam, the AP exam and
+' the TEM4 and TEM8 oral tests, and the test dialog of the TEM tests. Each step is a click on the
+' activity's panel; what the students would read is read back from the state-manager stand-in.
+' The classroom begins behind the licence check (ActivityClassroom).
+Imports System.IO
+Imports System.Linq
+Imports GUICommon.TEMActivity
+Imports Tutor400
+Imports Tutor400.Tests.ActivityClassroom
+
+<Collection("Tutor400")>
+Public Class ActivityTests
+    Implements IClassFixture(Of ActivityClassroom), IDisposable
+
+    Private ReadOnly m_oRoom As ActivityClassroom
+    Private ReadOnly m_sDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "activities-" & Guid.NewGuid().ToString("N"))).FullName
+
+    Public Sub New(ByVal oRoom As ActivityClassroom)
+        m_oRoom = oRoom
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f As Form In Application.OpenForms.OfType(Of Viewer.ViewerForm).ToList()
+            f.Dispose()
+        Next
+        Directory.Delete(m_sDir, True)
+    End Sub
+
+    Private Shared ReadOnly Property Session As clsSession
+        Get
+            Return TutorState.Model.Sessions("0")
+        End Get
+    End Property
+
+    Private Shared ReadOnly Property View As Object
+        Get
+            Return Field(Field(Session, "Controller"), "ActivityView")
+        End Get
+    End Property
+
+    Private Shared ReadOnly Property State As GUICommon.Enums.SessionStates
+        Get
+            Return CType(Field(Session, "State"), GUICommon.Enums.SessionStates)
+        End Get
+    End Property
+
+    Private Shared ReadOnly Property Students As List(Of clsUser)
+        Get
+            Return CType(Run(Field(Session, "Controller"), "GetAcceptedUsers"), SortedList(Of String, clsUser)).Values.ToList()
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Picks the activity in the session's activity list, with every activity shown, as the
+    ''' Preferences' activity boxes show them.
+    ''' </summary>
+    Private Sub Choose(ByVal iType As Integer)
+        TutorState.Model.ViewInfo = CType(&H1FFFFC, BrandPridelio.TutorCommon.ViewFlag)
+        Run(Field(Session, "Controller"), "ModuleInfoChanged")
+        Dim cbo As ComboBox = CType(Field(Field(Session, "View"), "cboxActivities"), ComboBox)
+        cbo.SelectedItem = cbo.Items.Cast(Of Object).Single(Function(a) CInt(Field(a, "Type")) = iType)
+        m_oRoom.Pump()
+        Assert.Equal(iType, CInt(Field(View, "ActivityType")))
+    End Sub
+
+    <Fact>
+    Public Sub ExamIsHandedOutFromTheCollectionFolderItsViewerWatchesAndEndClosesIt()
+        ' An exam with the list of the files it needs beside it.
+        Dim sCollect As String = Path.Combine(m_sDir, "collect")
+        File.WriteAllText(Path.Combine(m_sDir, "unit.exm"), "exam")
+        File.WriteAllText(Path.Combine(m_sDir, "unit.exm.cfg"), "pic.png")
+        File.WriteAllText(Path.Combine(m_sDir, "pic.png"), "picture")
+        Choose(clsActivity.ACT_EXAM)
+        Session.ExamFile = New FileInfo(Path.Combine(m_sDir, "unit.exm"))
+
+        OnDialog(Of frmFileCollect)(Sub(f)
+                                        Field(f, "txtCollectPath").Text = sCollect
+                                        Click(f, "btnCollect")
+                                    End Sub)
+        Click(View, "btnStartActivity")
+        m_oRoom.Pump()
+        Assert.Equal({"pic.png", "unit.exm"}, Directory.GetFiles(sCollect).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s))
+        Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
+        Dim sProgram As String = STM.Names.Workstation.Programs._Path & "/" & CStr(GetType(clsAppModel).Assembly.GetType("Tutor400.modMain").GetField("BRAND").GetValue(Nothing).DEFAULT_EXAM_EXE)
+        Assert.Equal("""" & sCollect & Path.DirectorySeparatorChar & "unit.exm""", Session.GetSTMProperty(sProgram & "/" & CMCCommon.CMCCommonDefs.RROBJ_PRGCTRL_PROP_ARGUMENTS))
+        Assert.NotEqual(0, CInt(Session.GetSTMProperty("player_locked")))
+        Dim oViewer As Viewer.ViewerForm = Application.OpenForms.OfType(Of Viewer.ViewerForm).Single()
+        Assert.Equal(sCollect & Path.DirectorySeparatorChar, Field(oViewer, "watcherPath"))
+
+        Click(View, "btnEndActivity")
+        m_oRoom.Pump()
+        Assert.Equal(GUICommon.Enums.SessionStates.Stopped, State)
+        Assert.Null(Session.GetSTMProperty(sProgram))
+        Assert.Equal(0, CInt(Session.GetSTMProperty("player_locked")))
+        ' The viewer stays, its progress still running.
+        Assert.True(oViewer.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ExamCancelledAtItsFolderDoesNotStart()
+        File.WriteAllText(Path.Combine(m_sDir, "unit.exm"), "exam")
+        Choose(clsActivity.ACT_EXAM)
+        Session.ExamFile = New FileInfo(Path.Combine(m_sDir, "unit.exm"))
+        OnDialog(Of frmFileCollect)(Sub(f)
+                                        Field(f, "txtCollectPath").Text = Path.Combine(m_sDir, "collect")
+                                        Click(f, "btnClose")
+                                    End Sub)
+        Click(View, "btnStartActivity")
+        m_oRoom.Pump()
+        Assert.Equal(GUICommon.Enums.SessionStates.Unknown, State)
+        Assert.False(Directory.Exists(Path.Combine(m_sDir, "collect")))
+        Assert.Empty(Application.OpenForms.OfType(Of Viewer.ViewerForm))
+    End Sub
+
+    <Fact>
+    Public Sub APExamTestsAudioTakesAndRecordsTheIDsThenRecordsTheExamThroughPauseAndContinue()
+        Choose(clsActivity.ACT_APTEST)
+        Dim oStud As clsUser = Students(0)
+        Assert.Equal(GUICommon.Enums.GetPlayerLockRegularActivity, CInt(oStud.GetSTMProperty("player_locked")))
+
+        Click(View, "btnTestAudio")
+        Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
+        Click(View, "btnTestAudio")
+        Assert.Equal(GUICommon.Enums.SessionStates.Stopped, State)
+
+        Click(View, "btnStudID")
+        Assert.Equal(8, CInt(oStud.GetSTMProperty("Activities/APExam/DigitCount")))
+        For i As Integer = 0 To Students.Count - 1
+            m_oRoom.StudentSets(Students(i), "Activities/APExam/UserID", "2024000" & i)
+        Next
+        Assert.Equal("20240000", oStud.TestID)
+        Assert.Equal("AskingIDDone", Field(View, "m_CurrentState").ToString)
+
+        Click(View, "btnRecordID")
+        Assert.True(CBool(oStud.GetSTMProperty("player/record")))
+        Click(View, "btnRecordID")
+        Assert.False(CBool(oStud.GetSTMProperty("player/record")))
+
+        Click(View, "btnStartActivity")
+        Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
+        Assert.True(CBool(oStud.GetSTMProperty("player/record")))
+        Click(View, "btnStartActivity")
+        Assert.Equal(GUICommon.Enums.SessionStates.Paused, State)
+        Assert.False(CBool(oStud.GetSTMProperty("player/record")))
+        Click(View, "btnStartActivity")
+        Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
+
+        ' The end collects the students' test files.
+        Dim eCollect As frmFileCollect.FileCollectType = Nothing
+        OnDialog(Of frmFileCollect)(Sub(f)
+                                        eCollect = f.CollectType
+                                        Click(f, "btnClose")
+                                    End Sub)
+        Click(View, "btnEndActivity")
+        Assert.Equal(GUICommon.Enums.SessionStates.Stopped, State)
+        Assert.Equal(frmFileCollect.FileCollectType.APTestFile, eCollect)
+        Assert.Null(oStud.GetSTMProperty("player/record"))
+    End Sub
+
+    <Fact>
+    Public Sub APExamWaitsWhileTwoStudentsGiveTheSameID()
+        Choose(clsActivity.ACT_APTEST)
+        Click(View, "btnTestAudio")
+        Click(View, "btnTestAudio")
+        Click(View, "btnStudID")
+        For i As Integer = 0 To Students.Count - 1
+            m_oRoom.StudentSets(Students(i), "Activities/APExam/UserID", "2024000" & (i Mod 3))
+        Next
+        Assert.Equal("AskingID", Field(View, "m_CurrentState").ToString)
+        m_oRoom.StudentSets(Students(3), "Activities/APExam/UserID", "20240003")
+        Assert.Equal("AskingIDDone", Field(View, "m_CurrentState").ToString)
+    End Sub
+
+    ''' <summary>
+    ''' The TEM tests take the students' IDs of 14 characters and the institute's data; their
+    ''' result database is Jet's, which Mono lacks, so the test parts stay closed.
+    ''' </summary>
+    <Theory, InlineData(clsActivity.ACT_TEM4), InlineData(clsActivity.ACT_TEM8)>
+    Public Sub TEMTestTakesIDsAndTheInstituteThenStopsAtItsResultDatabase(ByVal iType As Integer)
+        Choose(iType)
+        Click(View, "btnStudID")
+        Assert.All(Students, Sub(u) Assert.Equal("Waiting for ID...", u.TestID))
+        Assert.Equal(0, CInt(Students(0).GetSTMProperty("player_locked")))
+        For i As Integer = 0 To Students.Count - 1
+            m_oRoom.StudentSets(Students(i), "Activities/TEM/UserID", "202401010000" & i)
+        Next
+        Assert.Equal(TestState.RequestIDs, CType(Field(View, "m_CurrentState"), TestState))
+        For i As Integer = 0 To Students.Count - 1
+            m_oRoom.StudentSets(Students(i), "Activities/TEM/UserID", "2024010100000" & i)
+        Next
+        Assert.Equal(TestState.IDs_DONE, CType(Field(View, "m_CurrentState"), TestState))
+
+        ' The collection path and streamed media chosen in the preferences.
+        TutorState.Model.StudentFilesCollectionPath = m_sDir
+        TutorState.Model.StreamTutorMediaFile = True
+        Dim sFolder As String = Nothing
+        Dim lstMessages As New List(Of String)
+        OnDialog(Of frmTEMView)(Sub(f)
+                                    Field(f, "txtInstName").Text = "Uni"
+                                    Field(f, "txtExamNr").Text = "7"
+                                    sFolder = Field(f, "txtCollectPath").Text
+                                    OnMessage(lstMessages)
+                                    Click(f, "btnOK")
+                                End Sub)
+        Click(View, "btnInstituteID")
+        Assert.Equal(Path.Combine(m_sDir, "Uni_7"), sFolder)
+        Assert.True(Directory.Exists(sFolder))
+        Assert.Equal({"Initializing the database failed."}, lstMessages)
+        Assert.False(CType(Field(View, "pnlTestBG"), Control).Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub TEMRetellPlaysTheFileThenRecordsForItsRecordingTime()
+        Dim oInfo As New clsTEMInfo With {.TestState = TestState.Retell_Ready}
+        Dim lstCommands As New List(Of frmTEMView.PlayerCommand)
+        Using f As New frmTEMView With {.TEMInfo = oInfo}
+            AddHandler f.PlayerCommandChanged, Sub(c) lstCommands.Add(c)
+            OnDialog(Of frmTEMView)(Sub(d)
+                                        Click(d, "btnPlayerPlay")
+                                        Assert.False(CType(Field(d, "btnPlayerRecord"), Control).Enabled)
+                                        Click(d, "btnPlayerPlay")
+                                        Click(d, "btnPlayerRecord")
+                                        For i As Integer = 0 To oInfo.RetellRecordTime
+                                            Run(d, "tmrAction_Tick", Nothing, EventArgs.Empty)
+                                        Next
+                                    End Sub)
+            Assert.Equal(DialogResult.OK, f.ShowDialog())
+        End Using
+        Assert.Equal(New frmTEMView.PlayerCommand() {frmTEMView.PlayerCommand.StartPlay, frmTEMView.PlayerCommand.StopPlay, frmTEMView.PlayerCommand.StartRecord}, lstCommands.ToArray())
+    End Sub
+
+End Class
