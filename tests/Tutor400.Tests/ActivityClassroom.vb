@@ -116,6 +116,16 @@ Public Class ActivityClassroom
 
 #Region " The tutor's hand "
 
+    Private Shared ReadOnly m_lstWaiting As New List(Of System.Windows.Forms.Timer)
+
+    ''' <summary>Stops waiting for the windows that did not show.</summary>
+    Public Shared Sub ForgetWindows()
+        For Each tmr As System.Windows.Forms.Timer In m_lstWaiting
+            tmr.Dispose()
+        Next
+        m_lstWaiting.Clear()
+    End Sub
+
     ''' <summary>
     ''' Clicks a button of the program's, by its field name, as the tutor does: once it is enabled
     ''' (an activity's panel rests for a second after each start, pause and end).
@@ -142,6 +152,7 @@ Public Class ActivityClassroom
     ''' <summary>Does pAction to the next window that fits, once it shows: a dialog the next step opens.</summary>
     Public Shared Sub OnWindow(ByVal pFits As Func(Of Form, Boolean), ByVal pAction As Action(Of Form))
         Dim tmr As New System.Windows.Forms.Timer With {.Interval = 50}
+        m_lstWaiting.Add(tmr)
         AddHandler tmr.Tick, Sub()
                                  Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.Visible AndAlso pFits(o))
                                  If f Is Nothing Then Return

@@ -20,6 +20,7 @@ Public Class ActivityTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ForgetWindows()
         For Each f As Form In Application.OpenForms.OfType(Of Viewer.ViewerForm).ToList()
             f.Dispose()
         Next
@@ -227,6 +228,41 @@ Public Class ActivityTests
             Assert.Equal(DialogResult.OK, f.ShowDialog())
         End Using
         Assert.Equal(New frmTEMView.PlayerCommand() {frmTEMView.PlayerCommand.StartPlay, frmTEMView.PlayerCommand.StopPlay, frmTEMView.PlayerCommand.StartRecord}, lstCommands.ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' The activities that run with Start and End alone: Start starts, pauses and continues, End
+    ''' ends and collects what the activity collects. A start asks about a missing media source
+    ''' only where the activity has a source list.
+    ''' </summary>
+    <Theory>
+    <InlineData(clsActivity.ACT_MODEL_IMIT, "", "StudentAudioFile", True)>
+    <InlineData(clsActivity.ACT_ROUND_TABLE, "Current Media source selection is None! Are you sure you want to start the activity without Media source?", "", False)>
+    <InlineData(clsActivity.ACT_PRONOUNCE, "", "PronounceFiles", False)>
+    Public Sub ActivityStartsPausesContinuesAndEnds(ByVal iType As Integer, ByVal sQuestion As String, ByVal sCollected As String, ByVal bRecords As Boolean)
+        Choose(iType)
+        Dim oStud As clsUser = Students(0)
+        Dim lstMessages As New List(Of String)
+        OnMessage(lstMessages)
+        Click(View, "btnStartActivity")
+        Assert.Equal(sQuestion, String.Join("", lstMessages))
+        Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
+        Assert.Equal(If(bRecords, CObj(True), Nothing), oStud.GetSTMProperty("player/record"))
+        Click(View, "btnStartActivity")
+        Assert.Equal(GUICommon.Enums.SessionStates.Paused, State)
+        Assert.Equal("Continue", CType(Field(View, "btnStartActivity"), CmdButton.CmdButton).ButtonText)
+        Click(View, "btnStartActivity")
+        Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
+
+        Dim sCollectType As String = ""
+        OnDialog(Of frmFileCollect)(Sub(f)
+                                        sCollectType = f.CollectType.ToString
+                                        Click(f, "btnClose")
+                                    End Sub)
+        Click(View, "btnEndActivity")
+        Assert.Equal(GUICommon.Enums.SessionStates.Stopped, State)
+        Assert.Equal(sCollected, sCollectType)
+        Assert.False(CType(Field(View, "btnEndActivity"), Control).Enabled)
     End Sub
 
 End Class
