@@ -2041,7 +2041,7 @@ Public Class clsAppController
 
         End Sub
 
-        Friend Sub ModuleInfoChanged()
+        Friend Sub ModuleInfoChanged() Handles m_oModel.ModuleInfoChanged
             Dim oSes As clsSession
             Dim oUser As clsUser
             For Each oSes In Model.Sessions.Values

@@ -166,9 +166,12 @@ Partial Public Class clsClassroomControlsView
     Private Sub tmrThumbNailStartDelay_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrThumbNailStartDelay.Tick
         tmrThumbNailStartDelay.Enabled = False
         is_thumbnail = m_bDelayedStart
+        ' The students send their thumbnails to the tutor while it shows them.
         If m_oDelayedTarget Is APPMODEL Then
+            MySTM.ThumbNail(MySTM.Classroom, MYWORKSTATION, m_bDelayedStart)
             APPMODEL.ThumbNailView = m_bDelayedStart
         Else
+            MySTM.ThumbNail(m_oDelayedTarget, MYWORKSTATION, m_bDelayedStart)
             CType(m_oDelayedTarget, clsSession).ThumbNailView = m_bDelayedStart
         End If
     End Sub

@@ -15,7 +15,8 @@ Partial Public Class clsSTMController
     Private m_iMixerPlaybackVolume As Integer
     Private m_oMonitoredUser As clsUser
 
-    Private Const PN_BROWSER As String = "Browser"
+    ''' <summary>An open browser is an external application of the browser kind, as is_externalapp reads it.</summary>
+    Private Shared ReadOnly PN_BROWSER As String = Concat(ExternalApp._Path, "Browser", CInt(etUtilType.BROWSER).ToString)
     Private Const PN_BROWSER_URL As String = "Browser/URL"
     Private Const PN_INTERCOM As String = "Intercom"
     Private Const PN_MONITOR As String = "Monitor"

@@ -376,11 +376,12 @@ Public Class clsUser
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ThumbNailView = False
+        ' The student keeps its session, which the callers still count it out of
+        ' (ChangeStudentAcceptStatus).
         If m_oView IsNot Nothing Then
             m_oView.Dispose()
             m_oView = Nothing
         End If
-        m_oSession = Nothing
         m_oGroup = Nothing
     End Sub
 #End Region

@@ -81,7 +81,14 @@ Namespace STM
             Return True
         End Function
 
-        ''' <summary>Moves a user from one classroom to another: it leaves a_pFrom, then joins a_pTo.</summary>
+        ''' <summary>The student workstation's own state: False while it waits in the corridor where a tutor sent it.</summary>
+        Friend Const SELECTABLE As String = "classroom/selectable"
+
+        ''' <summary>
+        ''' Moves a user from one classroom to another: it leaves a_pFrom, then joins a_pTo. A student
+        ''' sent from a classroom to the corridor marks itself not selectable, so that no tutor takes
+        ''' it back by itself; taken from the corridor into a classroom, it is selectable again.
+        ''' </summary>
         Public Function ChangeClassRoom(ByVal a_pUser As IUser, ByVal a_pFrom As IClassRoom, ByVal a_pTo As IClassRoom) As Boolean
             Dim user As User = TryCast(a_pUser, User)
             Dim roomFrom As ClassRoom = TryCast(a_pFrom, ClassRoom)
@@ -91,6 +98,11 @@ Namespace STM
                 s.Users.Remove(user)
             Next
             roomFrom.Users.Remove(user)
+            If roomTo Is Manager.Server.Corridor AndAlso user.Type = UserType.Student Then
+                user.State.Find(SELECTABLE, True).Value = False
+            ElseIf roomFrom Is Manager.Server.Corridor Then
+                user.State.Remove(SELECTABLE)
+            End If
             Ev.Post(Sub() Ev.RaiseClassRoomUserChanged(roomFrom, user, StateOperation.state_LEFT))
             If Not roomTo.Users.Contains(user) Then roomTo.Users.Add(user)
             Ev.Post(Sub() Ev.RaiseClassRoomUserChanged(roomTo, user, StateOperation.state_JOINED))
@@ -205,9 +217,18 @@ Namespace STM
             End If
         End Sub
 
-        ''' <summary>Hands an object to the workstations of the target; they keep no record of it.</summary>
+        ''' <summary>
+        ''' Hands an object (a chat message, for one) to the student workstations of the target.
+        ''' Each keeps the last object of each kind it was handed, as its state Received/(type name).
+        ''' </summary>
         Public Function SendObject(ByVal a_pClassRoom As IClassRoom, ByVal a_pTarget As IItem, ByVal a_pObject As Object) As Boolean
-            Return TypeOf a_pClassRoom Is ClassRoom AndAlso TypeOf a_pTarget Is Item AndAlso a_pObject IsNot Nothing
+            Dim room As ClassRoom = TryCast(a_pClassRoom, ClassRoom)
+            Dim target As Item = TryCast(a_pTarget, Item)
+            If room Is Nothing OrElse target Is Nothing OrElse a_pObject Is Nothing Then Return False
+            For Each user As User In Manager.Students(target)
+                Manager.Record(room, user, "Received", a_pObject.GetType().Name, a_pObject, Nothing, StateOperation.Set)
+            Next
+            Return True
         End Function
 
         ''' <summary>Asks for the licence a_strSWID. The licence service refuses it.</summary>
