@@ -230,7 +230,10 @@ Partial Public Class clsSTMController
         APPLOG.WriteLine("<- SessionCall               ID: " & oSes.ID & "  On: " & bOn.ToString)
         If bOn Then
             Dim oPB As New STM.Objects.PropertyBag With {.Inherit = True}
-            oPB.SetProperty(PN_AUDIO_MICSOURCE, MYWORKSTATION.STMUser)
+            ' The session's audio source is the tutor, flagged as its microphone source, as
+            ' clsSession.is_session_call reads it.
+            oPB.SetProperty("Tutor", MYWORKSTATION.STMUser)
+            oPB.SetProperty(Concat("Tutor", PN_AUDIO_MICSOURCE), True)
             m_STM.AudioOperations.StartAudio(Classroom, oSes.STMSession, oPB)
         Else
             m_STM.AudioOperations.EndAudio(Classroom, oSes.STMSession)
