@@ -560,7 +560,15 @@ Public Class clsAppModel
     Public Property ScreenTransferStayOnTop As Boolean
     Public Property OnTheAirSizeExpanded As Boolean
     Public Property StudentNameSelection As StudentNameSelectionType
+    ''' <summary>The naming that Preferences chose, under the name the Change names menu reads.</summary>
     Public Property StudentNameSelectionType As BrandPridelio.TutorCommon.StudentNameSelectionType
+        Get
+            Return StudentNameSelection
+        End Get
+        Set(ByVal Value As BrandPridelio.TutorCommon.StudentNameSelectionType)
+            StudentNameSelection = Value
+        End Set
+    End Property
     Public Property StudentIdentificationSelection As StudentIdentificationSelectionType
     Public Property StreamTutorMediaFile As Boolean
     Public Property StreamCD As Boolean

@@ -35,8 +35,9 @@ Partial Public Class frmAppView
         If APPMODEL.IconAlignView Then
             ' Erases the last frame drawn by MouseMove before the icons are aligned.
             ControlPaint.DrawReversibleFrame(m_rectRubberBand, Color.Empty, FrameStyle.Dashed)
-            If APPMODEL.StudentAlignmentMode <> AlignmentMode.None Then
-                ' Align selected student icons and then clear area selection
+            If APPMODEL.StudentAlignmentMode <> AlignmentMode.MoveGroup Then
+                ' Align selected student icons and then clear area selection; moving keeps the
+                ' selection, whose icons are then dragged together
                 Model.Controller.AlignSelectedStudentIcons()
                 Model.StudentSelectionArea = New clsRectangleArea
             End If

@@ -24,6 +24,9 @@ Partial Public Class frmAppView
         picLeft.Visible = True
         picBottom.Visible = True
         picLogo.Visible = True
+        ' The brand's logo lies on the title bar, where Ctrl+Alt+click opens the hidden menu.
+        picLogo.Image = BRAND.CurrentBrand.AppLogoImage()
+        Controls.SetChildIndex(picLogo, Controls.GetChildIndex(picTitleStretch))
         lblMainMenuFile.Visible = True
         lblMainMenuTools.Visible = True
         lblMainMenuHelp.Visible = True

@@ -5,8 +5,6 @@ Partial Public Class frmAppView
 
     ''' <summary>Height kept below the classroom for the classroom controls.</summary>
     Private Const CLASSROOM_CONTROLS_HEIGHT As Integer = 60
-    ''' <summary>The menu has no entry for sound-device names; the mark is kept here.</summary>
-    Private m_mnuStudNameSoundDevice As New MenuItem
 
     Public Property Model As clsAppModel
         Get
@@ -40,9 +38,10 @@ Partial Public Class frmAppView
         End Get
     End Property
 
+    ''' <summary>PC names are numbered by the sound device where one PC seats several.</summary>
     Friend ReadOnly Property APPMENU_STUD_NAME_SOUNDDEVICE As MenuItem
         Get
-            Return m_mnuStudNameSoundDevice
+            Return mnuPCName
         End Get
     End Property
 
@@ -120,10 +119,13 @@ Partial Public Class frmAppView
         Dim iWidth As Integer = ClientSize.Width
         Dim iHeight As Integer = ClientSize.Height
         picTitleStretch.Width = iWidth
-        picAppClose.Left = iWidth - picAppClose.Width - 8
-        picAppMaximize.Left = picAppClose.Left - picAppMaximize.Width - 4
-        picAppMinimize.Left = picAppMaximize.Left - picAppMinimize.Width - 4
+        ' The buttons keep the designer's place in the title bar (their anchor would move them
+        ' down as the window grows).
+        picAppClose.Location = New Point(iWidth - picAppClose.Width - 8, 12)
+        picAppMaximize.Location = New Point(picAppClose.Left - picAppMaximize.Width - 4, 12)
+        picAppMinimize.Location = New Point(picAppMaximize.Left - picAppMinimize.Width - 4, 12)
         picBottom.SetBounds(0, iHeight - picBottom.Height, iWidth, picBottom.Height)
+        picResizeRight.SetBounds(iWidth - picResizeRight.Width, picTitleStretch.Bottom, picResizeRight.Width, picBottom.Top - picTitleStretch.Bottom)
         lblAppStatus.Top = picBottom.Top - lblAppStatus.Height
         lnkCorridor.Top = lblAppStatus.Top
         lblClassInfo.Top = lblAppStatus.Top
@@ -212,7 +214,6 @@ Partial Public Class frmAppView
     ''' <summary>Releases what the window built itself.</summary>
     Private Sub DisposeOwnObjects()
         If m_oSesTabsView IsNot Nothing Then m_oSesTabsView.Dispose()
-        m_mnuStudNameSoundDevice.Dispose()
         NotifyIconBind.Visible = False
     End Sub
 

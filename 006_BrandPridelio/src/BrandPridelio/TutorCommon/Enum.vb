@@ -320,11 +320,11 @@ Namespace BrandPridelio.TutorCommon
         PCName
         IPAddress
         LDAP
-        ''' <summary>Names numbered by the student's sound device.</summary>
-        SoundDevice
         ''' <summary>Names read from the class file.</summary>
         ClassFile
         ' Other names that callers use for these values
+        ''' <summary>The PC name, numbered by the student's sound device where one PC seats several.</summary>
+        SoundDevice = PCName
         EXISTING = UseExisting
         StudentNameExisting = UseExisting
         ASK = AskFromStudent
@@ -415,15 +415,15 @@ Namespace BrandPridelio.TutorCommon
         Idle = NotSelecting
         Ended = NotSelecting
         StudentsChanged = NotSelecting
+        StudInSession = NotSelecting
         StudentSelection = SelectingToSession
         Active = SelectingToSession
-        StudInSession = SelectingToSession
+        Multi = SelectingToSession
         StudInReceiverList = SelectingToSession
         Realtime_Media = SelectingToSession
         Started = SelectingToGroup
         FreeSelection = SelectingToGroup
         IN_PROGRESS = SelectingToGroup
-        Multi = SelectingToGroup
         HiLight = SelectingToGroup
         ScreenTransferSource = SelectingToScreenSource
         SESSTUD_SELECTION_TRANSFER = SelectingToScreenSource

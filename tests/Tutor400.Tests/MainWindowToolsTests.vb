@@ -1,0 +1,328 @@
+' The main window's title bar and resize handles, its Tools, Help and hidden menus, the corridor and
+' the selection of students with the mouse, through the window's own handlers on a classroom that
+' ClassroomBehindLicence builds behind the licence check (see there where the tests begin).
+Imports System.Diagnostics
+Imports System.Linq
+Imports BrandPridelio.TutorCommon
+Imports Tutor400
+
+<Collection("Tutor400")>
+Public Class MainWindowToolsTests
+
+    Private Shared ReadOnly Property Model As clsAppModel
+        Get
+            Return TutorState.Model
+        End Get
+    End Property
+
+    Private Shared Function Field(ByVal oTarget As Object, ByVal sName As String) As Object
+        Return ClassroomBehindLicence.Field(oTarget, sName)
+    End Function
+
+    ''' <summary>Runs a handler of the main window as its control would.</summary>
+    Private Shared Sub Click(ByVal sHandler As String)
+        TutorState.Friendly(Model.View, sHandler, Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>The icon of the state manager stand-in's student number iWs (STM.ini).</summary>
+    Private Shared Function Student(ByVal iWs As Integer) As clsUser
+        Return Model.UsersList.Values.First(Function(u) u.ComputerName = "STUDENT-0" & iWs)
+    End Function
+
+    ''' <summary>The workstation numbers of a state manager user list.</summary>
+    Private Shared Function WsIds(ByVal oList As STM.Objects.IUserList) As List(Of Integer)
+        Dim oIds As New List(Of Integer)
+        For i As Integer = 0 To oList.Count - 1
+            If oList.GetUserInterface(i).Type = STM.Enums.UserType.Student Then oIds.Add(oList.GetUserInterface(i).WsId)
+        Next
+        oIds.Sort()
+        Return oIds
+    End Function
+
+    ''' <summary>The corridor's Accept all button, then the state manager's answers.</summary>
+    Private Shared Sub AcceptAll()
+        TutorState.Friendly(Field(ClassroomBehindLicence.STMController, "fCorridor"), "btnAcceptAll_Click", Nothing, EventArgs.Empty)
+        ClassroomBehindLicence.Pump(Function() Model.UsersList.Values.Where(Function(u) u.Accepted).Count() = 4, 5000)
+    End Sub
+
+    ''' <summary>
+    ''' Drags the left button over the classroom from one point to another, given in the classroom
+    ''' panel's coordinates; the handlers read the pointer's place on the screen.
+    ''' </summary>
+    Private Shared Sub RubberBand(ByVal pFrom As Point, ByVal pTo As Point)
+        Dim oPanel As Control = CType(Field(Model.View, "pnlClassroom"), Control)
+        Dim pOrigin As New Point(Model.View.Left + Model.ClassRoomBorders.Left, Model.View.Top + Model.ClassRoomBorders.Top)
+        Cursor.Position = New Point(pOrigin.X + pFrom.X, pOrigin.Y + pFrom.Y)
+        TutorState.Friendly(Model.View, "pnlClassroom_MouseDown", oPanel, New MouseEventArgs(MouseButtons.Left, 1, pFrom.X, pFrom.Y, 0))
+        Cursor.Position = New Point(pOrigin.X + pTo.X, pOrigin.Y + pTo.Y)
+        TutorState.Friendly(Model.View, "pnlClassroom_MouseMove", oPanel, New MouseEventArgs(MouseButtons.Left, 0, pTo.X, pTo.Y, 0))
+        TutorState.Friendly(Model.View, "pnlClassroom_MouseUp", oPanel, New MouseEventArgs(MouseButtons.Left, 1, pTo.X, pTo.Y, 0))
+    End Sub
+
+    <Fact>
+    Public Sub AcceptingFromTheCorridorPutsTheStudentsInTheClassAndTheActiveSession()
+        Using New ClassroomBehindLicence
+            Click("lnkCorridor_LinkClicked")
+            Assert.True(CType(Field(ClassroomBehindLicence.STMController, "fCorridor"), Form).Visible)
+            Model.ActiveSession = Model.Sessions("2")
+            AcceptAll()
+
+            For iWs As Integer = 1 To 4
+                Assert.True(Student(iWs).Accepted)
+                Assert.Equal("2", Student(iWs).SessionID)
+            Next
+            Assert.Equal({1, 2, 3, 4}, WsIds(ClassroomBehindLicence.STMController.Classroom.UserListInterface))
+            Assert.Equal({1, 2, 3, 4}, WsIds(Model.Sessions("2").STMSession.UserListInterface))
+            Assert.Empty(WsIds(ClassroomBehindLicence.STMController.Corridor.UserListInterface))
+            Assert.Equal(0, ClassroomBehindLicence.STMController.CorridorStudents.Count)
+        End Using
+    End Sub
+
+    ''' <summary>Add selects students for the active session; the rectangle takes those it holds.</summary>
+    <Fact>
+    Public Sub RubberBandAddsTheStudentsInsideTheRectangleToTheActiveSession()
+        Using New ClassroomBehindLicence(True)
+            AcceptAll()
+            Model.ActiveSession = Model.Sessions("1")
+            Model.StudentSelectionState = StudSelectionState.Active
+            Dim pStud As Point = Student(2).Location
+            RubberBand(New Point(pStud.X + 10, pStud.Y + 10), New Point(pStud.X + 20, pStud.Y + 20))
+
+            Assert.Equal({"0", "1", "0", "0"}, {Student(1).SessionID, Student(2).SessionID, Student(3).SessionID, Student(4).SessionID})
+            Assert.Equal({2}, WsIds(Model.Sessions("1").STMSession.UserListInterface))
+            Assert.Equal({1, 3, 4}, WsIds(Model.Sessions("0").STMSession.UserListInterface))
+            Assert.False(Student(2).Hilight)
+            Assert.Equal(StudSelectionState.NotSelecting, Model.StudentSelectionState)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' In Move the rectangle's selection stays for the drag; an align button lines the selected
+    ''' icons up at once, and a rectangle drawn in an align mode aligns what it holds.
+    ''' </summary>
+    <Fact>
+    Public Sub MoveKeepsTheSelectionAndTheAlignModesLineTheSelectedIconsUp()
+        Using New ClassroomBehindLicence(True)
+            AcceptAll()
+            Student(4).Location = New Point(Student(4).Location.X, 120)
+            Click("mnuIconAlignment_Click")
+            Dim fAlign As Form = CType(Field(Model.Controller, "fIconAlign"), Form)
+            Assert.True(fAlign.Visible)
+            Assert.Equal(AlignmentMode.Move, Model.StudentAlignmentMode)
+
+            Dim pFrom As Point = Student(3).Location
+            RubberBand(New Point(pFrom.X + 10, pFrom.Y + 10), New Point(Student(4).Location.X + 20, 140))
+            Assert.Equal({False, False, True, True}, {Student(1).Hilight, Student(2).Hilight, Student(3).Hilight, Student(4).Hilight})
+
+            TutorState.Friendly(fAlign, "Button_Click", Field(fAlign, "btnTop"))
+            Assert.Equal(AlignmentMode.Top, Model.StudentAlignmentMode)
+            Assert.Equal({pFrom.Y, pFrom.Y}, {Student(3).Location.Y, Student(4).Location.Y})
+            Assert.False(Student(3).Hilight)
+
+            ' Icons that meet on one point are set apart by 10 pixels each way.
+            TutorState.Friendly(fAlign, "Button_Click", Field(fAlign, "btnLeft"))
+            RubberBand(New Point(pFrom.X + 10, pFrom.Y + 10), New Point(Student(4).Location.X + 20, pFrom.Y + 20))
+            Assert.Equal(New Point(pFrom.X, pFrom.Y), Student(3).Location)
+            Assert.Equal(New Point(pFrom.X + 10, pFrom.Y + 10), Student(4).Location)
+
+            fAlign.Close()
+            Assert.False(Model.IconAlignView)
+            Assert.Equal(AlignmentMode.None, Model.StudentAlignmentMode)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The names come from the workstation the state manager knows; the menu's mark shows the
+    ''' naming that Preferences chose.
+    ''' </summary>
+    <Fact>
+    Public Sub ChangeNamesAppliesTheChosenNaming()
+        Using New ClassroomBehindLicence
+            AcceptAll()
+            Model.SaveClassfile = False
+            Model.StudentNameSelection = StudentNameSelectionType.PCName
+            Click("mnuPCName_Click")
+            Assert.Equal("STUDENT-03", Student(3).Name)
+            Assert.Equal("STUDENT-03", Student(3).STMUser.StateListInterface.GetProperty("name"))
+            Assert.True(CType(Field(Model.View, "mnuPCName"), MenuItem).Checked)
+            Assert.True(Model.SaveClassfile)
+
+            Click("mnuIPAddress_Click")
+            Assert.Equal("127.0.0.103", Student(3).Name)
+            ' Without an LDAP name the login name stands.
+            Click("mnuLDAPUsername_Click")
+            Assert.Equal("student03", Student(3).Name)
+        End Using
+    End Sub
+
+    ''' <summary>An icon made for a waiting workstation takes its student from the corridor.</summary>
+    <Fact>
+    Public Sub AddStudentIconsAddsAnIconToTheActiveSession()
+        Using New ClassroomBehindLicence
+            Model.ActiveSession = Model.Sessions("3")
+            Click("mnuIconAdd_Click")
+            Dim fIcons As Form = CType(Field(Model.View, "m_fIconAdd"), Form)
+            CType(Field(fIcons, "txtName"), Control).Text = "Eve Adams"
+            CType(Field(fIcons, "txtPCName"), Control).Text = "PC-09"
+            TutorState.Friendly(fIcons, "btnAdd_ButtonMouseClick", New Object() {Nothing})
+            Assert.Equal("", CType(Field(fIcons, "txtName"), Control).Text)
+            CType(Field(fIcons, "txtName"), Control).Text = "Ann Lee"
+            CType(Field(fIcons, "txtPCName"), Control).Text = "STUDENT-03"
+            TutorState.Friendly(fIcons, "btnAdd_ButtonMouseClick", New Object() {Nothing})
+            ClassroomBehindLicence.Pump(Function() Model.UsersList.Values.Where(Function(u) u.Accepted).Count() = 1, 3000)
+
+            Dim oEve As clsUser = Model.UsersList.Values.First(Function(u) u.Name = "Eve Adams")
+            Assert.Equal({"PC-09", "3"}, {oEve.ComputerName, oEve.SessionID})
+            Assert.False(oEve.Accepted)
+            Dim oAnn As clsUser = Model.UsersList.Values.First(Function(u) u.ComputerName = "STUDENT-03")
+            Assert.True(oAnn.Accepted)
+            Assert.Equal({3}, WsIds(Model.Sessions("3").STMSession.UserListInterface))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckStudentSoftwareListsTheStudentsWithTheirVersions()
+        Using New ClassroomBehindLicence
+            AcceptAll()
+            Click("mnuCheckStudSW_Click")
+            Dim oList As ListView = CType(Field(Field(Model.Controller, "fUpdateSW"), "lstStudents"), ListView)
+            Assert.Equal({"STUDENT-01", "STUDENT-02", "STUDENT-03", "STUDENT-04"}, oList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+            Assert.Equal({"127.0.0.102", "student02"}, {oList.Items(1).SubItems(1).Text, oList.Items(1).SubItems(2).Text})
+            Assert.Equal(Student(2).VersionText, oList.Items(1).SubItems(3).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StudentSettingsAsksTheStudentsForTheirSoundSettings()
+        Using New ClassroomBehindLicence
+            AcceptAll()
+            Click("mnuStudSettings_Click")
+            Dim oList As ListView = CType(Field(Model.View.fStudSettings, "lstSoundSetStuds"), ListView)
+            ClassroomBehindLicence.Pump(Function() oList.Items.Count = 4, 3000)
+            Assert.Equal(4, oList.Items.Count)
+            Assert.All(oList.Items.Cast(Of ListViewItem), Sub(i) Assert.Equal("Querying...", i.SubItems(2).Text))
+            Model.View.fStudSettings.Close()
+            Assert.Null(Model.View.fStudSettings)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AskStudentNamesSendsTheQuestionToTheClass()
+        Using New ClassroomBehindLicence
+            Dim oLog As New IO.StringWriter
+            Dim oListener As New TextWriterTraceListener(oLog)
+            Trace.Listeners.Add(oListener)
+            Model.ExtremeLogging = True
+            Try
+                Click("mnuAskStudNames_Click")
+            Finally
+                Model.ExtremeLogging = False
+                Trace.Listeners.Remove(oListener)
+            End Try
+            Assert.Contains("<- SendRequestMessage to all Type: AskName", oLog.ToString())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheApplicationAndCloses()
+        Using New ClassroomBehindLicence
+            Click("mnuAbout_Click")
+            Dim fAbout As Form = CType(Field(Model.Controller, "fAboutView"), Form)
+            Assert.True(fAbout.Visible)
+            Assert.Equal(ClassroomBehindLicence.Global(Of Object)("BRAND").THISAPPLICATION_NAME, CType(Field(fAbout, "lblAppName"), Control).Text)
+            TutorState.Friendly(fAbout, "btnClose_Click", Nothing, EventArgs.Empty)
+            Assert.False(Model.AboutView)
+            Assert.True(fAbout.IsDisposed)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The system test's activity loop sets the session's state on the state manager, and the STM
+    ''' status window shows the classroom's tree.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemTestCyclesTheSessionAndSTMStatusShowsTheClassroom()
+        Using New ClassroomBehindLicence
+            AcceptAll()
+            Click("mnuSystemTest_Click")
+            Dim fTest As Form = Model.View.SystemTestWindow
+            Assert.Equal(4, CType(Field(fTest, "rtxtStuds"), Control).Text.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length)
+            CType(Field(fTest, "chkStart"), CheckBox).Checked = True
+            Assert.Equal(1, Model.ActiveSession.STMSession.StateListInterface.GetProperty("SessionState"))
+            CType(Field(fTest, "chkStart"), CheckBox).Checked = False
+            Assert.Equal(3, Model.ActiveSession.STMSession.StateListInterface.GetProperty("SessionState"))
+            fTest.Close()
+            Assert.Null(Model.View.SystemTestWindow)
+
+            Click("mnuSTMStatus_Click")
+            Dim oTree As TreeView = CType(Field(Field(Model.View, "m_fSTM"), "tView"), TreeView)
+            Dim oNames As List(Of String) = oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToList()
+            Assert.Contains("ClassRoom " & ClassroomBehindLicence.STMController.Classroom.Name, oNames)
+            Click("mnuSTMStatus_Click")
+            Assert.Null(Field(Model.View, "m_fSTM"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HiddenMenuDisablesAudiosAndMixerAndAppliesTheConnection()
+        Using New ClassroomBehindLicence
+            Click("mnuDisableAudio_Click")
+            Assert.Equal(AudioModeType.InputOnly, Model.AudioMode)
+            Assert.False(CType(Field(Field(Model.ClassroomControls, "m_oView"), "btnAllCall"), Control).Visible)
+            Click("mnuDisableMixer_Click")
+            Assert.True(ClassroomBehindLicence.STMController.MixerDisabled)
+
+            Model.ConnectionMode = ConnectionType.Slow_WLAN
+            Click("mnuApplyConnectionSettings_Click")
+            Assert.Equal(CInt(ConnectionType.Slow_WLAN), ClassroomBehindLicence.STMController.Classroom.StateListInterface.GetProperty("Workstation/Net/ConnectionMode"))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The drawn title bar moves the window, maximises and restores it; the handles resize it,
+    ''' never below its minimum, and the title bar's buttons keep their place.
+    ''' </summary>
+    <Fact>
+    Public Sub TitleBarMovesMaximisesAndTheHandlesResize()
+        Using New ClassroomBehindLicence(True)
+            Dim oView As frmAppView = Model.View
+            Dim oTitle As Object = Field(oView, "picTitleStretch")
+            Cursor.Position = New Point(300, 10)
+            TutorState.Friendly(oView, "TitleBar_MouseDown", oTitle, New MouseEventArgs(MouseButtons.Left, 1, 300, 10, 0))
+            Cursor.Position = New Point(340, 40)
+            TutorState.Friendly(oView, "TitleBar_MouseMove", oTitle, New MouseEventArgs(MouseButtons.Left, 0, 300, 10, 0))
+            TutorState.Friendly(oView, "TitleBar_MouseUp", oTitle, New MouseEventArgs(MouseButtons.Left, 1, 300, 10, 0))
+            Assert.Equal(New Point(40, 30), oView.Location)
+            Assert.Equal(New Point(40, 30), Model.Location)
+
+            TutorState.Friendly(oView, "AppButton_MouseUp", Field(oView, "picAppMaximize"), New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+            Assert.Equal(FormWindowState.Maximized, Model.WinState)
+            Assert.Equal(Screen.FromControl(oView).WorkingArea, oView.Bounds)
+            Dim oClose As Control = CType(Field(oView, "picAppClose"), Control)
+            Assert.Equal({12, oView.ClientSize.Width - 8}, {oClose.Top, oClose.Right})
+            TutorState.Friendly(oView, "picTitleStretch_DoubleClick", oTitle, EventArgs.Empty)
+            Assert.Equal(FormWindowState.Normal, Model.WinState)
+            Assert.Equal(New Rectangle(40, 30, 1100, 800), oView.Bounds)
+
+            For Each sHandle As String In {"picResizeCorner", "picResizeRight"}
+                Dim oHandle As Object = Field(oView, sHandle)
+                Cursor.Position = New Point(600, 600)
+                TutorState.Friendly(oView, "ResizeHandle_MouseDown", oHandle, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+                Cursor.Position = New Point(660, 640)
+                TutorState.Friendly(oView, "ResizeHandle_MouseMove", oHandle, New MouseEventArgs(MouseButtons.Left, 0, 1, 1, 0))
+                TutorState.Friendly(oView, "ResizeHandle_MouseUp", oHandle, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+            Next
+            Assert.Equal(New Size(1220, 840), oView.Size)
+            Assert.Equal(New Size(1220, 840), Model.Size)
+            Assert.Equal(oView.ClientSize.Width - 8, oClose.Right)
+
+            Dim oCorner As Object = Field(oView, "picResizeCorner")
+            Cursor.Position = New Point(600, 600)
+            TutorState.Friendly(oView, "ResizeHandle_MouseDown", oCorner, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+            Cursor.Position = New Point(0, 0)
+            TutorState.Friendly(oView, "ResizeHandle_MouseMove", oCorner, New MouseEventArgs(MouseButtons.Left, 0, 1, 1, 0))
+            Assert.Equal(New Size(1000, 700), oView.Size)
+        End Using
+    End Sub
+
+End Class
