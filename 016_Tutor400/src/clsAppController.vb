@@ -2311,16 +2311,17 @@ Public Class clsAppController
 
                 Select Case eFileType
 
-                    ' Unknown clears the file name, so no file is read and students are not
-                    ' repopulated.
-                    Case ClassFileType.Unknown
+                    ' The empty class has no file: the file name is cleared, so no file is read
+                    ' and students are not repopulated, and a later save asks for a name.
+                    Case ClassFileType.EmptyClass
+                        APPMODEL.ClassFileType = ClassFileType.Unknown
                         APPMODEL.ClassFileName = ""
                         APPMODEL.ClassName = ""
 
-                    Case ClassFileType.Empty
+                    Case ClassFileType.TemplateClass
                         APPMODEL.ClassFileName = sClassFile
 
-                    Case ClassFileType.Default
+                    Case ClassFileType.UserClass
                         APPMODEL.ClassFileName = sClassFile
 
                 End Select

@@ -107,7 +107,7 @@ Public Class clsAppModel
             AnonymousTutor = True
             TutorPreference.Name = LOCAL.Text("LOGIN_ANONYMOUS", "Anonymous")
             TutorPreference.ClassDirectory = ClassDirectoryForAnonymousTutor
-            ClassFileType = ClassFileType.Empty
+            ClassFileType = ClassFileType.Unknown
             ClassName = ""
         End If
         If AnonymousTutor Then

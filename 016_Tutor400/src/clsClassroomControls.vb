@@ -140,7 +140,8 @@ Public Class clsConfFiles
             di = New System.IO.DirectoryInfo(sFileName)
             If di.Exists = True Then
                 Try
-                    DirList = di.GetFiles("*." & BRAND.EXTENSION_CLASSFILE)
+                    ' The extension is matched in any letter case, as file names are on Linux.
+                    DirList = Array.FindAll(di.GetFiles(), Function(f) f.Extension.Equals("." & BRAND.EXTENSION_CLASSFILE, StringComparison.OrdinalIgnoreCase))
 
                     APPLOG.WriteLine("Looping through class files  " & di.FullName)
 

@@ -379,7 +379,9 @@ Public Class clsSessionView
         ' activity is already selected or the list is empty.
         If cboxActivities.Items.Count <> 0 Then
             If Not cboxActivities.SelectedItem Is oActivity Then
-                cboxActivities.SelectedItem = oActivity
+                ' The session holds its own copy of the listed activity, which the Text below
+                ' selects by name. Mono would clear the selection for an item not in the list.
+                If cboxActivities.Items.Contains(oActivity) Then cboxActivities.SelectedItem = oActivity
                 cboxActivities.Text = oActivity.Name
                 Return True
             Else

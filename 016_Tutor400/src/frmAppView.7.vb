@@ -77,6 +77,9 @@ Partial Public Class frmAppView
     Private Sub lblMainMenuFile_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lblMainMenuFile.MouseDown
         Dim oPoint As New Point(-1, lblMainMenuFile.Top - 2)
         mnuClassSave.Enabled = APPMODEL.SaveClassfile
+        ' The designer hides the class file's Open/Remove and Save as items.
+        mnuClassSaveAs.Visible = True
+        mnuClassOpen.Visible = True
         mnuOpenTutorPlayer.Visible = APPMODEL.TutorPlayerInstalled
         MainMenu_SetHilight(lblMainMenuFile)
         lblMainMenuFile.ContextMenu.Show(lblMainMenuFile, oPoint)

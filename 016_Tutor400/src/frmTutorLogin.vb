@@ -201,7 +201,7 @@ Public Class frmTutorLogin
       If Val(oClass.Tag) > ClassFileType.File Then
          'Empty class selected
          If Val(oClass.Tag) = ClassFileType.NewClassFromTemplate Then
-            APPMODEL.ClassFileType = ClassFileType.NewClassFromTemplate
+            APPMODEL.ClassFileType = ClassFileType.OnlyEmptyClass
             APPLOG.WriteLine("Empty class selected")
             ' On the empty class path the model gets TutorPrefs.Clone, not the field itself. The
             ' field is replaced with a new object each time a tutor is selected.

@@ -54,11 +54,11 @@ Namespace BrandPridelio.TutorCommon
         Unknown = 0
         ' Other names that callers use for these values
         ClassDirectory = Unknown
+        OnlyEmptyClass = Unknown
         [Default] = File
         ClassFile = File
         UserClass = File
         EmptyClass = Empty
-        OnlyEmptyClass = Empty
         NewClassFromTemplate = Empty
         TemplateClass = Template
         TemplateFile = Template
