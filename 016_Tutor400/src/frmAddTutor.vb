@@ -231,13 +231,14 @@ Public Class frmAddTutor
 		End Try
 
 		' Every other path ends here, so the dialog closes after a successful write, a failed
-		' write or an IOException alike.
-		Me.Dispose()
+		' write or an IOException alike. Closing, not disposing, lets Mono give the windows behind
+		' the dialog back to the user.
+		Me.Close()
 
 	End Sub
 
 	Private Sub btnCancel_ButtonMouseClick(ByVal sender As Object) Handles btnCancel.ButtonMouseClick
-		Me.Dispose()
+		Me.Close()
 	End Sub
 
 	Sub CultureChanged()

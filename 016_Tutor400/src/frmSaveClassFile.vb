@@ -203,10 +203,10 @@ Partial Public Class frmSaveClassfile
                 APPMODEL.ClassFileType = ClassFileType.ClassFile
             End If
             APPLOG.WriteLine("Class file saved as          " + fi.FullName)
-            ' The result is set before disposing so the caller sees OK; Cancel disposes without
-            ' setting one.
+            ' The result is set before closing so the caller sees OK. Closing, not disposing, lets
+            ' Mono give the windows behind the dialog back to the user.
             Me.DialogResult = DialogResult.OK
-            Me.Dispose()
+            Me.Close()
         Else 'NO -> save is canceled
             ShowWaitMessage(False)
             APPLOG.WriteLine("Saving Class file canceled")
@@ -215,7 +215,7 @@ Partial Public Class frmSaveClassfile
     End Sub
 
     Private Sub btnCancel_ButtonMouseClick(ByVal sender As Object) Handles btnCancel.ButtonMouseClick
-        Me.Dispose()
+        Me.Close()
     End Sub
     ''' <summary>
     ''' These hold the path, class name and file name from before the template box was checked, so
