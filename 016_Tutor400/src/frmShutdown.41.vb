@@ -1,11 +1,13 @@
-''' <summary>
-''' Mono's Windows Forms has no Control.LogicalToDeviceUnits (.NET 4.7): the same scaling of a
-''' length at 96 dpi to the dpi the form is shown at.
-''' </summary>
 Partial Class frmShutdown
 
+    ''' <summary>
+    ''' Scales a length given at 96 dpi to the screen's resolution. Mono's forms lack the
+    ''' framework's own LogicalToDeviceUnits, which the layout calls.
+    ''' </summary>
     Private Shadows Function LogicalToDeviceUnits(ByVal iValue As Integer) As Integer
-        Return CInt(iValue * CurrentAutoScaleDimensions.Height / 96)
+        Using g As Graphics = CreateGraphics()
+            Return CInt(iValue * g.DpiX / 96)
+        End Using
     End Function
 
 End Class
