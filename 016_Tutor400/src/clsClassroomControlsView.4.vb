@@ -178,7 +178,13 @@ Partial Public Class clsClassroomControlsView
 
     Private Sub tmrWhiteBoardStartDelay_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrWhiteBoardStartDelay.Tick
         tmrWhiteBoardStartDelay.Enabled = False
-        If m_bDelayedStart Then
+        If m_bDelayedStart AndAlso m_oDelayedTarget Is MySTM.Classroom Then
+            ' The whole class is every session, as IsAnySessionWhiteBoard and
+            ' CloseAnySessionWhiteBoard see it.
+            For Each oSes As clsSession In APPMODEL.Sessions.Values
+                If Not oSes.is_whiteboard Then MySTM.WhiteBoardStart(oSes)
+            Next
+        ElseIf m_bDelayedStart Then
             MySTM.WhiteBoardStart(m_oDelayedTarget)
         ElseIf m_oDelayedTarget Is MySTM.Classroom Then
             APPMODEL.Controller.CloseAnySessionWhiteBoard()

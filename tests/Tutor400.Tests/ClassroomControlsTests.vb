@@ -180,12 +180,14 @@ Public Class ClassroomControlsTests
     End Sub
 
     <Fact>
-    Public Sub WebBrowserOfTheWholeClassOpensOnEveryStudent()
+    Public Sub WebBrowserAndWhiteboardOfTheWholeClassOpenInEverySession()
         Press(Bar("btnAllWebBrowser"))
-        WaitFor(Function() Model.Sessions.Values.All(Function(s) s.is_externalapp(etUtilType.BROWSER)))
+        Press(Bar("btnAllWhiteBoard"))
+        WaitFor(Function() Model.Sessions.Values.All(Function(s) s.is_externalapp(etUtilType.BROWSER) AndAlso s.is_whiteboard()))
         Assert.True(m_oStudents.All(Function(s) StateOf(s.STMUser, "ExternalApp/Browser/1") IsNot Nothing))
         Press(Bar("btnAllWebBrowser"))
-        WaitFor(Function() Not Model.Sessions.Values.Any(Function(s) s.is_externalapp(etUtilType.BROWSER)))
+        Press(Bar("btnAllWhiteBoard"))
+        WaitFor(Function() Not Model.Sessions.Values.Any(Function(s) s.is_externalapp(etUtilType.BROWSER) OrElse s.is_whiteboard()))
     End Sub
 
     <Fact>
