@@ -1234,6 +1234,7 @@ Module modMain
                 If APPMODEL.ExtremeLogging Then
                     APPLOG.WriteLine("Starting Tutor-process watchdog")
                 End If
+                m_oWaitProcess = Process.Start(sFile, ProcParams.ToString)
 
                 If APPMODEL.ExtremeLogging Then
                     APPLOG.WriteLine("Tutor-process watchdog started")
@@ -1250,8 +1251,8 @@ Module modMain
     End Sub
 
     ''' <summary>
-    ''' Ends the same m_oWaitProcess that ShowWaitScreen starts. Nothing happens if that process was
-    ''' never started or has already exited.
+    ''' Ends m_oWaitProcess, the watchdog that ExecuteProcessWatchDog starts (or the wait screen that
+    ''' ShowWaitScreen starts). Nothing happens if that process was never started or has already exited.
     ''' </summary>
     Public Sub CloseProcessWatchDog()
 
