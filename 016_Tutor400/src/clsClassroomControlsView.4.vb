@@ -166,16 +166,25 @@ Partial Public Class clsClassroomControlsView
     Private Sub tmrThumbNailStartDelay_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrThumbNailStartDelay.Tick
         tmrThumbNailStartDelay.Enabled = False
         is_thumbnail = m_bDelayedStart
+        ' The students send their thumbnails to the tutor while it shows them.
         If m_oDelayedTarget Is APPMODEL Then
+            MySTM.ThumbNail(MySTM.Classroom, MYWORKSTATION, m_bDelayedStart)
             APPMODEL.ThumbNailView = m_bDelayedStart
         Else
+            MySTM.ThumbNail(m_oDelayedTarget, MYWORKSTATION, m_bDelayedStart)
             CType(m_oDelayedTarget, clsSession).ThumbNailView = m_bDelayedStart
         End If
     End Sub
 
     Private Sub tmrWhiteBoardStartDelay_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrWhiteBoardStartDelay.Tick
         tmrWhiteBoardStartDelay.Enabled = False
-        If m_bDelayedStart Then
+        If m_bDelayedStart AndAlso m_oDelayedTarget Is MySTM.Classroom Then
+            ' The whole class is every session, as IsAnySessionWhiteBoard and
+            ' CloseAnySessionWhiteBoard see it.
+            For Each oSes As clsSession In APPMODEL.Sessions.Values
+                If Not oSes.is_whiteboard Then MySTM.WhiteBoardStart(oSes)
+            Next
+        ElseIf m_bDelayedStart Then
             MySTM.WhiteBoardStart(m_oDelayedTarget)
         ElseIf m_oDelayedTarget Is MySTM.Classroom Then
             APPMODEL.Controller.CloseAnySessionWhiteBoard()
