@@ -114,7 +114,7 @@ Public Class ActivityTests
     End Sub
 
     <Fact>
-    Public Sub APExamTestsAudioTakesAndRecordsTheIDsThenRecordsTheExamThroughPauseAndContinue()
+    Public Sub APExamTestsAudioTakesRecordsAndPlaysTheIDsThenRecordsTheExamThroughPauseAndContinue()
         Choose(clsActivity.ACT_APTEST)
         Dim oStud As clsUser = Students(0)
         Assert.Equal(GUICommon.Enums.GetPlayerLockRegularActivity, CInt(oStud.GetSTMProperty("player_locked")))
@@ -136,6 +136,17 @@ Public Class ActivityTests
         Assert.True(CBool(oStud.GetSTMProperty("player/record")))
         Click(View, "btnRecordID")
         Assert.False(CBool(oStud.GetSTMProperty("player/record")))
+
+        ' The recorded IDs played back: the student whose player did not play is named.
+        Click(View, "btnPlayId")
+        Assert.Equal(0, CInt(oStud.GetSTMProperty("player/seek")))
+        For i As Integer = 0 To 2
+            m_oRoom.StudentSets(Students(i), "player/state", 3)
+        Next
+        Dim lstMessages As New List(Of String)
+        OnMessage(lstMessages)
+        Click(View, "btnPlayId")
+        Assert.EndsWith(Students(3).Name & ". Check the workstations.", String.Join("", lstMessages))
 
         Click(View, "btnStartActivity")
         Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
