@@ -17,6 +17,9 @@ Partial Public Class frmSessionFiles
         Me.Icon = APPVIEW.Icon
         Me.BackColor = BRAND.APPBG_COLOR
         m_iFileLaunchMode = APPMODEL.FileLaunchMode
+        ' The lists tell file items from folder items by the type of these two.
+        m_oFile = New IO.FileInfo(Application.ExecutablePath)
+        m_oDir = New IO.DirectoryInfo(Application.StartupPath)
 
         SetupFileList(lstTutorFiles, TUTOR_ID.ToString)
         lstTutorFiles.Dock = DockStyle.Fill
@@ -50,11 +53,22 @@ Partial Public Class frmSessionFiles
             btn.ButtonIconList = BRAND.ilstButtonIcons
             btn.Visible = False
             pnlCommonControls.Controls.Add(btn)
+            ' The toolbar closes up around the buttons that ShowControls hides.
+            AddHandler btn.VisibleChanged, AddressOf ToolbarButton_VisibleChanged
         Next
+        For Each btn As CmdButton.CmdButton In {btnCopytoSes, btnCopytoTutor}
+            btn.ButtonImageList = BRAND.ilstButton75_20
+            btn.ButtonIconList = BRAND.ilstButtonIcons
+            btn.Visible = False
+            pnlTutorControls.Controls.Add(btn)
+        Next
+        ' The settings button opens its menu while pressed down.
+        btnMenu.ButtonClickBehavior = CmdButton.CmdButton.ButtonClickBehaveType.Menu
         btnClose.ButtonImageList = BRAND.ilstButton75_20
         btnClose.Visible = False
         pnlBottom.Controls.Add(btnClose)
         pnlBottom.BackColor = BRAND.CurrentBrand.BackGroundColor
+        lblStatus.Text = ""
 
         lblSplitter.AutoSize = False
         lblSplitter.Cursor = Cursors.HSplit
@@ -67,7 +81,7 @@ Partial Public Class frmSessionFiles
     End Sub
 
     Private Function ToolbarButtons() As CmdButton.CmdButton()
-        Return New CmdButton.CmdButton() {btnAddFile, btnRemoveFile, btnCopytoSes, btnCopytoTutor, btnLaunch, btnCopyLaunch, btnLaunchFrom,
+        Return New CmdButton.CmdButton() {btnAddFile, btnRemoveFile, btnLaunch, btnCopyLaunch, btnLaunchFrom,
                                           btnPreview, btnCloseFile, btnCloseAllFiles, btnCreateDir, btnDirUp, btnHandout, btnMenu}
     End Function
 
@@ -101,38 +115,60 @@ Partial Public Class frmSessionFiles
     End Sub
 
     ''' <summary>
-    ''' Lays the window out from the top: session tabs, session files, splitter, toolbar, tutor
-    ''' files down to the status bar. The session files keep the height the splitter gave them.
+    ''' Lays the window out from the top: toolbar, session tabs and the All tab, session files,
+    ''' splitter, the copy buttons with the tutor files' caption, tutor files down to the status
+    ''' bar. The session files keep the height the splitter gave them.
     ''' </summary>
     Private Sub ResizePanels()
         Dim iWidth As Integer = Math.Max(100, Me.ClientSize.Width - 2 * xoffset)
+        pnlCommonControls.SetBounds(xoffset, yoffset, iWidth, 36)
+        LayoutToolbar()
+
         Dim x As Integer = xoffset
-        For Each btnTab As CmdButton.CmdButton In m_colButtons.Values
-            btnTab.Location = New Point(x, yoffset)
+        Dim y As Integer = pnlCommonControls.Bottom + TOOLBAR_GAP
+        Dim lstTabs As New List(Of CmdButton.CmdButton)
+        For Each oSes As clsSession In APPMODEL.Sessions.Values
+            lstTabs.Add(DirectCast(m_colButtons(oSes.ID.ToString), CmdButton.CmdButton))
+        Next
+        lstTabs.Add(btnAnywhere)
+        lstTabs.Add(btnAll)
+        For Each btnTab As CmdButton.CmdButton In lstTabs
+            btnTab.Location = New Point(x, y)
             x += btnTab.Width + 2
         Next
+        lblSessionfiles.Location = New Point(btnAll.Right + 20, y + 4)
 
-        pnlSesFiles.Location = New Point(xoffset, yoffset + TAB_HEIGHT)
+        pnlSesFiles.Location = New Point(xoffset, y + TAB_HEIGHT)
         pnlSesFiles.Width = iWidth
         m_iSesFilesHeight = pnlSesFiles.Height
-        lblSessionfiles.Location = New Point(x + 10, yoffset + 4)
 
         lblSplitter.SetBounds(xoffset, pnlSesFiles.Bottom, iWidth, 6)
 
-        pnlCommonControls.SetBounds(xoffset, lblSplitter.Bottom, iWidth, 36)
-        x = 0
+        pnlTutorControls.SetBounds(xoffset, lblSplitter.Bottom, iWidth, 28)
+        btnCopytoSes.Location = New Point(0, TOOLBAR_GAP)
+        btnCopytoTutor.Location = New Point(btnCopytoSes.Right + TOOLBAR_GAP, TOOLBAR_GAP)
+        lblTutorfiles.Location = New Point(btnCopytoTutor.Right + 20, TOOLBAR_GAP + 2)
+        pnlTutorFiles.SetBounds(xoffset, pnlTutorControls.Bottom, iWidth, Math.Max(40, pnlBottom.Top - pnlTutorControls.Bottom - yoffset))
+        btnClose.Location = New Point(xoffset, (pnlBottom.Height - btnClose.Height) \ 2)
+        pnlWait.Location = New Point((Me.ClientSize.Width - pnlWait.Width) \ 2, (Me.ClientSize.Height - pnlWait.Height) \ 2)
+
+        UpdateFileListSizes(m_sSelectedSesFilelistID)
+    End Sub
+
+    ''' <summary>
+    ''' The toolbar's shown buttons side by side, the settings menu button at its right end.
+    ''' </summary>
+    Private Sub LayoutToolbar()
+        Dim x As Integer = 0
         For Each btn As CmdButton.CmdButton In ToolbarButtons()
             btn.Location = New Point(x, TOOLBAR_GAP)
             If btn.Visible Then x += btn.Width + TOOLBAR_GAP
         Next
+        btnMenu.Left = pnlCommonControls.Width - btnMenu.Width
+    End Sub
 
-        pnlTutorControls.SetBounds(xoffset, pnlCommonControls.Bottom, iWidth, 20)
-        lblTutorfiles.Location = New Point(0, 2)
-        pnlTutorFiles.SetBounds(xoffset, pnlTutorControls.Bottom, iWidth, Math.Max(40, pnlBottom.Top - pnlTutorControls.Bottom - yoffset))
-        btnClose.Location = New Point(pnlBottom.Width - btnClose.Width - xoffset, (pnlBottom.Height - btnClose.Height) \ 2)
-        pnlWait.Location = New Point((Me.ClientSize.Width - pnlWait.Width) \ 2, (Me.ClientSize.Height - pnlWait.Height) \ 2)
-
-        UpdateFileListSizes(m_sSelectedSesFilelistID)
+    Private Sub ToolbarButton_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If m_bFormLoaded Then LayoutToolbar()
     End Sub
 
     Private Sub frmSessionFiles_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize

@@ -1988,7 +1988,13 @@ Module modMain
             For Each currProc In aProcesses
 
                 If Not IsNothing(currProc) Then
-                    Dim processName As String = currProc.ProcessName
+                    Dim processName As String
+                    Try
+                        processName = currProc.ProcessName
+                    Catch ex As InvalidOperationException
+                        ' The process ended after the list was taken.
+                        Continue For
+                    End Try
 
                     If Not IsNothing(processName) AndAlso processName.StartsWith("Student", StringComparison.CurrentCultureIgnoreCase) Then
                         userName = GetProcessUserName(currProc)

@@ -42,10 +42,14 @@ Namespace STM
             m_Hooks.Remove(New KeyValuePair(Of String, [Delegate])(a_strPath, a_pHandler))
         End Sub
 
-        ''' <summary>Tells each handler hooked to a_strPath for the kind of a_pItem that the state changed.</summary>
-        Friend Sub StateChanged(ByVal a_pRoom As ClassRoom, ByVal a_pItem As Item, ByVal a_strPath As String, ByVal a_pNode As StateNode, ByVal a_Operation As StateOperation)
+        ''' <summary>
+        ''' Tells each handler hooked to a_strPath for the kind of a_pItem that the state changed. A
+        ''' recorded request's name (a_strName, the path's last part) is one part, even when it
+        ''' holds a separator.
+        ''' </summary>
+        Friend Sub StateChanged(ByVal a_pRoom As ClassRoom, ByVal a_pItem As Item, ByVal a_strPath As String, ByVal a_pNode As StateNode, ByVal a_Operation As StateOperation, Optional ByVal a_strName As String = Nothing)
             For Each hook As KeyValuePair(Of String, [Delegate]) In m_Hooks.ToArray
-                If Not Fits(hook.Key, a_strPath) Then Continue For
+                If Not Fits(hook.Key, a_strPath, a_strName) Then Continue For
                 Dim handler As [Delegate] = hook.Value
                 If TypeOf a_pItem Is User AndAlso TypeOf handler Is STMUserPropertyChanged Then
                     Post(Sub() DirectCast(handler, STMUserPropertyChanged)(a_pRoom, DirectCast(a_pItem, User), a_strPath, a_pNode, a_Operation))
@@ -58,11 +62,17 @@ Namespace STM
         End Sub
 
         ''' <summary>True when a_strPath has as many parts as a_strPattern and each part fits.</summary>
-        Private Shared Function Fits(ByVal a_strPattern As String, ByVal a_strPath As String) As Boolean
+        Private Shared Function Fits(ByVal a_strPattern As String, ByVal a_strPath As String, ByVal a_strName As String) As Boolean
             If a_strPattern Is Nothing Then Return False
             Dim pattern As String() = a_strPattern.Split(Names._Separator(0))
-            Dim parts As String() = a_strPath.Split(Names._Separator(0))
-            If pattern.Length <> parts.Length Then Return False
+            Dim parts As New List(Of String)
+            If a_strName Is Nothing Then
+                parts.AddRange(a_strPath.Split(Names._Separator(0)))
+            Else
+                parts.AddRange(a_strPath.Substring(0, a_strPath.Length - a_strName.Length - 1).Split(Names._Separator(0)))
+                parts.Add(a_strName)
+            End If
+            If pattern.Length <> parts.Count Then Return False
             For i As Integer = 0 To pattern.Length - 1
                 If pattern(i) <> Names.Wildcards._Any AndAlso pattern(i) <> parts(i) Then Return False
             Next

@@ -147,7 +147,7 @@ Namespace STM
                     node.Find(sName, True).Value = a_pBag.GetProperty(sName)
                 Next
             End If
-            ClientEvents.StateChanged(a_pRoom, a_pItem, a_strPath & Names._Separator & a_strName, node, a_Operation)
+            ClientEvents.StateChanged(a_pRoom, a_pItem, a_strPath & Names._Separator & a_strName, node, a_Operation, a_strName)
         End Sub
 
         ''' <summary>Removes a request recorded by Record; False if it was not there.</summary>
@@ -156,7 +156,7 @@ Namespace STM
             Dim node As StateNode = If(parent Is Nothing, Nothing, parent.Child(a_strName, False))
             If node Is Nothing Then Return False
             parent.Children.Remove(node)
-            ClientEvents.StateChanged(a_pRoom, a_pItem, a_strPath & Names._Separator & a_strName, node, a_Operation)
+            ClientEvents.StateChanged(a_pRoom, a_pItem, a_strPath & Names._Separator & a_strName, node, a_Operation, a_strName)
             Return True
         End Function
 

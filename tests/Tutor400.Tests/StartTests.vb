@@ -9,6 +9,7 @@ Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports Tutor400
 
+<Collection("Tutor400")>
 Public Class StartTests
     Implements IClassFixture(Of TutorState), IDisposable
 
