@@ -929,10 +929,12 @@ Public Class frmHomeWorkView
             Else
 
                 aTmp = txtCollectionPath.Text.Split(":")
-                ' Only a single drive letter and one colon pass. "D:\Work" splits into "D" and
+                ' Only a single drive letter and one colon pass, or a path from the root where
+                ' "/" separates the folders (Mono on Linux). "D:\Work" splits into "D" and
                 ' "\Work" and is accepted; "Work" gives one part and "D:\a:b" gives three, and
                 ' both are rejected.
-                If Not aTmp.Length.Equals(2) OrElse aTmp(0).Length <> 1 Then
+                Dim bRooted As Boolean = IO.Path.DirectorySeparatorChar = "/"c AndAlso txtCollectionPath.Text.StartsWith("/")
+                If Not bRooted AndAlso (Not aTmp.Length.Equals(2) OrElse aTmp(0).Length <> 1) Then
                     MessageBox.Show(LOCAL.Text("HW_DLG_FOLDER_ERR", "Given folder cannot be accepted, because it is not an acceptable folder name!") & ControlChars.NewLine & ControlChars.NewLine & LOCAL.Text("FOLDER", "Folder:") & "  " & txtCollectionPath.Text, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
                     Return False
                 End If

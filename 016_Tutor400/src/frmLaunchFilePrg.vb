@@ -398,7 +398,8 @@ Public Class frmLaunchFilePrg
                     Exit Function
                 End If
             Else
-                sPath = System.Environment.GetEnvironmentVariable("Path").ToString
+                ' Windows reads the name in any case; elsewhere the variable is PATH.
+                sPath = System.Environment.GetEnvironmentVariable("PATH").ToString
                 If sPath.Length > 0 Then
                     Dim sStr As String()
                     sStr = sPath.Split(System.IO.Path.PathSeparator)

@@ -79,9 +79,10 @@ namespace CMCCommon
         public const string RROBJ_WKSCTRL_PROP_ALLOW_APP_LIST = "AllowAppList";
         public const string RROBJ_WKSCTRL_PROP_DENY_APP_LIST = "DenyAppList";
         public const string RROBJ_WKSCTRL_PROP_APP_MAN_MODE = "AppManMode";
-        public const string RROBJ_WKS_APP_MODE_DEFAULT = "Default";
-        public const string RROBJ_WKS_APP_MODE_ALLOW = "Allow";
-        public const string RROBJ_WKS_APP_MODE_DENY = "Deny";
+        // The application blocking modes are numbers: the block window reads them back as Integer.
+        public const int RROBJ_WKS_APP_MODE_DEFAULT = 0;
+        public const int RROBJ_WKS_APP_MODE_ALLOW = 1;
+        public const int RROBJ_WKS_APP_MODE_DENY = 2;
         public const string RROBJ_WKSEXITMETHOD_NAME_LOGOFF = "Logoff";
         public const string RROBJ_WKSEXITMETHOD_NAME_REBOOT = "Reboot";
         public const string RROBJ_WKSEXITMETHOD_NAME_SHUTDOWN = "Shutdown";

@@ -14,17 +14,28 @@ Public Class ScreensTests
 
     Private ReadOnly m_oRoom As ScreensClassroom
     Private ReadOnly m_sDir As String
+    ''' <summary>A dialog that no step answers is closed after a while and fails the test.</summary>
+    Private ReadOnly m_tmrUnanswered As New Timer With {.Interval = 5000, .Enabled = True}
+    Private m_sUnanswered As String
 
     Public Sub New(ByVal oRoom As ScreensClassroom)
         m_oRoom = oRoom
         m_sDir = Directory.CreateDirectory(Path.Combine(oRoom.Folder, Guid.NewGuid().ToString("N"))).FullName
+        AddHandler m_tmrUnanswered.Tick, Sub()
+                                             For Each fDialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                                 m_sUnanswered &= fDialog.Text & ": " & String.Join(" ", fDialog.Controls.Cast(Of Control).Select(Function(c) c.Text)) & vbLf
+                                                 fDialog.DialogResult = DialogResult.Cancel
+                                             Next
+                                         End Sub
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        m_tmrUnanswered.Dispose()
         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o IsNot Model.View AndAlso o.Visible).ToList()
             If TypeOf f Is frmSessionFiles OrElse TypeOf f Is frmBlockApp OrElse TypeOf f Is frmHomeWorkView OrElse TypeOf f Is frmLaunchFilePrg Then f.Close()
         Next
         ScreensClassroom.Events.Deliver()
+        Assert.True(m_sUnanswered Is Nothing, m_sUnanswered)
     End Sub
 
     Private Shared ReadOnly Property Model As clsAppModel
@@ -61,8 +72,7 @@ Public Class ScreensTests
         Dim sOutside As String = Path.Combine(m_sDir, "outside.txt")
         File.WriteAllText(sOutside, "x")
         Dim lstB As ListView = FileList(fFiles, "1")
-        Dim oDrop As New DataObject(DataFormats.FileDrop, New String() {sOutside})
-        TutorState.Friendly(fFiles, "ListView_DragDrop", lstB, New DragEventArgs(oDrop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        Drop(fFiles, "ListView_DragDrop", lstB, New DataObject(DataFormats.FileDrop, New String() {sOutside}))
         WaitFor(Function() File.Exists(Path.Combine(sRoot, "B", "outside.txt")))
 
         ' Removing the file from session A asks first.
@@ -86,7 +96,7 @@ Public Class ScreensTests
         TutorState.Friendly(fFiles, "ListView_GotFocus", lstTutor, EventArgs.Empty)
         Press(Ctl(Of CmdButton.CmdButton)(fFiles, "btnCopyLaunch"))
         ' The stand-in copies the file to the session's share and the session's students open it.
-        Assert.Equal({"$SHARE$SessionFiles/reading.txt"}, Documents(oSes))
+        Assert.Equal({"$SHARE$SessionFiles/reading.txt"}, States(oSes.STMSession, STM.Names.Workstation.Documents._Path))
         Dim oItem As ListViewItem = lstTutor.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "reading.txt")
         Assert.Equal("A", oItem.SubItems(4).Text.Trim)
 
@@ -100,18 +110,124 @@ Public Class ScreensTests
                                  End Sub)
         Press(Ctl(Of CmdButton.CmdButton)(fFiles, "btnCloseFile"))
         Assert.True(bSaveOffered)
-        Assert.Empty(Documents(oSes))
+        Assert.Empty(States(oSes.STMSession, STM.Names.Workstation.Documents._Path))
+    End Sub
+
+#End Region
+
+
+#Region " Block applications "
+
+    <Fact>
+    Public Sub BlockApplicationsDenyWritesTheListToTheStudents()
+        APPVIEW_Click("mnuBlockAppView")
+        Dim fBlock As frmBlockApp = Model.Controller.BlockAppView
+        Dim lstDenied As ListView = Ctl(Of ListView)(fBlock, "lstDeniedApps")
+        ' Names dragged onto the list join it unchecked; the students' own program never does.
+        Drop(fBlock, "AppsList_DragDrop", lstDenied, New DataObject(DataFormats.Text, "notepad.exe;calc.exe;Student.exe"))
+        Assert.Equal({"calc.exe", "notepad.exe"}, lstDenied.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t))
+
+        lstDenied.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "notepad.exe").Checked = True
+        Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
+        Dim sMode As String = STM.Names.Workstation.Programs._Path & STM.Names._Separator & CMCCommon.CMCCommonDefs.RROBJ_WKSCTRL_PROP_APP_MAN_MODE
+        For Each oStud As clsUser In Students
+            Assert.Equal({"notepad.exe"}, oStud.GetBlockedApps(True).Keys.Cast(Of String))
+            Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_DENY, CInt(oStud.GetSTMProperty(sMode)))
+        Next
+
+        ' Switching the mode off lets the students run everything again.
+        Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
+        Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_DEFAULT, CInt(Students.First.GetSTMProperty(sMode)))
+    End Sub
+
+#End Region
+
+#Region " Program launch "
+
+    <Fact>
+    Public Sub ProgramLaunchRecordsTheProgramOnTheStudentsKeepsTheShortcutAndCloses()
+        APPVIEW_Click("mnuFilePrgView")
+        Dim fPrg As frmLaunchFilePrg = CType(ScreensClassroom.Field(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
+        Ctl(Of TextBox)(fPrg, "txtInput").Text = "Gedit ""notes.txt"""
+        Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
+        Dim oRoom As Object = ScreensClassroom.STM.Classroom
+        Assert.Equal({"gedit.exe"}, States(oRoom, STM.Names.Workstation.Programs._Path).Where(Function(n) n.EndsWith(".exe")))
+        Dim oPrograms As STM.Objects.IStateList = DirectCast(oRoom, STM.Objects.IStateListOwner).StateListInterface.GetStateInterface(STM.Names.Workstation.Programs._Path)
+        Assert.Equal("notes.txt", CStr(oPrograms.GetProperty("gedit.exe" & STM.Names._Separator & "ARGS")))
+        Dim lstPrograms As ListView = Ctl(Of ListView)(fPrg, "lstPrograms")
+        Assert.Equal("gedit.exe", CStr(lstPrograms.Items.Cast(Of ListViewItem).Single().Tag).Split(" "c)(0))
+
+        ' The program typed is kept as a shortcut in the tutor's file when the window closes.
+        Ctl(Of TextBox)(fPrg, "txtInput").Text = "gedit"
+        TutorState.Friendly(fPrg, "lnkAddShortcut_Click", fPrg, EventArgs.Empty)
+        Assert.Equal({"gedit.exe"}, Ctl(Of ListView)(fPrg, "ListView1").Items.Cast(Of ListViewItem).Select(Function(i) CStr(i.Tag)))
+
+        ' Closing all ends the program on the students.
+        Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnCloseAll"))
+        Assert.DoesNotContain("gedit.exe", States(oRoom, STM.Names.Workstation.Programs._Path))
+        Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnClose"))
+        Assert.Equal({"gedit.exe"}, Model.TutorPreference.ProgramShortcuts.Values.Cast(Of String))
+        Assert.Contains("gedit.exe", File.ReadAllText(Path.Combine(Model.TutorConfPath, BRAND_File())))
+    End Sub
+
+#End Region
+
+#Region " Homework "
+
+    <Fact>
+    Public Sub HomeworkHandsOutAllowsReturningAndEndsIt()
+        Model.HomeWorkTarget = ScreensClassroom.STM.Classroom
+        Dim fHw As frmHomeWorkView = Model.Controller.HomeWorkView
+        Dim sFile As String = Path.Combine(m_sDir, "task.txt")
+        File.WriteAllText(sFile, "x")
+        Drop(fHw, "lstFiles_DragDrop", Ctl(Of ListView)(fHw, "lstFiles"), New DataObject(DataFormats.FileDrop, New String() {sFile}))
+        Dim oRoom As Object = ScreensClassroom.STM.Classroom
+        Assert.Equal({sFile}, States(oRoom, STM.Names.Workstation.Handouts._Path))
+        Assert.Equal({sFile}, Ctl(Of ListView)(fHw, "lstFiles").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+
+        ' Allow returning: the folder is made and shared, and every student is told where to return.
+        Dim sCollect As String = Path.Combine(m_sDir, "returned")
+        Ctl(Of CheckBox)(fHw, "chkOpenFolder").Checked = False
+        Ctl(Of TextBox)(fHw, "txtCollectionPath").Text = sCollect
+        Press(Ctl(Of CmdButton.CmdButton)(fHw, "btnCollect"))
+        Assert.True(Directory.Exists(sCollect))
+        For Each oStud As clsUser In Students
+            Assert.Equal("Share_HomeworkCollect", CStr(oStud.GetSTMProperty("Homework")))
+        Next
+
+        ' Ending it takes the return folder away from the students.
+        Press(Ctl(Of CmdButton.CmdButton)(fHw, "btnCollect"))
+        Assert.Null(Students.First.GetSTMProperty("Homework"))
     End Sub
 
 #End Region
 
 #Region " Helpers "
 
-    ''' <summary>The documents the stand-in keeps open on the session's students.</summary>
-    Private Shared Function Documents(ByVal oSes As clsSession) As String()
-        Dim oDocs As STM.Objects.IStateList = DirectCast(oSes.STMSession, STM.Objects.IStateListOwner).StateListInterface.GetStateInterface(STM.Names.Workstation.Documents._Path)
-        If oDocs Is Nothing Then Return {}
-        Return Enumerable.Range(0, oDocs.Count).Select(Function(i) CStr(oDocs.GetStateListInterface(i).Type)).ToArray()
+    ''' <summary>The names the stand-in keeps below sPath for the item (the requests recorded on it).</summary>
+    Private Shared Function States(ByVal oItem As Object, ByVal sPath As String) As String()
+        Dim oList As STM.Objects.IStateList = DirectCast(oItem, STM.Objects.IStateListOwner).StateListInterface.GetStateInterface(sPath)
+        If oList Is Nothing Then Return {}
+        Return Enumerable.Range(0, oList.Count).Select(Function(i) CStr(oList.GetStateListInterface(i).Type)).ToArray()
+    End Function
+
+    Private Shared ReadOnly Property Students As IEnumerable(Of clsUser)
+        Get
+            Return Model.UsersList.Values.Where(Function(u) u.Accepted)
+        End Get
+    End Property
+
+    ''' <summary>A menu item of the main window clicked.</summary>
+    Private Shared Sub APPVIEW_Click(ByVal sItem As String)
+        ' The window's load puts the item in its menu.
+        If ScreensClassroom.Field(Model.View, sItem) Is Nothing Then TutorState.Friendly(Model.View, "AddProgramMenuItems", Model.View, EventArgs.Empty)
+        Dim mnu As MenuItem = CType(ScreensClassroom.Field(Model.View, sItem), MenuItem)
+        mnu.PerformClick()
+        ScreensClassroom.Events.Deliver()
+    End Sub
+
+    Private Shared Function BRAND_File() As String
+        Return CStr(CType(ScreensClassroom.Global("BRAND"), Object).ANONYMOUS_TUTOR_TUTORFILE)
     End Function
 
     Private Shared Function FileList(ByVal fFiles As frmSessionFiles, ByVal sID As String) As ListView
@@ -122,6 +238,12 @@ Public Class ScreensTests
     Private Shared Function Ctl(Of T)(ByVal oForm As Object, ByVal sName As String) As T
         Return CType(ScreensClassroom.Field(oForm, sName), T)
     End Function
+
+    ''' <summary>The data dropped on the list, as its drop handler takes it.</summary>
+    Private Shared Sub Drop(ByVal oForm As Form, ByVal sHandler As String, ByVal lst As ListView, ByVal oData As DataObject)
+        TutorState.Friendly(oForm, sHandler, lst, New DragEventArgs(oData, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        ScreensClassroom.Events.Deliver()
+    End Sub
 
     Private Shared Sub SelectItem(ByVal lst As ListView, ByVal sText As String)
         For Each oItem As ListViewItem In lst.Items
@@ -145,8 +267,11 @@ Public Class ScreensTests
                                  Dim fDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
                                  If fDialog Is Nothing Then Return
                                  tmr.Dispose()
-                                 If oSetUp IsNot Nothing Then oSetUp(fDialog)
-                                 fDialog.DialogResult = eResult
+                                 Try
+                                     If oSetUp IsNot Nothing Then oSetUp(fDialog)
+                                 Finally
+                                     If eResult <> DialogResult.None OrElse fDialog.Visible Then fDialog.DialogResult = If(eResult = DialogResult.None, DialogResult.Cancel, eResult)
+                                 End Try
                              End Sub
         tmr.Start()
     End Sub
