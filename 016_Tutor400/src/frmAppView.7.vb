@@ -24,6 +24,9 @@ Partial Public Class frmAppView
         picLeft.Visible = True
         picBottom.Visible = True
         picLogo.Visible = True
+        ' The brand's logo lies on the title bar, where Ctrl+Alt+click opens the hidden menu.
+        picLogo.Image = BRAND.CurrentBrand.AppLogoImage()
+        Controls.SetChildIndex(picLogo, Controls.GetChildIndex(picTitleStretch))
         lblMainMenuFile.Visible = True
         lblMainMenuTools.Visible = True
         lblMainMenuHelp.Visible = True
@@ -77,6 +80,9 @@ Partial Public Class frmAppView
     Private Sub lblMainMenuFile_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lblMainMenuFile.MouseDown
         Dim oPoint As New Point(-1, lblMainMenuFile.Top - 2)
         mnuClassSave.Enabled = APPMODEL.SaveClassfile
+        ' The designer hides the class file's Open/Remove and Save as items.
+        mnuClassSaveAs.Visible = True
+        mnuClassOpen.Visible = True
         mnuOpenTutorPlayer.Visible = APPMODEL.TutorPlayerInstalled
         MainMenu_SetHilight(lblMainMenuFile)
         lblMainMenuFile.ContextMenu.Show(lblMainMenuFile, oPoint)
