@@ -510,17 +510,16 @@ Partial Public Class clsSTMController
         Return MYWORKSTATION.is_video_streaming(sStreamName)
     End Function
 
-    ''' <summary>A streamer server given in the settings joins the known servers.</summary>
+    ''' <summary>
+    ''' A streamer server given in the settings is watched by the state manager, which reports it
+    ''' with its state, sources, streams and files (Streamer_eventStreamerServersReceived).
+    ''' </summary>
     Private Sub AddServerAddress(ByVal sAddress As String, ByVal sUser As String, ByVal sPassword As String)
-        Dim oServer As New CMCCommon.StreamerServer
-        oServer.Server(Streamer.Properties.ADDRESS) = sAddress
-        oServer.Server(Streamer.Properties.IP) = sAddress
-        oServer.Server(Streamer.HttpTexts.Properties.Username) = sUser
-        oServer.Server(Streamer.HttpTexts.Properties.Password) = sPassword
-        APPMODEL.Controller.StreamServerFound(oServer)
+        m_STM.StreamerOperations.AddServer(sAddress, sUser, sPassword)
     End Sub
 
     Public Sub RemoveServerAddress(ByVal sAddress As String)
+        m_STM.StreamerOperations.RemoveServer(sAddress)
         If APPMODEL.AliveStreamServers.ContainsKey(sAddress) Then APPMODEL.AliveStreamServers.Remove(sAddress)
     End Sub
 

@@ -169,6 +169,10 @@ Namespace STM
             RaiseEvent eventMarkerClosed()
         End Sub
 
+        Friend Sub RaiseStreamerServersReceived(ByVal a_pServers As CMCCommon.StreamerServer())
+            RaiseEvent eventStreamerServersReceived(a_pServers)
+        End Sub
+
         Friend Sub RaiseApplicationListReceived(ByVal a_pFrom As IUser, ByVal a_pList As CMCCommon.CMCApplicationList)
             RaiseEvent eventApplicationListReceived(a_pFrom, a_pList)
         End Sub

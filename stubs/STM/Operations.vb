@@ -361,6 +361,38 @@ Namespace STM
             Return Manager.RemoveState(room, target, Names.Streamer._Path, StateOperation.Delete)
         End Function
 
+        ''' <summary>Watches the streamer server at a_strAddress; the watched servers are reported.</summary>
+        Public Sub AddServer(ByVal a_strAddress As String, ByVal a_strUser As String, ByVal a_strPassword As String)
+            If Not Manager.Server.WatchedStreamers.Contains(a_strAddress) Then Manager.Server.WatchedStreamers.Add(a_strAddress)
+            GetServers()
+        End Sub
+
+        Public Sub RemoveServer(ByVal a_strAddress As String)
+            Manager.Server.WatchedStreamers.Remove(a_strAddress)
+        End Sub
+
+        ''' <summary>
+        ''' Reports each watched server by eventStreamerServersReceived. One listed in STM.ini answers:
+        ''' alive, with its name and its two sources, live video and stored files, and no stream or
+        ''' file yet. Any other gives no answer: it is reported not alive.
+        ''' </summary>
+        Public Sub GetServers()
+            Dim servers As New List(Of CMCCommon.StreamerServer)
+            For Each sAddress As String In Manager.Server.WatchedStreamers
+                Dim server As New CMCCommon.StreamerServer
+                Dim sName As String = sAddress
+                Dim bAlive As Boolean = Manager.Server.Streamers.TryGetValue(sAddress, sName)
+                server.Server(Streamer.Properties.ServerAddress) = sAddress
+                server.Server(Streamer.Properties.ServerName) = If(bAlive, sName, sAddress)
+                server.Server(Streamer.Properties.IsAlive) = bAlive
+                server.Server(Streamer.Properties.IsConnected) = bAlive
+                If bAlive Then server.Sources = {Streamer.HttpTexts.Values.Source.Live, Streamer.HttpTexts.Properties.File}
+                servers.Add(server)
+            Next
+            ' The servers answer while the request is made, so the list is there when it returns.
+            Ev.RaiseStreamerServersReceived(servers.ToArray())
+        End Sub
+
         ''' <summary>Where this workstation's own streamer keeps its configuration.</summary>
         Public Sub SetLocalStreamerConfigFilePath(ByVal a_strPath As String)
             m_strConfigFilePath = a_strPath

@@ -183,6 +183,10 @@ Namespace STM
 
         Friend ReadOnly Rooms As New List(Of ClassRoom)
         Friend Corridor As ClassRoom
+        ''' <summary>The video streamer servers that answer: address to server name.</summary>
+        Friend ReadOnly Streamers As New Dictionary(Of String, String)
+        ''' <summary>The streamer servers the client asked to hear about, by address.</summary>
+        Friend ReadOnly WatchedStreamers As New List(Of String)
 
         Friend Function Room(ByVal a_strName As String, ByVal a_bCreate As Boolean) As ClassRoom
             Dim found As ClassRoom = Rooms.Find(Function(r) r.Name = a_strName)
@@ -206,8 +210,9 @@ Namespace STM
 
         ''' <summary>
         ''' Reads STM.ini beside the program: "corridor=NAME" names the room that every tutor joins,
-        ''' and each "student=number;domain;computer;login;IP;MAC" line is a student workstation
-        ''' that is connected to it. Lines starting with # are comments.
+        ''' each "student=number;domain;computer;login;IP;MAC" line is a student workstation
+        ''' that is connected to it and each "streamer=address;name" line a video streamer server
+        ''' that answers. Lines starting with # are comments.
         ''' </summary>
         Friend Sub Load()
             If Corridor IsNot Nothing Then Return
@@ -225,6 +230,9 @@ Namespace STM
                         If f.Length < 6 Then Continue For
                         Dim info As New UserInfo With {.ComputerName = f(2), .DnsName = f(2), .UserName = f(3), .IP = f(4), .MAC = f(5)}
                         If Corridor IsNot Nothing Then Corridor.Users.Add(NewUser(UserType.Student, CInt(f(0)), f(1), info, "STUDY_STUDENT"))
+                    Case "streamer"
+                        Dim f As String() = sValue.Split(";"c)
+                        If f.Length >= 2 Then Streamers(f(0)) = f(1)
                 End Select
             Next
         End Sub

@@ -202,6 +202,44 @@ Public Class ScreensTests
 
 #End Region
 
+#Region " Video stream "
+
+    <Fact>
+    Public Sub VideoStreamSelectFindsTheStreamerAndCreatesALiveStream()
+        Dim oSettings As clsAppSettings = CType(ScreensClassroom.Global("APPSETTINGS"), clsAppSettings)
+        Dim fSettingsFile As FieldInfo = GetType(clsAppSettings).GetField("m_sAppSettingFilename", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim sSettingsFile As String = CStr(fSettingsFile.GetValue(oSettings))
+        fSettingsFile.SetValue(oSettings, Path.Combine(m_sDir, "Tutor.Settings"))
+        Try
+            ' The streamer chosen in Preferences, and one that is not there.
+            oSettings.AddStreamer("127.0.0.1", "", "", False)
+            oSettings.AddStreamer("127.0.0.9", "", "", True)
+            oSettings.SelectedStreamerAddress = "127.0.0.1"
+
+            ' Opened as the session's media source opens it.
+            Dim fSelect As New frmVideoStreamSelect With {.Target = Model.ActiveSession}
+            Model.VideoStreamSelectView = fSelect
+            Answer(DialogResult.None, Sub(f) Press(Ctl(Of CmdButton.CmdButton)(f, "btnOK")))
+            Assert.Equal(DialogResult.OK, fSelect.ShowDialog())
+            Model.VideoStreamSelectView = Nothing
+
+            Assert.Equal("Classroom streamer", CStr(Model.VideoStreamServer.Server(Streamer.Properties.ServerName)))
+            Assert.True(CBool(TutorState.Friendly(Model.Controller, "IsVideoServerReady", Model.VideoStreamServer)))
+            With Model.ActiveSession.SelectedVideoStream
+                Assert.True(CBool(.Item(ScreensClassroom.STM.STREAM_NEWLIVESTREAM)))
+                Assert.StartsWith(Model.TutorPreference.Name & " ", CStr(.Item(ScreensClassroom.STM.STREAM_GUINAME)))
+            End With
+
+            ' A streamer that does not answer is no ready server.
+            Answer(DialogResult.No)
+            Assert.False(CBool(TutorState.Friendly(Model.Controller, "IsVideoServerReady", Model.AliveStreamServers("127.0.0.9"))))
+        Finally
+            fSettingsFile.SetValue(oSettings, sSettingsFile)
+        End Try
+    End Sub
+
+#End Region
+
 #Region " Helpers "
 
     ''' <summary>The names the stand-in keeps below sPath for the item (the requests recorded on it).</summary>
