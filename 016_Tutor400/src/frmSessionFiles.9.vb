@@ -95,7 +95,8 @@ Partial Public Class frmSessionFiles
     End Sub
 
     ''' <summary>
-    ''' A file list: name, size, type, modification time and the sessions it is launched to.
+    ''' A file list: name, size, type, modification time and the sessions it is launched to. Its
+    ''' names are edited only while a new folder is named (StartListItemEdit).
     ''' </summary>
     Private Shared Sub SetupFileList(ByVal lst As ListView, ByVal sTag As String)
         lst.Tag = sTag
@@ -103,7 +104,6 @@ Partial Public Class frmSessionFiles
         lst.FullRowSelect = True
         lst.HideSelection = False
         lst.AllowDrop = True
-        lst.LabelEdit = True
         lst.Visible = False
         If lst.Columns.Count = 0 Then
             lst.Columns.Add(LOCAL.Text("SESFILES_COL_NAME", "Name"), 200)

@@ -113,8 +113,19 @@ Public Class ScreensTests
         Assert.Empty(States(oSes.STMSession, STM.Names.Workstation.Documents._Path))
     End Sub
 
-#End Region
+    <Fact>
+    Public Sub SessionFilesHandoutGoesToTheSessionsStudents()
+        Dim fFiles As frmSessionFiles = OpenSessionFiles("sheet.txt")
+        Dim lstTutor As ListView = Ctl(Of ListView)(fFiles, "lstTutorFiles")
+        SelectItem(lstTutor, "sheet.txt")
+        TutorState.Friendly(fFiles, "ListView_GotFocus", lstTutor, EventArgs.Empty)
+        Ctl(Of MenuItem)(fFiles, "mnuAddToHandouts").PerformClick()
+        ScreensClassroom.Events.Deliver()
+        Assert.Equal({Path.Combine(m_sDir, "files", "TUTOR", "sheet.txt")}, States(Model.Sessions("0").STMSession, STM.Names.Workstation.Handouts._Path))
+        Assert.Empty(States(Model.Sessions("1").STMSession, STM.Names.Workstation.Handouts._Path))
+    End Sub
 
+#End Region
 
 #Region " Block applications "
 
