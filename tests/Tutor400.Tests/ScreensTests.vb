@@ -151,6 +151,46 @@ Public Class ScreensTests
         Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_DEFAULT, CInt(Students.First.GetSTMProperty(sMode)))
     End Sub
 
+    ''' <summary>A program running on the students cannot be denied, and a denied one cannot be launched.</summary>
+    <Fact>
+    Public Sub LaunchedProgramsAreNotDeniedAndDeniedOnesNotLaunched()
+        Dim oRoom As Object = ScreensClassroom.STM.Classroom
+        APPVIEW_Click("mnuFilePrgView")
+        Dim fPrg As frmLaunchFilePrg = CType(ScreensClassroom.Field(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
+        Ctl(Of TextBox)(fPrg, "txtInput").Text = "calc"
+        Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
+
+        APPVIEW_Click("mnuBlockAppView")
+        Dim fBlock As frmBlockApp = Model.Controller.BlockAppView
+        Dim lstDenied As ListView = Ctl(Of ListView)(fBlock, "lstDeniedApps")
+        Drop(fBlock, "AppsList_DragDrop", lstDenied, New DataObject(DataFormats.Text, "calc.exe;notepad.exe"))
+        Dim oCalc As ListViewItem = lstDenied.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "calc.exe")
+        Dim oNotepad As ListViewItem = lstDenied.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "notepad.exe")
+        Dim sMode As String = STM.Names.Workstation.Programs._Path & STM.Names._Separator & CMCCommon.CMCCommonDefs.RROBJ_WKSCTRL_PROP_APP_MAN_MODE
+        Try
+            oCalc.Checked = True
+            Dim iAsked As Integer
+            Answer(DialogResult.OK, Sub(f) iAsked += 1)
+            Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
+            Assert.Equal(1, iAsked)
+            Assert.NotEqual(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_DENY, CInt(Students.First.GetSTMProperty(sMode)))
+
+            oCalc.Checked = False
+            oNotepad.Checked = True
+            Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
+            Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_DENY, CInt(Students.First.GetSTMProperty(sMode)))
+            Ctl(Of TextBox)(fPrg, "txtInput").Text = "notepad"
+            Answer(DialogResult.OK, Sub(f) iAsked += 1)
+            Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
+            Assert.Equal(2, iAsked)
+            Assert.DoesNotContain("notepad.exe", States(oRoom, STM.Names.Workstation.Programs._Path))
+        Finally
+            oNotepad.Checked = False
+            If Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny").ButtonState = CmdButton.CmdButton.ButtonStateType.Down Then Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
+            Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnCloseAll"))
+        End Try
+    End Sub
+
 #End Region
 
 #Region " Program launch "
@@ -312,9 +352,14 @@ Public Class ScreensTests
     ''' <summary>The next dialog that shows is answered with eResult, after oSetUp has set its choices.</summary>
     Private Shared Sub Answer(ByVal eResult As DialogResult, Optional ByVal oSetUp As Action(Of Form) = Nothing)
         Dim tmr As New Timer With {.Interval = 50}
+        Dim fSeen As Form = Nothing
         AddHandler tmr.Tick, Sub()
+                                 ' Answered at the tick after it shows, once its modal loop has begun.
                                  Dim fDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
-                                 If fDialog Is Nothing Then Return
+                                 If fDialog Is Nothing OrElse fDialog IsNot fSeen Then
+                                     fSeen = fDialog
+                                     Return
+                                 End If
                                  tmr.Dispose()
                                  Try
                                      If oSetUp IsNot Nothing Then oSetUp(fDialog)
