@@ -15,7 +15,8 @@ Partial Public Class clsSTMController
     Private m_iMixerPlaybackVolume As Integer
     Private m_oMonitoredUser As clsUser
 
-    Private Const PN_BROWSER As String = "Browser"
+    ''' <summary>An open browser is an external application of the browser kind, as is_externalapp reads it.</summary>
+    Private Shared ReadOnly PN_BROWSER As String = Concat(ExternalApp._Path, "Browser", CInt(etUtilType.BROWSER).ToString)
     Private Const PN_BROWSER_URL As String = "Browser/URL"
     Private Const PN_INTERCOM As String = "Intercom"
     Private Const PN_MONITOR As String = "Monitor"
@@ -229,7 +230,10 @@ Partial Public Class clsSTMController
         APPLOG.WriteLine("<- SessionCall               ID: " & oSes.ID & "  On: " & bOn.ToString)
         If bOn Then
             Dim oPB As New STM.Objects.PropertyBag With {.Inherit = True}
-            oPB.SetProperty(PN_AUDIO_MICSOURCE, MYWORKSTATION.STMUser)
+            ' The session's audio source is the tutor, flagged as its microphone source, as
+            ' clsSession.is_session_call reads it.
+            oPB.SetProperty("Tutor", MYWORKSTATION.STMUser)
+            oPB.SetProperty(Concat("Tutor", PN_AUDIO_MICSOURCE), True)
             m_STM.AudioOperations.StartAudio(Classroom, oSes.STMSession, oPB)
         Else
             m_STM.AudioOperations.EndAudio(Classroom, oSes.STMSession)
