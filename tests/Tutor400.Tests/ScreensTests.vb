@@ -12,14 +12,12 @@ Imports Tutor400
 Public Class ScreensTests
     Implements IClassFixture(Of ScreensClassroom), IDisposable
 
-    Private ReadOnly m_oRoom As ScreensClassroom
     Private ReadOnly m_sDir As String
     ''' <summary>A dialog that no step answers is closed after a while and fails the test.</summary>
     Private ReadOnly m_tmrUnanswered As New Timer With {.Interval = 5000, .Enabled = True}
     Private m_sUnanswered As String
 
     Public Sub New(ByVal oRoom As ScreensClassroom)
-        m_oRoom = oRoom
         m_sDir = Directory.CreateDirectory(Path.Combine(oRoom.Folder, Guid.NewGuid().ToString("N"))).FullName
         AddHandler m_tmrUnanswered.Tick, Sub()
                                              For Each fDialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso f.Visible).ToList()
