@@ -153,7 +153,7 @@ Public Class ScreensTests
     <Fact>
     Public Sub LaunchedProgramsAreNotDeniedAndDeniedOnesNotLaunched()
         Dim oRoom As Object = ScreensClassroom.STM.Classroom
-        APPVIEW_Click("mnuFilePrgView")
+        OpenProgramLaunch()
         Dim fPrg As frmLaunchFilePrg = CType(ScreensClassroom.Field(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
         Ctl(Of TextBox)(fPrg, "txtInput").Text = "calc"
         Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
@@ -195,7 +195,7 @@ Public Class ScreensTests
 
     <Fact>
     Public Sub ProgramLaunchRecordsTheProgramOnTheStudentsKeepsTheShortcutAndCloses()
-        APPVIEW_Click("mnuFilePrgView")
+        OpenProgramLaunch()
         Dim fPrg As frmLaunchFilePrg = CType(ScreensClassroom.Field(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
         Ctl(Of TextBox)(fPrg, "txtInput").Text = "Gedit ""notes.txt"""
         Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
@@ -310,6 +310,12 @@ Public Class ScreensTests
         If ScreensClassroom.Field(Model.View, sItem) Is Nothing Then TutorState.Friendly(Model.View, "AddProgramMenuItems", Model.View, EventArgs.Empty)
         Dim mnu As MenuItem = CType(ScreensClassroom.Field(Model.View, sItem), MenuItem)
         mnu.PerformClick()
+        ScreensClassroom.Events.Deliver()
+    End Sub
+
+    ''' <summary>Nothing in the program's menus opens Program launch: it opens when the model gets a target.</summary>
+    Private Shared Sub OpenProgramLaunch()
+        Model.FilePrgTarget = ScreensClassroom.STM.Classroom
         ScreensClassroom.Events.Deliver()
     End Sub
 
