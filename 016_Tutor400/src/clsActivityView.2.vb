@@ -575,12 +575,12 @@ Partial Public MustInherit Class clsActivityView
                     Session.is_PausedByCall = False
             End Select
         Else
-            ' Only a pause made by this method is undone; the session returns to the state saved
-            ' at pause time.
+            ' Only a pause made by this method is undone; the session returns to the state and the
+            ' recording line saved at pause time.
             If Session.is_PausedByCall = False Then Exit Sub
             Session.State = tmpRecSessionState
             Session.is_PausedByCall = False
-            tmpRecLine = MySTM.MixerRecordingLine
+            MySTM.MixerRecordingLine = tmpRecLine
         End If
     End Sub
 

@@ -88,7 +88,7 @@ Partial Public MustInherit Class clsActivityView
     End Sub
 
     Private Sub m_oSession_SelectedStudentChanged() Handles m_oSession.SelectedStudentChanged
-        SelectedStudentChanged(Session.SelectedStudent)
+        SessionStudentSelected()
     End Sub
 
     Private Sub m_oSession_StudentSelectionStateChanged() Handles m_oSession.StudentSelectionStateChanged
@@ -113,7 +113,11 @@ Partial Public MustInherit Class clsActivityView
         is_tts_source = iID = AUDIOSOURCES.AUDIOSOURCETYPE_TTS
         If lblSelectedMedia IsNot Nothing AndAlso oSource IsNot Nothing Then lblSelectedMedia.Text = oSource.Name
         If btnTTSSettings IsNot Nothing Then btnTTSSettings.Visible = is_tts_source
-        If picMediaControlsBG IsNot Nothing Then picMediaControlsBG.Visible = is_cd_source Or is_dvd_source
+        ' The player's controls stand in the panel only for a CD or DVD.
+        If picMediaControlsBG IsNot Nothing Then
+            If is_cd_source Or is_dvd_source Then picActBG.Controls.Add(picMediaControlsBG) Else picActBG.Controls.Remove(picMediaControlsBG)
+            picMediaControlsBG.Visible = is_cd_source Or is_dvd_source
+        End If
     End Sub
 
     ''' <summary>Hook for a view that follows the active session; the base does nothing.</summary>
@@ -151,6 +155,8 @@ Partial Public MustInherit Class clsActivityView
     Public Overridable Sub Initialize()
         Dim cbo As ComboBox = Session.View.cboxActivities
         ttip = New ToolTip
+        m_oSessionAudioFile = New clsFileLaunchInfo
+        m_sCurrentTutorPlayerFile = ""
         picActBG = New PictureBox With {.BackColor = Color.Transparent, .Visible = True}
         Session.View.picSesBG.Controls.Add(picActBG)
         picActBG.Location = New Point(cbo.Left, cbo.Top + cbo.Height + 5)
@@ -169,7 +175,6 @@ Partial Public MustInherit Class clsActivityView
         btnTTSSettings = AddButton(picActBG.Width - LabelLeft - BRAND.ilstButton75_20.ImageSize.Width, lblSelectedMedia.Bottom + 2)
         btnTTSSettings.Visible = False
         picMediaControlsBG = New PictureBox With {.Location = New Point(LabelLeft, lblSelectedMedia.Bottom + 2), .Size = New Size(picActBG.Width - 2 * LabelLeft, 24), .Visible = False}
-        picActBG.Controls.Add(picMediaControlsBG)
         btnCDPlay = AddButton(0, 0)
         picMediaControlsBG.Controls.Add(btnCDPlay)
         lblCDTrack = New Label With {.AutoSize = True, .BackColor = Color.White, .Location = New Point(btnCDPlay.Right + 4, 4)}
@@ -232,7 +237,7 @@ Partial Public MustInherit Class clsActivityView
     End Function
 
     Private Sub cboxMediaSources_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
-        If cboxMediaSources.SelectedItem IsNot Nothing AndAlso Session IsNot Nothing Then Session.AudioSource = CType(cboxMediaSources.SelectedItem, clsAudioSource)
+        If cboxMediaSources.SelectedItem IsNot Nothing AndAlso Session IsNot Nothing Then SourceSelected(CType(cboxMediaSources.SelectedItem, clsAudioSource))
     End Sub
 
     Friend Overridable Sub CultureChanged()
@@ -256,6 +261,7 @@ Partial Public MustInherit Class clsActivityView
             picActBG.Dispose()
         End If
         If m_frmTTSSettings IsNot Nothing Then m_frmTTSSettings.Dispose()
+        If picMediaControlsBG IsNot Nothing Then picMediaControlsBG.Dispose()
         m_oSession = Nothing
     End Sub
 

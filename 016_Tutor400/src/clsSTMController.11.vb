@@ -223,16 +223,21 @@ Partial Public Class clsSTMController
         Next
     End Sub
 
-    ''' <summary>The tutor speaks to one session: the tutor becomes its microphone source.</summary>
+    ''' <summary>
+    ''' The tutor speaks to one session: the tutor becomes its microphone source. The session's
+    ''' activity pauses while the call lasts.
+    ''' </summary>
     Public Sub SessionCall(ByVal oSes As clsSession, ByVal bOn As Boolean)
         If oSes Is Nothing OrElse oSes.STMSession Is Nothing Then Return
         APPLOG.WriteLine("<- SessionCall               ID: " & oSes.ID & "  On: " & bOn.ToString)
         If bOn Then
+            oSes.Controller.PauseActivity(True)
             Dim oPB As New STM.Objects.PropertyBag With {.Inherit = True}
             oPB.SetProperty(PN_AUDIO_MICSOURCE, MYWORKSTATION.STMUser)
             m_STM.AudioOperations.StartAudio(Classroom, oSes.STMSession, oPB)
         Else
             m_STM.AudioOperations.EndAudio(Classroom, oSes.STMSession)
+            oSes.Controller.PauseActivity(False)
         End If
     End Sub
 

@@ -28,12 +28,27 @@ Partial Public Class clsSTMController
                 If APPMODEL.Sessions.ContainsKey(sId) Then
                     m_STM.CommonOperations.AddUserToSession(Classroom, a_pSession, MYWORKSTATION.STMUser)
                 ElseIf APPMODEL.Groups.ContainsKey(sId) Then
-                    CType(APPMODEL.Groups.Item(sId), clsGroup).STMSession = a_pSession
+                    ' The group's members join its session; a group removed before its session
+                    ' was created has its session removed now.
+                    Dim oGroup As clsGroup = CType(APPMODEL.Groups.Item(sId), clsGroup)
+                    oGroup.STMSession = a_pSession
+                    If oGroup.DeleteWhenCreated Then
+                        RemoveSession(a_pSession)
+                    Else
+                        For Each oUser As clsUser In oGroup.Users.Values
+                            AddStudentToGroupSession(oUser, oGroup)
+                        Next
+                    End If
+                Else
+                    APPMODEL.RaiseSTSSessionChanged(a_pSession, a_StateOperation)
                 End If
             Case STM.Enums.StateOperation.state_DELETED
                 If APPMODEL.Sessions.ContainsKey(sId) Then
                     CType(APPMODEL.Sessions.Item(sId), clsSession).STMSession = Nothing
                     m_bSessionsReady = False
+                    APPMODEL.AreSessionsAvailable = False
+                ElseIf Not APPMODEL.Groups.ContainsKey(sId) Then
+                    APPMODEL.RaiseSTSSessionChanged(a_pSession, a_StateOperation)
                 End If
         End Select
     End Sub
@@ -64,6 +79,7 @@ Partial Public Class clsSTMController
                 Next
                 m_bSessionsReady = True
                 APPLOG.WriteLine("Sessions ready")
+                APPMODEL.AreSessionsAvailable = True
                 JoinPostponedStudents(Classroom)
             End If
         ElseIf a_StateOperation = STM.Enums.StateOperation.state_LEFT Then

@@ -329,6 +329,9 @@ Public Class clsSessionController
                 ' updated list.
                 Model.UserCount = Model.Users.Count 'TRIGERS STUDENTCOUNT CHANGED EVENT.
                 APPMODEL.Controller.UserAdd(oStud)
+                If m_ActView IsNot Nothing Then
+                    m_ActView.StudentJoinedSession(oStud)
+                End If
             Else
                 APPLOG.WriteLine("Student NOT added to session ID: " & oStud.ID.ToString & "  Student was already populated.")
                 'TEMPORARILY USED TO KEEP STUDENT IN SESSION WHEN SUPER GROUP CHECKED/UNCHECKED.

@@ -132,7 +132,7 @@ Public Class CmdButton
     Public Sub New()
         MyBase.New()
         SetStyle(ControlStyles.Selectable, False)
-        SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw, True)
+        SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw Or ControlStyles.SupportsTransparentBackColor, True)
         TabStop = False
         Size = New Size(75, 20)
     End Sub

@@ -9,6 +9,7 @@ Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports Tutor400
 
+<Collection("Tutor400")>
 Public Class StartTests
     Implements IClassFixture(Of TutorState), IDisposable
 
@@ -157,6 +158,7 @@ Public Class TutorState
             Dim aParts() As String = sGlobal.Split(" "c)
             m_tMain.GetField(aParts(0)).SetValue(Nothing, Activator.CreateInstance(m_tMain.Assembly.GetType("Tutor400." & aParts(1)), True))
         Next
+        Model.OSVersion = CType(If(Environment.OSVersion.Version.Major >= 6, 6, 5), BrandPridelio.TutorCommon.WinOSVersion)
         [Global]("APPSETTINGS").Initialize()
         [Global]("LOCAL").Initialize()
         [Global]("AUDIOSOURCES").Initialize()

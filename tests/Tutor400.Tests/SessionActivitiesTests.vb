@@ -1,0 +1,328 @@
+' The session tab's activities as the tutor runs them in a connected classroom: each one starts,
+' pauses, continues and ends, and the students' state manager state follows.
+Imports System.Linq
+Imports System.Threading
+Imports GUICommon.Enums
+Imports Tutor400
+
+<Collection("Tutor400")>
+Public Class SessionActivitiesTests
+    Implements IClassFixture(Of SessionActivitiesClassroom)
+
+    Private Shared Room As SessionActivitiesClassroom
+
+    Public Sub New(ByVal oRoom As SessionActivitiesClassroom)
+        Room = oRoom
+    End Sub
+
+    Private Const LOCKED As Integer = 16777199
+
+    Private Shared ReadOnly Property Ses As clsSession
+        Get
+            Return TutorState.Model.Sessions("1")
+        End Get
+    End Property
+
+    <Fact>
+    Public Sub ListeningComprehensionStartsPausesContinuesAndEndsWithTheTutorAsSource()
+        Room.Run(Sub()
+            Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension)
+            SelectSource(oView, 2)
+            Click(oView, "btnStartActivity")
+            Assert.Equal({1, LOCKED}, {SessionState(), CInt(Student(1).GetSTMProperty("player_locked"))})
+            ' The tutor's voice reaches the students through the voice channel.
+            Assert.Same(MyWorkstationUser(), Student(1).GetSTMProperty("Audio/ActivitySource"))
+            Click(oView, "btnStartActivity")
+            Assert.Equal(2, SessionState())
+            Assert.Null(Student(1).GetSTMProperty("Audio/ActivitySource"))
+            Click(oView, "btnStartActivity")
+            Assert.Equal(1, SessionState())
+            Click(oView, "btnEndActivity")
+            Assert.Equal(3, SessionState())
+            Assert.Null(Student(1).GetSTMProperty("Audio/ActivitySource"))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SelfAccessFreesThePlayersAnActivityLocked()
+        Room.Run(Sub()
+            Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension)
+            SelectSource(oView, 2)
+            Click(oView, "btnStartActivity")
+            Choose(GUIActivityTypes.ActivitySelfAccess)
+            Assert.Equal(0, CInt(Student(2).GetSTMProperty("player_locked")))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TelephoneRecordsTheCallsAndCollectsThemAtTheEnd()
+        Room.Run(Sub()
+            Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityPhone)
+            CType(Reach.Get(oView, "chkRecordDiscussion"), CheckBox).Checked = True
+            Click(oView, "btnStartActivity")
+            Assert.Equal(1, SessionState())
+            Assert.Equal({LOCKED Xor 32, 1}, {CInt(Student(3).GetSTMProperty("player_locked")), CInt(Student(3).GetSTMProperty("activity_record_mode"))})
+            Assert.True(CBool(Student(3).GetSTMProperty("TelephoneAutoAnswer")))
+            Click(oView, "btnStartActivity")
+            Assert.Equal(2, SessionState())
+            Click(oView, "btnStartActivity")
+            Assert.Equal(1, SessionState())
+            Dim sCollected As String = Collect(Sub() Click(oView, "btnEndActivity"))
+            Assert.Equal({3, 0}, {SessionState(), CInt(Student(3).GetSTMProperty("player_locked"))})
+            Assert.Null(Ses.GetSTMProperty("activity_record_mode"))
+            Assert.Equal("StudentAudioFile 4 1", sCollected)
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub InterpretingRecordsTheStudentsAndTheProgramWhileRunning()
+        Room.Run(Sub()
+            ' Its first source is the tutor.
+            Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityInterpreting)
+            Click(oView, "btnStartActivity")
+            Assert.Equal(1, SessionState())
+            Assert.Equal({True, True}, {CBool(Student(1).GetSTMProperty("player/record")), CBool(Student(1).GetSTMProperty("player/record/voip"))})
+            Click(oView, "btnStartActivity")
+            Assert.Equal(2, SessionState())
+            Assert.False(CBool(Student(1).GetSTMProperty("player/record")))
+            Assert.Null(Student(1).GetSTMProperty("player/record/voip"))
+            Click(oView, "btnStartActivity")
+            Assert.Equal({True, True}, {CBool(Student(1).GetSTMProperty("player/record")), CBool(Student(1).GetSTMProperty("player/record/voip"))})
+            Assert.Equal("StudentAudioFile 4 1", Collect(Sub() Click(oView, "btnEndActivity")))
+            Assert.Equal(3, SessionState())
+            Assert.Null(Student(1).GetSTMProperty("player/record"))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ConferenceInterpretingGivesRolesAndOpensTheDelegatesDiscussion()
+        Room.Run(Sub()
+            Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityInterpretingSTS)
+            Assert.Equal(3, CInt(Student(1).GetSTMProperty("STS/Role")))
+            ' No interpreter, no start.
+            Assert.False(CType(Reach.Get(oView, "btnStartActivity"), Control).Enabled)
+            Click(oView, "btnSelectInterpreters")
+            ClickStudent(1)
+            Click(oView, "btnSelectInterpreters")
+            Click(oView, "btnSelectDelegates")
+            ClickStudent(3)
+            ClickStudent(4)
+            Click(oView, "btnSelectDelegates")
+            Assert.Equal({1, 3, 2, 2}, {1, 2, 3, 4}.Select(Function(i) CInt(Student(i).GetSTMProperty("STS/Role"))))
+            Assert.Equal({1, 0}, {CInt(Student(1).GetSTMProperty("STS/InterpreterNum")), CInt(Student(2).GetSTMProperty("STS/InterpreterNum"))})
+            Click(oView, "btnStartActivity")
+            Assert.Equal(1, SessionState())
+            Assert.Equal(LOCKED Xor 32, CInt(Student(2).GetSTMProperty("player_locked")))
+            ' The delegates talk with each other; the interpreter is recorded.
+            Assert.Equal({False, False}, {CBool(Student(3).GetSTMProperty("Audio/" & CMCCommon.CMCCommonDefs.CMC_AUDIO_MIC_MUTE)), CBool(Student(4).GetSTMProperty("STS/DelegateMute"))})
+            Assert.True(CBool(Student(1).GetSTMProperty("player/record/voip")))
+            Click(oView, "btnStartActivity")
+            Assert.Equal(2, SessionState())
+            Assert.Null(Student(3).GetSTMProperty("Audio/" & CMCCommon.CMCCommonDefs.CMC_AUDIO_MIC_MUTE))
+            Click(oView, "btnStartActivity")
+            Assert.Equal(1, SessionState())
+            Collect(Sub() Click(oView, "btnEndActivity"))
+            Assert.Equal(3, SessionState())
+            Assert.Null(Student(4).GetSTMProperty("STS/DelegateMute"))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DiscussionOpensTheAudioOfEachGroup()
+        Room.Run(Sub()
+            Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityDiscussion)
+            CType(Reach.Get(oView, "rbFixedGroupSize"), RadioButton).Checked = True
+            CType(Reach.Get(oView, "txtGroupSize"), TextBox).Text = "2"
+            CType(Reach.Get(oView, "chkRecordDiscussion"), CheckBox).Checked = True
+            Click(oView, "btnFixed")
+            Dim oGroup As clsGroup = CType(Reach.Get(Student(1), "Group"), clsGroup)
+            Assert.Same(oGroup, Reach.Get(Student(2), "Group"))
+            Assert.NotSame(oGroup, Reach.Get(Student(3), "Group"))
+            Click(oView, "btnStartActivity")
+            Assert.Equal(1, SessionState())
+            Assert.Equal({True, True}, {1, 4}.Select(Function(i) CBool(Student(i).GetSTMProperty("Audio/Discussion"))))
+            Assert.True(CBool(Student(1).GetSTMProperty("Audio/Record")))
+            Click(oView, "btnStartActivity")
+            Assert.Equal(2, SessionState())
+            Assert.Null(Student(1).GetSTMProperty("Audio/Discussion"))
+            Click(oView, "btnStartActivity")
+            Assert.True(CBool(Student(4).GetSTMProperty("Audio/Discussion")))
+            ' One student's file of each group holds the group's recording.
+            Assert.Equal("GroupAudioFile 2 1", Collect(Sub() Click(oView, "btnEndActivity")))
+            Assert.Equal(3, SessionState())
+            Assert.Null(Student(4).GetSTMProperty("Audio/Discussion"))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub VideoPairingStartsTheWebcamsOfEachPair()
+        Room.Run(Sub()
+            Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityVideoVocabulary)
+            CType(Reach.Get(oView, "txtGroupSize"), TextBox).Text = "2"
+            Click(oView, "btnFixed")
+            Assert.Same(Reach.Get(Student(3), "Group"), Reach.Get(Student(4), "Group"))
+            Click(oView, "btnStartActivity")
+            Assert.Equal(1, SessionState())
+            Assert.Equal({True, True}, {1, 3}.Select(Function(i) CBool(Student(i).GetSTMProperty("Webcam"))))
+            Assert.True(CBool(Student(3).GetSTMProperty("Audio/Discussion")))
+            Collect(Sub() Click(oView, "btnEndActivity"))
+            Assert.Equal(3, SessionState())
+            Assert.Null(Student(3).GetSTMProperty("Webcam"))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheStudentClickedWhileChoosingTheSourceIsTheSessionsSource()
+        Room.Run(Sub()
+            Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension)
+            SelectSource(oView, 3)
+            Assert.False(CType(Reach.Get(oView, "btnStartActivity"), Control).Enabled)
+            ClickStudent(2)
+            Assert.Same(Student(2), Reach.Get(Ses, "AudioSourceUser"))
+            Assert.Equal("student02", CType(Reach.Get(oView, "lblSelectedMedia"), Label).Text)
+            Click(oView, "btnStartActivity")
+            Assert.Same(Student(2).STMUser, Student(1).GetSTMProperty("Audio/ActivitySource"))
+            Click(oView, "btnEndActivity")
+        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A call pauses a running activity and its end continues it: the recording line in use when
+    ''' the call began comes back, here the line another session's external source needs.
+    ''' </summary>
+    <Fact>
+    Public Sub ACallPausesTheActivityAndItsEndGivesBackTheRecordingLine()
+        Room.Run(Sub()
+            Dim oOther As clsSession = TutorState.Model.Sessions("2")
+            TutorState.Model.Controller.ChangeStudentSession(Student(4), "1", "2")
+            Try
+                Dim oCalled As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension, oOther)
+                SelectSource(oCalled, 2)
+                Click(oCalled, "btnStartActivity")
+                Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension)
+                SelectSource(oView, 7)
+                Click(oView, "btnStartActivity")
+                Dim oSTM As Object = Reach.Global("MySTM")
+                Assert.Equal(1, CInt(oSTM.MixerRecordingLine))
+                oSTM.SessionCall(oOther, True)
+                Assert.Equal({2, 0}, {SessionState(oOther), CInt(oSTM.MixerRecordingLine)})
+                Assert.Same(MyWorkstationUser(), oOther.GetSTMProperty("Audio/MicSource"))
+                ' While the call lasts, the activity neither continues nor ends.
+                Assert.False(CType(Reach.Get(oCalled, "btnStartActivity"), Control).Enabled)
+                oSTM.SessionCall(oOther, False)
+                Assert.Equal({1, 1}, {SessionState(oOther), CInt(oSTM.MixerRecordingLine)})
+                Click(oCalled, "btnEndActivity")
+                Click(oView, "btnEndActivity")
+            Finally
+                TutorState.Model.Controller.ChangeStudentSession(Student(4, oOther), "2", "1")
+            End Try
+        End Sub)
+    End Sub
+
+    ''' <summary>A student who comes into a session takes part in its activity.</summary>
+    <Fact>
+    Public Sub AStudentMovedIntoTheSessionJoinsItsActivity()
+        Room.Run(Sub()
+            Choose(GUIActivityTypes.ActivityInterpretingSTS)
+            Dim oStud As clsUser = Student(4)
+            TutorState.Model.Controller.ChangeStudentSession(oStud, "1", "0")
+            Assert.Null(oStud.GetSTMProperty("STS/Role"))
+            TutorState.Model.Controller.ChangeStudentSession(oStud, "0", "1")
+            Assert.Equal(3, CInt(oStud.GetSTMProperty("STS/Role")))
+        End Sub)
+    End Sub
+
+    Private Sub ClickStudent(ByVal iID As Integer)
+        Reach.Get(Student(iID), "View").Student_MouseDown(Nothing, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Room.Events.Deliver()
+    End Sub
+
+    ''' <summary>The collect dialog that an action opens: its type and students, once it collected.</summary>
+    Private Function Collect(ByVal aAction As Action) As String
+        Dim sCollected As String = Nothing
+        Dim tmr As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler tmr.Tick, Sub()
+                                 For Each f As Form In Application.OpenForms
+                                     If TypeOf f Is frmFileCollect AndAlso f.Visible Then
+                                         tmr.Stop()
+                                         CType(Reach.Get(f, "btnCollect"), Button).PerformClick()
+                                         Dim lst As ListView = CType(Reach.Get(f, "lstStudents"), ListView)
+                                         sCollected = CType(f, frmFileCollect).CollectType.ToString & " " & lst.Items.Count & " " & CInt(CType(lst.Items(0).Tag, clsUser).GetSTMProperty("player/collect/command"))
+                                         CType(Reach.Get(f, "btnClose"), Button).PerformClick()
+                                         Exit For
+                                     End If
+                                 Next
+                             End Sub
+        tmr.Start()
+        Try
+            aAction()
+        Finally
+            tmr.Dispose()
+        End Try
+        Return sCollected
+    End Function
+
+    Private Shared Function SessionState(Optional ByVal oSes As clsSession = Nothing) As Integer
+        Return CInt(If(oSes, Ses).GetSTMProperty("SessionState"))
+    End Function
+
+    Private Shared Function MyWorkstationUser() As Object
+        Return Reach.Get(Reach.Global("MYWORKSTATION"), "STMUser")
+    End Function
+
+    ''' <summary>The activity chosen in the session tab's list, and its view.</summary>
+    Private Shared Function Choose(ByVal iType As Integer, Optional ByVal oSes As clsSession = Nothing) As clsActivityView
+        oSes = If(oSes, Ses)
+        Dim cbo As ComboBox = CType(Reach.Get(oSes, "View.cboxActivities"), ComboBox)
+        For Each oAct As Object In cbo.Items
+            If CInt(Reach.Get(oAct, "Type")) = iType Then cbo.SelectedItem = oAct
+        Next
+        Dim oView As clsActivityView = CType(Reach.Get(oSes, "Controller.ActivityView"), clsActivityView)
+        Assert.Equal(iType, CInt(Reach.Get(oView, "ActivityType")))
+        Return oView
+    End Function
+
+    ''' <summary>The media source of the given ID chosen in the activity's source list.</summary>
+    Private Shared Sub SelectSource(ByVal oView As clsActivityView, ByVal iID As Integer)
+        Dim cbo As ComboBox = CType(Reach.Get(oView, "cboxMediaSources"), ComboBox)
+        For Each oSource As clsAudioSource In cbo.Items
+            If oSource.ID = iID Then cbo.SelectedItem = oSource
+        Next
+        Assert.Equal(iID, CType(Reach.Get(oView, "Session.AudioSource"), clsAudioSource).ID)
+    End Sub
+
+    Private Shared Function Student(ByVal iID As Integer, Optional ByVal oSes As clsSession = Nothing) As clsUser
+        Return CType(Reach.Get(If(oSes, Ses), "Users"), SortedList(Of String, clsUser))(iID.ToString)
+    End Function
+
+    Private Shared Sub Click(ByVal oView As Object, ByVal sButton As String)
+        Click(CType(Reach.Get(oView, sButton), Control))
+    End Sub
+
+    ''' <summary>
+    ''' Clicks a button as the tutor does, once it and the panels it stands on can be clicked: an
+    ''' activity's panel rests for a second after each state change.
+    ''' </summary>
+    Private Shared Sub Click(ByVal btn As Control)
+        Dim dEnd As Date = Now.AddSeconds(3)
+        Do Until Clickable(btn) OrElse Now > dEnd
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+        Assert.True(Clickable(btn), btn.Name & " cannot be clicked")
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
+        Reach.Call(btn, "OnMouseDown", e)
+        Reach.Call(btn, "OnMouseUp", e)
+        Room.Events.Deliver()
+    End Sub
+
+    Private Shared Function Clickable(ByVal c As Control) As Boolean
+        Do While c IsNot Nothing
+            If Not c.Enabled Then Return False
+            c = c.Parent
+        Loop
+        Return True
+    End Function
+
+End Class
+
