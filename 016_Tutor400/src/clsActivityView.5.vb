@@ -172,6 +172,9 @@ Partial Public MustInherit Class clsActivityView
         Next
         AddHandler cboxMediaSources.SelectedIndexChanged, AddressOf cboxMediaSources_SelectedIndexChanged
         lblSelectedMedia = AddLabel(LabelLeft, cboxMediaSources.Bottom + 4)
+        ' An activity without a source list shows no source.
+        lblMediaSourceCaption.Visible = Model.SourceCombo
+        lblSelectedMedia.Visible = Model.SourceCombo
         btnTTSSettings = AddButton(picActBG.Width - LabelLeft - BRAND.ilstButton75_20.ImageSize.Width, lblSelectedMedia.Bottom + 2)
         btnTTSSettings.Visible = False
         picMediaControlsBG = New PictureBox With {.Location = New Point(LabelLeft, lblSelectedMedia.Bottom + 2), .Size = New Size(picActBG.Width - 2 * LabelLeft, 24), .Visible = False}

@@ -171,6 +171,8 @@ Namespace STM
                 For Each sName As String In a_pProperties.Names
                     Manager.SetState(room, it, sName, a_pProperties.GetProperty(sName), StateOperation.Set)
                     Workstation(it, sName, True)
+                    Collect(room, it, sName, a_pProperties.GetProperty(sName))
+                    PlayerFile(room, it, sName, a_pProperties.GetProperty(sName))
                 Next
             Next
             Return True
@@ -184,6 +186,7 @@ Namespace STM
             For Each it As Item In Manager.Reach(room, target, a_pProperties)
                 For Each sName As String In a_pProperties.Names
                     If Manager.RemoveState(room, it, sName, StateOperation.Delete) Then Workstation(it, sName, False)
+                    PlayerFile(room, it, sName, Nothing)
                 Next
             Next
             Return True
@@ -203,6 +206,34 @@ Namespace STM
             ElseIf Not a_bSet AndAlso a_strPath = Names.Screen.Thumbnail.Send._Path Then
                 Ev.Post(Sub() Ev.RaiseThumbnailReceiveStop(user))
             End If
+        End Sub
+
+        ''' <summary>
+        ''' A student player's answer to the tutor's collect command (player/collect/command 1,
+        ''' Collect): its player records nothing, so its status (player/collect/status) becomes 6,
+        ''' nothing to collect.
+        ''' </summary>
+        Private Sub Collect(ByVal a_pRoom As ClassRoom, ByVal a_pItem As Item, ByVal a_strPath As String, ByVal a_pValue As Object)
+            Dim user As User = TryCast(a_pItem, User)
+            If user Is Nothing OrElse user.Type <> UserType.Student OrElse a_strPath <> "player/collect/command" OrElse Not Equals(a_pValue, 1) Then Return
+            Manager.SetState(a_pRoom, user, "player/collect/status", 6, StateOperation.Set)
+        End Sub
+
+        ''' <summary>
+        ''' The student players' answer to a file opened to them (player/file/fileinfo on their
+        ''' session or on themselves): each opens it and stands paused at its start (player/file/state
+        ''' EVENT_PAUSED); when the file is taken away, the file is closed (File_Closed).
+        ''' </summary>
+        Private Sub PlayerFile(ByVal a_pRoom As ClassRoom, ByVal a_pItem As Item, ByVal a_strPath As String, ByVal a_pValue As Object)
+            If a_strPath <> "player/file/fileinfo" OrElse TypeOf a_pItem Is ClassRoom Then Return
+            For Each user As User In Manager.Students(a_pItem)
+                If a_pValue Is Nothing Then
+                    Manager.SetState(a_pRoom, user, "player/file/state", CInt(NCommon.TEventCallback.File_Closed), StateOperation.Set)
+                Else
+                    Manager.SetState(a_pRoom, user, a_strPath, a_pValue, StateOperation.Set)
+                    Manager.SetState(a_pRoom, user, "player/file/state", CInt(NCommon.TEventCallback.EVENT_PAUSED), StateOperation.Set)
+                End If
+            Next
         End Sub
 
         ''' <summary>Hands an object to the workstations of the target; they keep no record of it.</summary>

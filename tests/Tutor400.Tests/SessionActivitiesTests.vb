@@ -70,7 +70,7 @@ Public Class SessionActivitiesTests
             Dim sCollected As String = Collect(Sub() Click(oView, "btnEndActivity"))
             Assert.Equal({3, 0}, {SessionState(), CInt(Student(3).GetSTMProperty("player_locked"))})
             Assert.Null(Ses.GetSTMProperty("activity_record_mode"))
-            Assert.Equal("StudentAudioFile 4 1", sCollected)
+            Assert.Equal("StudentAudioFile 4 Nothing to collect", sCollected)
         End Sub)
     End Sub
 
@@ -88,7 +88,7 @@ Public Class SessionActivitiesTests
             Assert.Null(Student(1).GetSTMProperty("player/record/voip"))
             Click(oView, "btnStartActivity")
             Assert.Equal({True, True}, {CBool(Student(1).GetSTMProperty("player/record")), CBool(Student(1).GetSTMProperty("player/record/voip"))})
-            Assert.Equal("StudentAudioFile 4 1", Collect(Sub() Click(oView, "btnEndActivity")))
+            Assert.Equal("StudentAudioFile 4 Nothing to collect", Collect(Sub() Click(oView, "btnEndActivity")))
             Assert.Equal(3, SessionState())
             Assert.Null(Student(1).GetSTMProperty("player/record"))
         End Sub)
@@ -148,7 +148,7 @@ Public Class SessionActivitiesTests
             Click(oView, "btnStartActivity")
             Assert.True(CBool(Student(4).GetSTMProperty("Audio/Discussion")))
             ' One student's file of each group holds the group's recording.
-            Assert.Equal("GroupAudioFile 2 1", Collect(Sub() Click(oView, "btnEndActivity")))
+            Assert.Equal("GroupAudioFile 2 Nothing to collect", Collect(Sub() Click(oView, "btnEndActivity")))
             Assert.Equal(3, SessionState())
             Assert.Null(Student(4).GetSTMProperty("Audio/Discussion"))
         End Sub)
@@ -183,6 +183,32 @@ Public Class SessionActivitiesTests
             Click(oView, "btnStartActivity")
             Assert.Same(Student(2).STMUser, Student(1).GetSTMProperty("Audio/ActivitySource"))
             Click(oView, "btnEndActivity")
+        End Sub)
+    End Sub
+
+    ''' <summary>A file chosen as the source is opened to the students' players and plays with the activity.</summary>
+    <Fact>
+    Public Sub AFileSourceIsOpenedToTheStudentsAndPlaysWithTheActivity()
+        Room.Run(Sub()
+            Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "tutor400-lesson.wav")
+            IO.File.WriteAllBytes(sFile, New Byte(43) {})
+            Try
+                Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityInterpreting)
+                ' The file the open dialog gives.
+                Ses.AudioSourceFile = New IO.FileInfo(sFile)
+                SelectSource(oView, 4)
+                Reach.Call(oView, "SetFileAsSource", sFile)
+                Room.Events.Deliver()
+                Assert.Equal(sFile, CStr(Student(2).GetSTMProperty("player/file/fileinfo")))
+                Click(oView, "btnStartActivity")
+                Assert.Equal(NCommon.TEventCall.Start, Ses.GetSTMProperty("Player/EventCall"))
+                Click(oView, "btnStartActivity")
+                Assert.Equal(NCommon.TEventCall.Pause, Ses.GetSTMProperty("Player/EventCall"))
+                Collect(Sub() Click(oView, "btnEndActivity"))
+                Assert.Equal(NCommon.TEventCall.Stop, Ses.GetSTMProperty("Player/EventCall"))
+            Finally
+                IO.File.Delete(sFile)
+            End Try
         End Sub)
     End Sub
 
@@ -237,7 +263,10 @@ Public Class SessionActivitiesTests
         Room.Events.Deliver()
     End Sub
 
-    ''' <summary>The collect dialog that an action opens: its type and students, once it collected.</summary>
+    ''' <summary>
+    ''' The collect dialog that an action opens: its type, how many students it collects from and
+    ''' the first one's answer, once it collected.
+    ''' </summary>
     Private Function Collect(ByVal aAction As Action) As String
         Dim sCollected As String = Nothing
         Dim tmr As New Windows.Forms.Timer With {.Interval = 50}
@@ -246,8 +275,9 @@ Public Class SessionActivitiesTests
                                      If TypeOf f Is frmFileCollect AndAlso f.Visible Then
                                          tmr.Stop()
                                          CType(Reach.Get(f, "btnCollect"), Button).PerformClick()
+                                         Room.Events.Deliver()
                                          Dim lst As ListView = CType(Reach.Get(f, "lstStudents"), ListView)
-                                         sCollected = CType(f, frmFileCollect).CollectType.ToString & " " & lst.Items.Count & " " & CInt(CType(lst.Items(0).Tag, clsUser).GetSTMProperty("player/collect/command"))
+                                         sCollected = CType(f, frmFileCollect).CollectType.ToString & " " & lst.Items.Count & " " & lst.Items(0).SubItems(1).Text.Trim
                                          CType(Reach.Get(f, "btnClose"), Button).PerformClick()
                                          Exit For
                                      End If
