@@ -7,8 +7,30 @@ Imports BrandPridelio.TutorCommon
 ''' </summary>
 Partial Public MustInherit Class clsActivityView
 
+    Private m_bListingSources As Boolean
+
+    ''' <summary>
+    ''' The list offers the activity's sources that no other session's source rules out, and the
+    ''' session's own.
+    ''' </summary>
+    Private Sub cboxMediaSources_DropDown(ByVal sender As Object, ByVal e As EventArgs) Handles cboxMediaSources.DropDown
+        Dim oAvailable As SortedList = GetAvailableAudioSourceList(Session)
+        Dim oSelected As Object = cboxMediaSources.SelectedItem
+        m_bListingSources = True
+        Try
+            cboxMediaSources.Items.Clear()
+            For Each oSource As clsAudioSource In Model.AudioSources.Values
+                If oSource Is oSelected OrElse oAvailable.ContainsKey(CStr(oSource.ID)) Then cboxMediaSources.Items.Add(oSource)
+            Next
+            cboxMediaSources.SelectedItem = oSelected
+        Finally
+            m_bListingSources = False
+        End Try
+    End Sub
+
     ''' <summary>The source chosen in the list becomes the session's, and its own choice begins.</summary>
     Private Sub SourceSelected(ByVal oSource As clsAudioSource)
+        If m_bListingSources Then Return
         If m_bSelectingSourceStudent Then EndSourceStudentSelection()
         For Each btn As CmdButton.CmdButton In New CmdButton.CmdButton() {btnSelectFile, btnSelectStudent, btnSelectVideoStream, btnPreviewVideoStream}
             If btn IsNot Nothing Then btn.Dispose()

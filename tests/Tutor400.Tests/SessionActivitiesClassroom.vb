@@ -1,61 +1,35 @@
 ' A connected classroom for the session activities' tests.
-Imports System.Collections.Concurrent
 Imports System.Reflection
-Imports System.Runtime.ExceptionServices
 Imports System.Threading
 Imports GUICommon.Enums
 Imports Tutor400
 
 ''' <summary>
-''' A connected classroom: the program's state as the start builds it (TutorState), a class of four
-''' students in session B sitting at the stand-in's workstations, then the program's own connection
-''' to the state-manager stand-in. It lives on a thread of its own, the program's user interface
-''' thread, where the tests run (Run) and the stand-in's events are delivered (Events). The tests
-''' begin behind the licence check: the licence request made at the login is answered by the
-''' stand-in's refusal, and that answer is held back, so the program goes on as a granted licence
-''' lets it.
+''' A connected classroom, built for a test and disposed after it: the program's state as the start
+''' builds it (TutorState), a class of four students in session B sitting at the stand-in's
+''' workstations, then the program's own connection to the state-manager stand-in, whose events are
+''' queued (Events) and delivered on the test's thread. The tests begin behind the licence check: the
+''' licence request made at the login is answered by the stand-in's refusal, and that answer is held
+''' back, so the program goes on as a granted licence lets it.
 ''' </summary>
 Public Class SessionActivitiesClassroom
     Implements IDisposable
 
-    Public ReadOnly Events As New SessionActivitiesEvents
-    Private m_oState As TutorState
-    Private ReadOnly m_lstWork As New BlockingCollection(Of Action)
+    Public Shared Events As SessionActivitiesEvents
+    Private ReadOnly m_oState As TutorState
 
     Public Sub New()
-        Dim oThread As New Thread(Sub()
-                                      For Each a As Action In m_lstWork.GetConsumingEnumerable()
-                                          a()
-                                      Next
-                                  End Sub) With {.IsBackground = True}
-        oThread.SetApartmentState(ApartmentState.STA)
-        oThread.Start()
-        Run(AddressOf Connect)
-    End Sub
-
-    ''' <summary>Runs a test's steps on the classroom's thread.</summary>
-    Public Sub Run(ByVal aSteps As Action)
-        Dim oError As ExceptionDispatchInfo = Nothing
-        Using oDone As New ManualResetEventSlim
-            m_lstWork.Add(Sub()
-                              Try
-                                  aSteps()
-                              Catch ex As Exception
-                                  oError = ExceptionDispatchInfo.Capture(ex)
-                              Finally
-                                  oDone.Set()
-                              End Try
-                          End Sub)
-            oDone.Wait()
-        End Using
-        If oError IsNot Nothing Then oError.Throw()
-    End Sub
-
-    Private Sub Connect()
         ' The stand-in posts its events to the context its Initialize finds.
+        Events = New SessionActivitiesEvents
+        Dim oContext As SynchronizationContext = SynchronizationContext.Current
         WindowsFormsSynchronizationContext.AutoInstall = False
         SynchronizationContext.SetSynchronizationContext(Events)
-        m_oState = New TutorState()
+        Try
+            m_oState = New TutorState()
+        Finally
+            SynchronizationContext.SetSynchronizationContext(oContext)
+            WindowsFormsSynchronizationContext.AutoInstall = True
+        End Try
         With TutorState.Model
             ' The main window's handle, as it is shown.
             Dim hWnd As IntPtr = .View.Handle
@@ -79,16 +53,15 @@ Public Class SessionActivitiesClassroom
         ' licence last, and its refusal is the last event queued then.
         Events.Deliver(5)
         Events.HoldBackLast()
-        Events.Deliver()
-        ' What a licence's answer does: its time-out stops; a granted licence goes on to check
-        ' the modules, recording among them.
+        ' What a licence's answer does, as soon as it comes: its time-out stops; a granted licence
+        ' goes on to check the modules, recording among them, which joining the classroom waits for.
         CType(Reach.Get(oSTM, "tmrLicenseTimeOut"), Windows.Forms.Timer).Enabled = False
         TutorState.Model.Controller.CheckModuleLicenses()
+        Events.Deliver()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Run(AddressOf m_oState.Dispose)
-        m_lstWork.CompleteAdding()
+        m_oState.Dispose()
     End Sub
 
 End Class

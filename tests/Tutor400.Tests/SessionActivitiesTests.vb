@@ -7,13 +7,6 @@ Imports Tutor400
 
 <Collection("Tutor400")>
 Public Class SessionActivitiesTests
-    Implements IClassFixture(Of SessionActivitiesClassroom)
-
-    Private Shared Room As SessionActivitiesClassroom
-
-    Public Sub New(ByVal oRoom As SessionActivitiesClassroom)
-        Room = oRoom
-    End Sub
 
     Private Const LOCKED As Integer = 16777199
 
@@ -25,7 +18,7 @@ Public Class SessionActivitiesTests
 
     <Fact>
     Public Sub ListeningComprehensionStartsPausesContinuesAndEndsWithTheTutorAsSource()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension)
             SelectSource(oView, 2)
             Click(oView, "btnStartActivity")
@@ -40,23 +33,23 @@ Public Class SessionActivitiesTests
             Click(oView, "btnEndActivity")
             Assert.Equal(3, SessionState())
             Assert.Null(Student(1).GetSTMProperty("Audio/ActivitySource"))
-        End Sub)
+        End Using
     End Sub
 
     <Fact>
     Public Sub SelfAccessFreesThePlayersAnActivityLocked()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension)
             SelectSource(oView, 2)
             Click(oView, "btnStartActivity")
             Choose(GUIActivityTypes.ActivitySelfAccess)
             Assert.Equal(0, CInt(Student(2).GetSTMProperty("player_locked")))
-        End Sub)
+        End Using
     End Sub
 
     <Fact>
     Public Sub TelephoneRecordsTheCallsAndCollectsThemAtTheEnd()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityPhone)
             CType(Reach.Get(oView, "chkRecordDiscussion"), CheckBox).Checked = True
             Click(oView, "btnStartActivity")
@@ -71,12 +64,12 @@ Public Class SessionActivitiesTests
             Assert.Equal({3, 0}, {SessionState(), CInt(Student(3).GetSTMProperty("player_locked"))})
             Assert.Null(Ses.GetSTMProperty("activity_record_mode"))
             Assert.Equal("StudentAudioFile 4 Nothing to collect", sCollected)
-        End Sub)
+        End Using
     End Sub
 
     <Fact>
     Public Sub InterpretingRecordsTheStudentsAndTheProgramWhileRunning()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             ' Its first source is the tutor.
             Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityInterpreting)
             Click(oView, "btnStartActivity")
@@ -91,12 +84,12 @@ Public Class SessionActivitiesTests
             Assert.Equal("StudentAudioFile 4 Nothing to collect", Collect(Sub() Click(oView, "btnEndActivity")))
             Assert.Equal(3, SessionState())
             Assert.Null(Student(1).GetSTMProperty("player/record"))
-        End Sub)
+        End Using
     End Sub
 
     <Fact>
     Public Sub ConferenceInterpretingGivesRolesAndOpensTheDelegatesDiscussion()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityInterpretingSTS)
             Assert.Equal(3, CInt(Student(1).GetSTMProperty("STS/Role")))
             ' No interpreter, no start.
@@ -124,12 +117,12 @@ Public Class SessionActivitiesTests
             Collect(Sub() Click(oView, "btnEndActivity"))
             Assert.Equal(3, SessionState())
             Assert.Null(Student(4).GetSTMProperty("STS/DelegateMute"))
-        End Sub)
+        End Using
     End Sub
 
     <Fact>
     Public Sub DiscussionOpensTheAudioOfEachGroup()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityDiscussion)
             CType(Reach.Get(oView, "rbFixedGroupSize"), RadioButton).Checked = True
             CType(Reach.Get(oView, "txtGroupSize"), TextBox).Text = "2"
@@ -151,12 +144,15 @@ Public Class SessionActivitiesTests
             Assert.Equal("GroupAudioFile 2 Nothing to collect", Collect(Sub() Click(oView, "btnEndActivity")))
             Assert.Equal(3, SessionState())
             Assert.Null(Student(4).GetSTMProperty("Audio/Discussion"))
-        End Sub)
+            ' Another activity ends the groups.
+            Choose(GUIActivityTypes.ActivitySelfAccess)
+            Assert.Null(Reach.Get(Student(1), "Group"))
+        End Using
     End Sub
 
     <Fact>
     Public Sub VideoPairingStartsTheWebcamsOfEachPair()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityVideoVocabulary)
             CType(Reach.Get(oView, "txtGroupSize"), TextBox).Text = "2"
             Click(oView, "btnFixed")
@@ -168,12 +164,13 @@ Public Class SessionActivitiesTests
             Collect(Sub() Click(oView, "btnEndActivity"))
             Assert.Equal(3, SessionState())
             Assert.Null(Student(3).GetSTMProperty("Webcam"))
-        End Sub)
+            Choose(GUIActivityTypes.ActivitySelfAccess)
+        End Using
     End Sub
 
     <Fact>
     Public Sub TheStudentClickedWhileChoosingTheSourceIsTheSessionsSource()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension)
             SelectSource(oView, 3)
             Assert.False(CType(Reach.Get(oView, "btnStartActivity"), Control).Enabled)
@@ -183,13 +180,25 @@ Public Class SessionActivitiesTests
             Click(oView, "btnStartActivity")
             Assert.Same(Student(2).STMUser, Student(1).GetSTMProperty("Audio/ActivitySource"))
             Click(oView, "btnEndActivity")
-        End Sub)
+        End Using
+    End Sub
+
+    ''' <summary>A CD that another session plays leaves the tutor's voice, a student and a video stream.</summary>
+    <Fact>
+    Public Sub ASourceAnotherSessionHoldsIsNotOffered()
+        Using New SessionActivitiesClassroom
+            Dim oOther As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension, TutorState.Model.Sessions("2"))
+            SelectSource(oOther, 5)
+            Dim cbo As ComboBox = CType(Reach.Get(Choose(GUIActivityTypes.ActivityListeningComprehension), "cboxMediaSources"), ComboBox)
+            Reach.Call(cbo, "OnDropDown", EventArgs.Empty)
+            Assert.Equal({1, 2, 3, 8}, cbo.Items.Cast(Of clsAudioSource).Select(Function(o) o.ID))
+        End Using
     End Sub
 
     ''' <summary>A file chosen as the source is opened to the students' players and plays with the activity.</summary>
     <Fact>
     Public Sub AFileSourceIsOpenedToTheStudentsAndPlaysWithTheActivity()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "tutor400-lesson.wav")
             IO.File.WriteAllBytes(sFile, New Byte(43) {})
             Try
@@ -198,7 +207,7 @@ Public Class SessionActivitiesTests
                 Ses.AudioSourceFile = New IO.FileInfo(sFile)
                 SelectSource(oView, 4)
                 Reach.Call(oView, "SetFileAsSource", sFile)
-                Room.Events.Deliver()
+                SessionActivitiesClassroom.Events.Deliver()
                 Assert.Equal(sFile, CStr(Student(2).GetSTMProperty("player/file/fileinfo")))
                 Click(oView, "btnStartActivity")
                 Assert.Equal(NCommon.TEventCall.Start, Ses.GetSTMProperty("Player/EventCall"))
@@ -209,7 +218,7 @@ Public Class SessionActivitiesTests
             Finally
                 IO.File.Delete(sFile)
             End Try
-        End Sub)
+        End Using
     End Sub
 
     ''' <summary>
@@ -218,49 +227,45 @@ Public Class SessionActivitiesTests
     ''' </summary>
     <Fact>
     Public Sub ACallPausesTheActivityAndItsEndGivesBackTheRecordingLine()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Dim oOther As clsSession = TutorState.Model.Sessions("2")
             TutorState.Model.Controller.ChangeStudentSession(Student(4), "1", "2")
-            Try
-                Dim oCalled As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension, oOther)
-                SelectSource(oCalled, 2)
-                Click(oCalled, "btnStartActivity")
-                Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension)
-                SelectSource(oView, 7)
-                Click(oView, "btnStartActivity")
-                Dim oSTM As Object = Reach.Global("MySTM")
-                Assert.Equal(1, CInt(oSTM.MixerRecordingLine))
-                oSTM.SessionCall(oOther, True)
-                Assert.Equal({2, 0}, {SessionState(oOther), CInt(oSTM.MixerRecordingLine)})
-                Assert.Same(MyWorkstationUser(), oOther.GetSTMProperty("Audio/MicSource"))
-                ' While the call lasts, the activity neither continues nor ends.
-                Assert.False(CType(Reach.Get(oCalled, "btnStartActivity"), Control).Enabled)
-                oSTM.SessionCall(oOther, False)
-                Assert.Equal({1, 1}, {SessionState(oOther), CInt(oSTM.MixerRecordingLine)})
-                Click(oCalled, "btnEndActivity")
-                Click(oView, "btnEndActivity")
-            Finally
-                TutorState.Model.Controller.ChangeStudentSession(Student(4, oOther), "2", "1")
-            End Try
-        End Sub)
+            Dim oCalled As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension, oOther)
+            SelectSource(oCalled, 2)
+            Click(oCalled, "btnStartActivity")
+            Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityListeningComprehension)
+            SelectSource(oView, 7)
+            Click(oView, "btnStartActivity")
+            Dim oSTM As Object = Reach.Global("MySTM")
+            Assert.Equal(1, CInt(oSTM.MixerRecordingLine))
+            oSTM.SessionCall(oOther, True)
+            Assert.Equal({2, 0}, {SessionState(oOther), CInt(oSTM.MixerRecordingLine)})
+            Assert.Same(MyWorkstationUser(), oOther.GetSTMProperty("Audio/MicSource"))
+            ' While the call lasts, the activity neither continues nor ends.
+            Assert.False(CType(Reach.Get(oCalled, "btnStartActivity"), Control).Enabled)
+            oSTM.SessionCall(oOther, False)
+            Assert.Equal({1, 1}, {SessionState(oOther), CInt(oSTM.MixerRecordingLine)})
+            Click(oCalled, "btnEndActivity")
+            Click(oView, "btnEndActivity")
+        End Using
     End Sub
 
     ''' <summary>A student who comes into a session takes part in its activity.</summary>
     <Fact>
     Public Sub AStudentMovedIntoTheSessionJoinsItsActivity()
-        Room.Run(Sub()
+        Using New SessionActivitiesClassroom
             Choose(GUIActivityTypes.ActivityInterpretingSTS)
             Dim oStud As clsUser = Student(4)
             TutorState.Model.Controller.ChangeStudentSession(oStud, "1", "0")
             Assert.Null(oStud.GetSTMProperty("STS/Role"))
             TutorState.Model.Controller.ChangeStudentSession(oStud, "0", "1")
             Assert.Equal(3, CInt(oStud.GetSTMProperty("STS/Role")))
-        End Sub)
+        End Using
     End Sub
 
     Private Sub ClickStudent(ByVal iID As Integer)
         Reach.Get(Student(iID), "View").Student_MouseDown(Nothing, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-        Room.Events.Deliver()
+        SessionActivitiesClassroom.Events.Deliver()
     End Sub
 
     ''' <summary>
@@ -275,7 +280,7 @@ Public Class SessionActivitiesTests
                                      If TypeOf f Is frmFileCollect AndAlso f.Visible Then
                                          tmr.Stop()
                                          CType(Reach.Get(f, "btnCollect"), Button).PerformClick()
-                                         Room.Events.Deliver()
+                                         SessionActivitiesClassroom.Events.Deliver()
                                          Dim lst As ListView = CType(Reach.Get(f, "lstStudents"), ListView)
                                          sCollected = CType(f, frmFileCollect).CollectType.ToString & " " & lst.Items.Count & " " & lst.Items(0).SubItems(1).Text.Trim
                                          CType(Reach.Get(f, "btnClose"), Button).PerformClick()
@@ -321,8 +326,8 @@ Public Class SessionActivitiesTests
         Assert.Equal(iID, CType(Reach.Get(oView, "Session.AudioSource"), clsAudioSource).ID)
     End Sub
 
-    Private Shared Function Student(ByVal iID As Integer, Optional ByVal oSes As clsSession = Nothing) As clsUser
-        Return CType(Reach.Get(If(oSes, Ses), "Users"), SortedList(Of String, clsUser))(iID.ToString)
+    Private Shared Function Student(ByVal iID As Integer) As clsUser
+        Return CType(Reach.Get(Ses, "Users"), SortedList(Of String, clsUser))(iID.ToString)
     End Function
 
     Private Shared Sub Click(ByVal oView As Object, ByVal sButton As String)
@@ -343,7 +348,7 @@ Public Class SessionActivitiesTests
         Dim e As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
         Reach.Call(btn, "OnMouseDown", e)
         Reach.Call(btn, "OnMouseUp", e)
-        Room.Events.Deliver()
+        SessionActivitiesClassroom.Events.Deliver()
     End Sub
 
     Private Shared Function Clickable(ByVal c As Control) As Boolean
