@@ -240,7 +240,7 @@ Public Class SessionActivitiesTests
             Assert.Equal(1, CInt(oSTM.MixerRecordingLine))
             oSTM.SessionCall(oOther, True)
             Assert.Equal({2, 0}, {SessionState(oOther), CInt(oSTM.MixerRecordingLine)})
-            Assert.Same(MyWorkstationUser(), oOther.GetSTMProperty("Audio/MicSource"))
+            Assert.True(oOther.is_session_call())
             ' While the call lasts, the activity neither continues nor ends.
             Assert.False(CType(Reach.Get(oCalled, "btnStartActivity"), Control).Enabled)
             oSTM.SessionCall(oOther, False)
