@@ -224,11 +224,15 @@ Partial Public Class clsSTMController
         Next
     End Sub
 
-    ''' <summary>The tutor speaks to one session: the tutor becomes its microphone source.</summary>
+    ''' <summary>
+    ''' The tutor speaks to one session: the tutor becomes its microphone source. The session's
+    ''' activity pauses while the call lasts.
+    ''' </summary>
     Public Sub SessionCall(ByVal oSes As clsSession, ByVal bOn As Boolean)
         If oSes Is Nothing OrElse oSes.STMSession Is Nothing Then Return
         APPLOG.WriteLine("<- SessionCall               ID: " & oSes.ID & "  On: " & bOn.ToString)
         If bOn Then
+            oSes.Controller.PauseActivity(True)
             Dim oPB As New STM.Objects.PropertyBag With {.Inherit = True}
             ' The session's audio source is the tutor, flagged as its microphone source, as
             ' clsSession.is_session_call reads it.
@@ -237,6 +241,7 @@ Partial Public Class clsSTMController
             m_STM.AudioOperations.StartAudio(Classroom, oSes.STMSession, oPB)
         Else
             m_STM.AudioOperations.EndAudio(Classroom, oSes.STMSession)
+            oSes.Controller.PauseActivity(False)
         End If
     End Sub
 
