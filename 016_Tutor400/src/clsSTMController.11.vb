@@ -224,11 +224,15 @@ Partial Public Class clsSTMController
         Next
     End Sub
 
-    ''' <summary>The tutor speaks to one session: the tutor becomes its microphone source.</summary>
+    ''' <summary>
+    ''' The tutor speaks to one session: the tutor becomes its microphone source. The session's
+    ''' activity pauses while the call lasts.
+    ''' </summary>
     Public Sub SessionCall(ByVal oSes As clsSession, ByVal bOn As Boolean)
         If oSes Is Nothing OrElse oSes.STMSession Is Nothing Then Return
         APPLOG.WriteLine("<- SessionCall               ID: " & oSes.ID & "  On: " & bOn.ToString)
         If bOn Then
+            oSes.Controller.PauseActivity(True)
             Dim oPB As New STM.Objects.PropertyBag With {.Inherit = True}
             ' The session's audio source is the tutor, flagged as its microphone source, as
             ' clsSession.is_session_call reads it.
@@ -237,6 +241,7 @@ Partial Public Class clsSTMController
             m_STM.AudioOperations.StartAudio(Classroom, oSes.STMSession, oPB)
         Else
             m_STM.AudioOperations.EndAudio(Classroom, oSes.STMSession)
+            oSes.Controller.PauseActivity(False)
         End If
     End Sub
 
@@ -514,17 +519,16 @@ Partial Public Class clsSTMController
         Return MYWORKSTATION.is_video_streaming(sStreamName)
     End Function
 
-    ''' <summary>A streamer server given in the settings joins the known servers.</summary>
+    ''' <summary>
+    ''' A streamer server given in the settings is watched by the state manager, which reports it
+    ''' with its state, sources, streams and files (Streamer_eventStreamerServersReceived).
+    ''' </summary>
     Private Sub AddServerAddress(ByVal sAddress As String, ByVal sUser As String, ByVal sPassword As String)
-        Dim oServer As New CMCCommon.StreamerServer
-        oServer.Server(Streamer.Properties.ADDRESS) = sAddress
-        oServer.Server(Streamer.Properties.IP) = sAddress
-        oServer.Server(Streamer.HttpTexts.Properties.Username) = sUser
-        oServer.Server(Streamer.HttpTexts.Properties.Password) = sPassword
-        APPMODEL.Controller.StreamServerFound(oServer)
+        m_STM.StreamerOperations.AddServer(sAddress, sUser, sPassword)
     End Sub
 
     Public Sub RemoveServerAddress(ByVal sAddress As String)
+        m_STM.StreamerOperations.RemoveServer(sAddress)
         If APPMODEL.AliveStreamServers.ContainsKey(sAddress) Then APPMODEL.AliveStreamServers.Remove(sAddress)
     End Sub
 

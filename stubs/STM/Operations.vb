@@ -183,6 +183,8 @@ Namespace STM
                 For Each sName As String In a_pProperties.Names
                     Manager.SetState(room, it, sName, a_pProperties.GetProperty(sName), StateOperation.Set)
                     Workstation(it, sName, True)
+                    Collect(room, it, sName, a_pProperties.GetProperty(sName))
+                    PlayerFile(room, it, sName, a_pProperties.GetProperty(sName))
                 Next
             Next
             Return True
@@ -196,6 +198,7 @@ Namespace STM
             For Each it As Item In Manager.Reach(room, target, a_pProperties)
                 For Each sName As String In a_pProperties.Names
                     If Manager.RemoveState(room, it, sName, StateOperation.Delete) Then Workstation(it, sName, False)
+                    PlayerFile(room, it, sName, Nothing)
                 Next
             Next
             Return True
@@ -215,6 +218,34 @@ Namespace STM
             ElseIf Not a_bSet AndAlso a_strPath = Names.Screen.Thumbnail.Send._Path Then
                 Ev.Post(Sub() Ev.RaiseThumbnailReceiveStop(user))
             End If
+        End Sub
+
+        ''' <summary>
+        ''' A student player's answer to the tutor's collect command (player/collect/command 1,
+        ''' Collect): its player records nothing, so its status (player/collect/status) becomes 6,
+        ''' nothing to collect.
+        ''' </summary>
+        Private Sub Collect(ByVal a_pRoom As ClassRoom, ByVal a_pItem As Item, ByVal a_strPath As String, ByVal a_pValue As Object)
+            Dim user As User = TryCast(a_pItem, User)
+            If user Is Nothing OrElse user.Type <> UserType.Student OrElse a_strPath <> "player/collect/command" OrElse Not Equals(a_pValue, 1) Then Return
+            Manager.SetState(a_pRoom, user, "player/collect/status", 6, StateOperation.Set)
+        End Sub
+
+        ''' <summary>
+        ''' The student players' answer to a file opened to them (player/file/fileinfo on their
+        ''' session or on themselves): each opens it and stands paused at its start (player/file/state
+        ''' EVENT_PAUSED); when the file is taken away, the file is closed (File_Closed).
+        ''' </summary>
+        Private Sub PlayerFile(ByVal a_pRoom As ClassRoom, ByVal a_pItem As Item, ByVal a_strPath As String, ByVal a_pValue As Object)
+            If a_strPath <> "player/file/fileinfo" OrElse TypeOf a_pItem Is ClassRoom Then Return
+            For Each user As User In Manager.Students(a_pItem)
+                If a_pValue Is Nothing Then
+                    Manager.SetState(a_pRoom, user, "player/file/state", CInt(NCommon.TEventCallback.File_Closed), StateOperation.Set)
+                Else
+                    Manager.SetState(a_pRoom, user, a_strPath, a_pValue, StateOperation.Set)
+                    Manager.SetState(a_pRoom, user, "player/file/state", CInt(NCommon.TEventCallback.EVENT_PAUSED), StateOperation.Set)
+                End If
+            Next
         End Sub
 
         ''' <summary>
@@ -381,6 +412,38 @@ Namespace STM
             If room Is Nothing OrElse target Is Nothing Then Return False
             Return Manager.RemoveState(room, target, Names.Streamer._Path, StateOperation.Delete)
         End Function
+
+        ''' <summary>Watches the streamer server at a_strAddress; the watched servers are reported.</summary>
+        Public Sub AddServer(ByVal a_strAddress As String, ByVal a_strUser As String, ByVal a_strPassword As String)
+            If Not Manager.Server.WatchedStreamers.Contains(a_strAddress) Then Manager.Server.WatchedStreamers.Add(a_strAddress)
+            GetServers()
+        End Sub
+
+        Public Sub RemoveServer(ByVal a_strAddress As String)
+            Manager.Server.WatchedStreamers.Remove(a_strAddress)
+        End Sub
+
+        ''' <summary>
+        ''' Reports each watched server by eventStreamerServersReceived. One listed in STM.ini answers:
+        ''' alive, with its name and its two sources, live video and stored files, and no stream or
+        ''' file yet. Any other gives no answer: it is reported not alive.
+        ''' </summary>
+        Public Sub GetServers()
+            Dim servers As New List(Of CMCCommon.StreamerServer)
+            For Each sAddress As String In Manager.Server.WatchedStreamers
+                Dim server As New CMCCommon.StreamerServer
+                Dim sName As String = sAddress
+                Dim bAlive As Boolean = Manager.Server.Streamers.TryGetValue(sAddress, sName)
+                server.Server(Streamer.Properties.ServerAddress) = sAddress
+                server.Server(Streamer.Properties.ServerName) = If(bAlive, sName, sAddress)
+                server.Server(Streamer.Properties.IsAlive) = bAlive
+                server.Server(Streamer.Properties.IsConnected) = bAlive
+                If bAlive Then server.Sources = {Streamer.HttpTexts.Values.Source.Live, Streamer.HttpTexts.Properties.File}
+                servers.Add(server)
+            Next
+            ' The servers answer while the request is made, so the list is there when it returns.
+            Ev.RaiseStreamerServersReceived(servers.ToArray())
+        End Sub
 
         ''' <summary>Where this workstation's own streamer keeps its configuration.</summary>
         Public Sub SetLocalStreamerConfigFilePath(ByVal a_strPath As String)
