@@ -1,53 +1,49 @@
 ' Session A's activities as the tutor runs them from the activity list: the exam, the AP exam and
 ' the TEM4 and TEM8 oral tests, and the test dialog of the TEM tests. Each step is a click on the
 ' activity's panel; what the students would read is read back from the state-manager stand-in.
-' The classroom begins behind the licence check (ActivityClassroom).
+' The classroom begins behind the licence check (SessionActivitiesClassroom).
 Imports System.IO
 Imports System.Linq
 Imports GUICommon.TEMActivity
 Imports Tutor400
-Imports Tutor400.Tests.ActivityClassroom
 
 <Collection("Tutor400")>
 Public Class ActivityTests
-    Implements IClassFixture(Of ActivityClassroom), IDisposable
+    Implements IDisposable
 
-    Private ReadOnly m_oRoom As ActivityClassroom
+    Private ReadOnly m_oRoom As New SessionActivitiesClassroom
     Private ReadOnly m_sDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "activities-" & Guid.NewGuid().ToString("N"))).FullName
-
-    Public Sub New(ByVal oRoom As ActivityClassroom)
-        m_oRoom = oRoom
-    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ForgetWindows()
         For Each f As Form In Application.OpenForms.OfType(Of Viewer.ViewerForm).ToList()
             f.Dispose()
         Next
+        m_oRoom.Dispose()
         Directory.Delete(m_sDir, True)
     End Sub
 
     Private Shared ReadOnly Property Session As clsSession
         Get
-            Return TutorState.Model.Sessions("0")
+            Return TutorState.Model.Sessions("1")
         End Get
     End Property
 
     Private Shared ReadOnly Property View As Object
         Get
-            Return Field(Field(Session, "Controller"), "ActivityView")
+            Return Reach.Get(Session, "Controller.ActivityView")
         End Get
     End Property
 
     Private Shared ReadOnly Property State As GUICommon.Enums.SessionStates
         Get
-            Return CType(Field(Session, "State"), GUICommon.Enums.SessionStates)
+            Return CType(Reach.Get(Session, "State"), GUICommon.Enums.SessionStates)
         End Get
     End Property
 
     Private Shared ReadOnly Property Students As List(Of clsUser)
         Get
-            Return CType(Run(Field(Session, "Controller"), "GetAcceptedUsers"), SortedList(Of String, clsUser)).Values.ToList()
+            Return CType(Reach.Call(Reach.Get(Session, "Controller"), "GetAcceptedUsers"), SortedList(Of String, clsUser)).Values.ToList()
         End Get
     End Property
 
@@ -57,15 +53,15 @@ Public Class ActivityTests
     ''' </summary>
     Private Sub Choose(ByVal iType As Integer)
         TutorState.Model.ViewInfo = CType(&H1FFFFC, BrandPridelio.TutorCommon.ViewFlag)
-        Run(Field(Session, "Controller"), "ModuleInfoChanged")
-        Dim cbo As ComboBox = CType(Field(Field(Session, "View"), "cboxActivities"), ComboBox)
-        cbo.SelectedItem = cbo.Items.Cast(Of Object).Single(Function(a) CInt(Field(a, "Type")) = iType)
-        m_oRoom.Pump()
-        Assert.Equal(iType, CInt(Field(View, "ActivityType")))
+        Reach.Call(Reach.Get(Session, "Controller"), "ModuleInfoChanged")
+        Dim cbo As ComboBox = CType(Reach.Get(Session, "View.cboxActivities"), ComboBox)
+        cbo.SelectedItem = cbo.Items.Cast(Of Object).Single(Function(a) CInt(Reach.Get(a, "Type")) = iType)
+        SessionActivitiesClassroom.Events.Deliver()
+        Assert.Equal(iType, CInt(Reach.Get(View, "ActivityType")))
     End Sub
 
     <Fact>
-    Public Sub ExamIsHandedOutFromTheCollectionFolderItsViewerWatchesAndEndClosesIt()
+    Public Sub ExamIsHandedOutFromTheCollectionFolderItsViewerWatchesACallPausesItAndEndClosesIt()
         ' An exam with the list of the files it needs beside it.
         Dim sCollect As String = Path.Combine(m_sDir, "collect")
         File.WriteAllText(Path.Combine(m_sDir, "unit.exm"), "exam")
@@ -75,21 +71,29 @@ Public Class ActivityTests
         Session.ExamFile = New FileInfo(Path.Combine(m_sDir, "unit.exm"))
 
         OnDialog(Of frmFileCollect)(Sub(f)
-                                        Field(f, "txtCollectPath").Text = sCollect
+                                        Reach.Get(f, "txtCollectPath").Text = sCollect
                                         Click(f, "btnCollect")
                                     End Sub)
         Click(View, "btnStartActivity")
-        m_oRoom.Pump()
+        SessionActivitiesClassroom.Events.Deliver()
         Assert.Equal({"pic.png", "unit.exm"}, Directory.GetFiles(sCollect).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s))
         Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
-        Dim sProgram As String = STM.Names.Workstation.Programs._Path & "/" & CStr(GetType(clsAppModel).Assembly.GetType("Tutor400.modMain").GetField("BRAND").GetValue(Nothing).DEFAULT_EXAM_EXE)
+        Dim sProgram As String = STM.Names.Workstation.Programs._Path & "/" & CStr(Reach.Global("BRAND").DEFAULT_EXAM_EXE)
         Assert.Equal("""" & sCollect & Path.DirectorySeparatorChar & "unit.exm""", Session.GetSTMProperty(sProgram & "/" & CMCCommon.CMCCommonDefs.RROBJ_PRGCTRL_PROP_ARGUMENTS))
         Assert.NotEqual(0, CInt(Session.GetSTMProperty("player_locked")))
         Dim oViewer As Viewer.ViewerForm = Application.OpenForms.OfType(Of Viewer.ViewerForm).Single()
-        Assert.Equal(sCollect & Path.DirectorySeparatorChar, Field(oViewer, "watcherPath"))
+        Assert.Equal(sCollect & Path.DirectorySeparatorChar, Reach.Get(oViewer, "watcherPath"))
+
+        ' A call to the session pauses the exam; the call's end continues it, launched once.
+        Dim oSTM As clsSTMController = CType(Reach.Global("MySTM"), clsSTMController)
+        oSTM.SessionCall(Session, True)
+        Assert.Equal(GUICommon.Enums.SessionStates.Paused, State)
+        oSTM.SessionCall(Session, False)
+        Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
+        Assert.Single(Application.OpenForms.OfType(Of Viewer.ViewerForm))
 
         Click(View, "btnEndActivity")
-        m_oRoom.Pump()
+        SessionActivitiesClassroom.Events.Deliver()
         Assert.Equal(GUICommon.Enums.SessionStates.Stopped, State)
         Assert.Null(Session.GetSTMProperty(sProgram))
         Assert.Equal(0, CInt(Session.GetSTMProperty("player_locked")))
@@ -103,11 +107,11 @@ Public Class ActivityTests
         Choose(clsActivity.ACT_EXAM)
         Session.ExamFile = New FileInfo(Path.Combine(m_sDir, "unit.exm"))
         OnDialog(Of frmFileCollect)(Sub(f)
-                                        Field(f, "txtCollectPath").Text = Path.Combine(m_sDir, "collect")
+                                        Reach.Get(f, "txtCollectPath").Text = Path.Combine(m_sDir, "collect")
                                         Click(f, "btnClose")
                                     End Sub)
         Click(View, "btnStartActivity")
-        m_oRoom.Pump()
+        SessionActivitiesClassroom.Events.Deliver()
         Assert.Equal(GUICommon.Enums.SessionStates.Unknown, State)
         Assert.False(Directory.Exists(Path.Combine(m_sDir, "collect")))
         Assert.Empty(Application.OpenForms.OfType(Of Viewer.ViewerForm))
@@ -127,10 +131,10 @@ Public Class ActivityTests
         Click(View, "btnStudID")
         Assert.Equal(8, CInt(oStud.GetSTMProperty("Activities/APExam/DigitCount")))
         For i As Integer = 0 To Students.Count - 1
-            m_oRoom.StudentSets(Students(i), "Activities/APExam/UserID", "2024000" & i)
+            StudentSets(Students(i), "Activities/APExam/UserID", "2024000" & i)
         Next
         Assert.Equal("20240000", oStud.TestID)
-        Assert.Equal("AskingIDDone", Field(View, "m_CurrentState").ToString)
+        Assert.Equal("AskingIDDone", Reach.Get(View, "m_CurrentState").ToString)
 
         Click(View, "btnRecordID")
         Assert.True(CBool(oStud.GetSTMProperty("player/record")))
@@ -141,7 +145,7 @@ Public Class ActivityTests
         Click(View, "btnPlayId")
         Assert.Equal(0, CInt(oStud.GetSTMProperty("player/seek")))
         For i As Integer = 0 To 2
-            m_oRoom.StudentSets(Students(i), "player/state", 3)
+            StudentSets(Students(i), "player/state", 3)
         Next
         Dim lstMessages As New List(Of String)
         OnMessage(lstMessages)
@@ -176,11 +180,11 @@ Public Class ActivityTests
         Click(View, "btnTestAudio")
         Click(View, "btnStudID")
         For i As Integer = 0 To Students.Count - 1
-            m_oRoom.StudentSets(Students(i), "Activities/APExam/UserID", "2024000" & (i Mod 3))
+            StudentSets(Students(i), "Activities/APExam/UserID", "2024000" & (i Mod 3))
         Next
-        Assert.Equal("AskingID", Field(View, "m_CurrentState").ToString)
-        m_oRoom.StudentSets(Students(3), "Activities/APExam/UserID", "20240003")
-        Assert.Equal("AskingIDDone", Field(View, "m_CurrentState").ToString)
+        Assert.Equal("AskingID", Reach.Get(View, "m_CurrentState").ToString)
+        StudentSets(Students(3), "Activities/APExam/UserID", "20240003")
+        Assert.Equal("AskingIDDone", Reach.Get(View, "m_CurrentState").ToString)
     End Sub
 
     ''' <summary>
@@ -194,13 +198,13 @@ Public Class ActivityTests
         Assert.All(Students, Sub(u) Assert.Equal("Waiting for ID...", u.TestID))
         Assert.Equal(0, CInt(Students(0).GetSTMProperty("player_locked")))
         For i As Integer = 0 To Students.Count - 1
-            m_oRoom.StudentSets(Students(i), "Activities/TEM/UserID", "202401010000" & i)
+            StudentSets(Students(i), "Activities/TEM/UserID", "202401010000" & i)
         Next
-        Assert.Equal(TestState.RequestIDs, CType(Field(View, "m_CurrentState"), TestState))
+        Assert.Equal(TestState.RequestIDs, CType(Reach.Get(View, "m_CurrentState"), TestState))
         For i As Integer = 0 To Students.Count - 1
-            m_oRoom.StudentSets(Students(i), "Activities/TEM/UserID", "2024010100000" & i)
+            StudentSets(Students(i), "Activities/TEM/UserID", "2024010100000" & i)
         Next
-        Assert.Equal(TestState.IDs_DONE, CType(Field(View, "m_CurrentState"), TestState))
+        Assert.Equal(TestState.IDs_DONE, CType(Reach.Get(View, "m_CurrentState"), TestState))
 
         ' The collection path and streamed media chosen in the preferences.
         TutorState.Model.StudentFilesCollectionPath = m_sDir
@@ -208,9 +212,9 @@ Public Class ActivityTests
         Dim sFolder As String = Nothing
         Dim lstMessages As New List(Of String)
         OnDialog(Of frmTEMView)(Sub(f)
-                                    Field(f, "txtInstName").Text = "Uni"
-                                    Field(f, "txtExamNr").Text = "7"
-                                    sFolder = Field(f, "txtCollectPath").Text
+                                    Reach.Get(f, "txtInstName").Text = "Uni"
+                                    Reach.Get(f, "txtExamNr").Text = "7"
+                                    sFolder = Reach.Get(f, "txtCollectPath").Text
                                     OnMessage(lstMessages)
                                     Click(f, "btnOK")
                                 End Sub)
@@ -218,7 +222,7 @@ Public Class ActivityTests
         Assert.Equal(Path.Combine(m_sDir, "Uni_7"), sFolder)
         Assert.True(Directory.Exists(sFolder))
         Assert.Equal({"Initializing the database failed."}, lstMessages)
-        Assert.False(CType(Field(View, "pnlTestBG"), Control).Enabled)
+        Assert.False(CType(Reach.Get(View, "pnlTestBG"), Control).Enabled)
     End Sub
 
     <Fact>
@@ -229,11 +233,11 @@ Public Class ActivityTests
             AddHandler f.PlayerCommandChanged, Sub(c) lstCommands.Add(c)
             OnDialog(Of frmTEMView)(Sub(d)
                                         Click(d, "btnPlayerPlay")
-                                        Assert.False(CType(Field(d, "btnPlayerRecord"), Control).Enabled)
+                                        Assert.False(CType(Reach.Get(d, "btnPlayerRecord"), Control).Enabled)
                                         Click(d, "btnPlayerPlay")
                                         Click(d, "btnPlayerRecord")
                                         For i As Integer = 0 To oInfo.RetellRecordTime
-                                            Run(d, "tmrAction_Tick", Nothing, EventArgs.Empty)
+                                            Reach.Call(d, "tmrAction_Tick", Nothing, EventArgs.Empty)
                                         Next
                                     End Sub)
             Assert.Equal(DialogResult.OK, f.ShowDialog())
@@ -261,7 +265,7 @@ Public Class ActivityTests
         Assert.Equal(If(bRecords, CObj(True), Nothing), oStud.GetSTMProperty("player/record"))
         Click(View, "btnStartActivity")
         Assert.Equal(GUICommon.Enums.SessionStates.Paused, State)
-        Assert.Equal("Continue", CType(Field(View, "btnStartActivity"), CmdButton.CmdButton).ButtonText)
+        Assert.Equal("Continue", CType(Reach.Get(View, "btnStartActivity"), CmdButton.CmdButton).ButtonText)
         Click(View, "btnStartActivity")
         Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
 
@@ -273,7 +277,7 @@ Public Class ActivityTests
         Click(View, "btnEndActivity")
         Assert.Equal(GUICommon.Enums.SessionStates.Stopped, State)
         Assert.Equal(sCollected, sCollectType)
-        Assert.False(CType(Field(View, "btnEndActivity"), Control).Enabled)
+        Assert.False(CType(Reach.Get(View, "btnEndActivity"), Control).Enabled)
     End Sub
 
 End Class
