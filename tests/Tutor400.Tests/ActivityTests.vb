@@ -14,6 +14,11 @@ Public Class ActivityTests
     Private ReadOnly m_oRoom As New SessionActivitiesClassroom
     Private ReadOnly m_sDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "activities-" & Guid.NewGuid().ToString("N"))).FullName
 
+    Public Sub New()
+        ' The settings file that a step may write, in the test's own folder.
+        Reach.Set(Reach.Global("APPSETTINGS"), "m_sAppSettingFilename", Path.Combine(m_sDir, "Tutor.Settings"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         ForgetWindows()
         For Each f As Form In Application.OpenForms.OfType(Of Viewer.ViewerForm).ToList()
