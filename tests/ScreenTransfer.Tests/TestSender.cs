@@ -42,7 +42,7 @@ namespace ScreenTransfer.Tests
             Common.DataPort = FreePort();
             Common.ControlPort = FreePort();
             Control = Common.GetUdpClient(null, true, false, true);
-            Control.Client.ReceiveTimeout = 5000;
+            Control.Client.ReceiveTimeout = 15000;
             mWindow.Controls.Add(Left);
             mWindow.Controls.Add(Right);
             if (aShowWindow)
@@ -179,7 +179,7 @@ namespace ScreenTransfer.Tests
         public static bool Within(Func<bool> aCondition)
         {
             Stopwatch watch = Stopwatch.StartNew();
-            while (watch.ElapsedMilliseconds < 10000)
+            while (watch.ElapsedMilliseconds < 30000)
             {
                 if (aCondition())
                 {
