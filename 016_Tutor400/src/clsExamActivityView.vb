@@ -433,6 +433,8 @@ Public Class clsExamActivityView
 
         Catch ex As ComponentModel.Win32Exception
             APPLOG.WriteLine(Logger.MessageLevel.Exception, "Opening Exam file failed. File: " & sExamApp)
+            CloseWaitMessage()
+            APPMODEL.OwnExceptionHandling = True
             LogException(ex)
 
             MessageBox.Show(LOCAL.Text("ACT_DLG_TESTFILE_ERR_1", "Exam file could not be opened. ") & vbCrLf & vbCrLf & LOCAL.Text("ACT_DLG_FILE", "File: ") & " " & sExamApp & vbCrLf & vbCrLf & ex.Message, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)

@@ -123,6 +123,26 @@ Public Class ActivityTests
     End Sub
 
     <Fact>
+    Public Sub ExamPreviewWithoutTheExamPlayerSaysSoOnceAndStopsWaiting()
+        ' The exam player is not in this source: the preview copies the exam and cannot open it.
+        Dim sExam As String = "preview-" & Guid.NewGuid().ToString("N") & ".exm"
+        File.WriteAllText(Path.Combine(m_sDir, sExam), "exam")
+        Session.ExamFile = New FileInfo(Path.Combine(m_sDir, sExam))
+        Choose(clsActivity.ACT_EXAM)
+        Dim lstMessages As New List(Of String)
+        OnMessage(lstMessages)
+        OnMessage(lstMessages)
+        Try
+            Click(View, "btnPreview")
+            Assert.True(File.Exists(Path.Combine(Path.GetTempPath(), sExam)))
+        Finally
+            File.Delete(Path.Combine(Path.GetTempPath(), sExam))
+        End Try
+        Assert.StartsWith("Exam file could not be opened.", Assert.Single(lstMessages))
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) TypeOf f Is frmWaitMessage)
+    End Sub
+
+    <Fact>
     Public Sub APExamTestsAudioTakesRecordsAndPlaysTheIDsThenRecordsTheExamThroughPauseAndContinue()
         Choose(clsActivity.ACT_APTEST)
         Dim oStud As clsUser = Students(0)
