@@ -5,13 +5,36 @@ Imports GUICommon.Enums
 ''' starts the activity, then pauses and continues it; End ends it. The base view's state handling
 ''' does the rest (locks, recording, media source, collection).
 ''' </summary>
-Partial Public MustInherit Class clsActivityView
+Public MustInherit Class clsStartEndActivityView
+    Inherits clsActivityView
+
+    Private Sub btnStartActivity_ButtonMouseClick(ByVal sender As Object) Handles btnStartActivity.ButtonMouseClick
+        StartPauseOrContinue()
+    End Sub
+
+    Private Sub btnEndActivity_ButtonMouseClick(ByVal sender As Object) Handles btnEndActivity.ButtonMouseClick
+        Session.State = SessionStates.Stopped
+    End Sub
+
+    Friend Overrides Sub SessionStateChanged(ByVal iState As SessionStates)
+        MyBase.SessionStateChanged(iState)
+        ShowStartAndEnd(iState)
+    End Sub
+
+    Friend Overrides Sub ConnectionChanged(ByVal bConnected As Boolean)
+        ShowStartAndEnd(Session.State)
+    End Sub
+
+    Friend Overrides Sub CultureChanged()
+        MyBase.CultureChanged()
+        ShowStartAndEnd(Session.State)
+    End Sub
 
     ''' <summary>
     ''' A stopped activity starts once the session has students and, where the activity has a
     ''' media source list, the source is chosen and ready.
     ''' </summary>
-    Protected Sub StartPauseOrContinue()
+    Private Sub StartPauseOrContinue()
         Select Case Session.State
             Case SessionStates.Paused
                 EndActiveCalls()
@@ -26,7 +49,7 @@ Partial Public MustInherit Class clsActivityView
     End Sub
 
     ''' <summary>Start is usable while connected and names its next step; End while the activity runs or is paused.</summary>
-    Protected Sub ShowStartAndEnd(ByVal iState As SessionStates)
+    Private Sub ShowStartAndEnd(ByVal iState As SessionStates)
         btnStartActivity.Enabled = APPMODEL.Connected
         btnEndActivity.Enabled = APPMODEL.Connected AndAlso (iState = SessionStates.Active OrElse iState = SessionStates.Paused)
         Select Case iState
