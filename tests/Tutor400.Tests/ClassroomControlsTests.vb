@@ -25,7 +25,7 @@ Public Class ClassroomControlsTests
     End Sub
 
     Private Shared Function Bar(ByVal sButton As String) As Control
-        Return CType(Field(Field(Model.ClassroomControls, "m_oView"), sButton), Control)
+        Return CType(Reach.Get(Model.ClassroomControls, "m_oView." & sButton), Control)
     End Function
 
     Private Shared Function OpenForm(Of T As Form)() As T
@@ -79,23 +79,23 @@ Public Class ClassroomControlsTests
     Public Sub ChatSendsAndClearsTheTextOfTheWholeClassOrTheActiveSession()
         Press(Bar("btnAllChat"))
         Dim fChat As frmChatView = OpenForm(Of frmChatView)()
-        CType(Field(fChat, "txtInput"), RichTextBox).Text = "Page 12, please"
-        Press(CType(Field(fChat, "btnSend"), Control))
+        CType(Reach.Get(fChat, "txtInput"), RichTextBox).Text = "Page 12, please"
+        Press(CType(Reach.Get(fChat, "btnSend"), Control))
         For Each oStud As clsUser In m_oStudents
             Assert.Equal("Page 12, please", CType(StateOf(oStud.STMUser, "Received/ChatMessage"), GUIMessages.ChatMessage).Message)
         Next
-        Dim txtSession As RichTextBox = CType(CType(Field(fChat, "m_colTextboxes"), SortedList)("0"), RichTextBox)
+        Dim txtSession As RichTextBox = CType(CType(Reach.Get(fChat, "m_colTextboxes"), SortedList)("0"), RichTextBox)
         Assert.Contains("Page 12, please", txtSession.Text)
 
-        Press(CType(Field(fChat, "btnClear"), Control))
+        Press(CType(Reach.Get(fChat, "btnClear"), Control))
         Assert.Equal(GUIMessages.ChatMessage.ChatMessageType.ClearContent, CType(StateOf(m_oStudents(0).STMUser, "Received/ChatMessage"), GUIMessages.ChatMessage).Type)
         Assert.Equal("", txtSession.Text)
 
         ' The Session button chats with the active session's students alone.
         Model.ActiveSession = Model.Sessions("1")
         Press(Bar("btnSessionChat"))
-        CType(Field(fChat, "txtInput"), RichTextBox).Text = "Session B only"
-        Press(CType(Field(fChat, "btnSend"), Control))
+        CType(Reach.Get(fChat, "txtInput"), RichTextBox).Text = "Session B only"
+        Press(CType(Reach.Get(fChat, "btnSend"), Control))
         Assert.False(m_oStudents.Any(Function(s) CType(StateOf(s.STMUser, "Received/ChatMessage"), GUIMessages.ChatMessage).Message = "Session B only"))
     End Sub
 
@@ -103,32 +103,32 @@ Public Class ClassroomControlsTests
     Public Sub ClosingAChatTheStudentsMayUseAsksWhatToStop()
         Press(Bar("btnAllChat"))
         Dim fChat As frmChatView = OpenForm(Of frmChatView)()
-        Press(CType(Field(fChat, "btnEnableChat"), Control))
+        Press(CType(Reach.Get(fChat, "btnEnableChat"), Control))
         Assert.True(CBool(MySTM.GetClassroomProperty("chat_enabled")))
-        CType(Field(fChat, "txtInput"), RichTextBox).Text = "See you"
-        Press(CType(Field(fChat, "btnSend"), Control))
+        CType(Reach.Get(fChat, "txtInput"), RichTextBox).Text = "See you"
+        Press(CType(Reach.Get(fChat, "btnSend"), Control))
 
         Answer("Cancel")
-        Press(CType(Field(fChat, "btnClose"), Control))
+        Press(CType(Reach.Get(fChat, "btnClose"), Control))
         Assert.False(fChat.IsDisposed)
 
         ' Applied as offered: chatting stops, the students' chat views close, the history goes.
         Answer("Apply")
-        Press(CType(Field(fChat, "btnClose"), Control))
+        Press(CType(Reach.Get(fChat, "btnClose"), Control))
         Assert.True(fChat.IsDisposed)
         Assert.False(CBool(MySTM.GetClassroomProperty("chat_enabled")))
         Assert.False(CBool(MySTM.GetClassroomProperty("UserInterface/Chat")))
         Assert.Equal(GUIMessages.ChatMessage.ChatMessageType.ClearContent, CType(StateOf(m_oStudents(0).STMUser, "Received/ChatMessage"), GUIMessages.ChatMessage).Type)
         Press(Bar("btnAllChat"))
-        Assert.Equal("", CType(CType(Field(OpenForm(Of frmChatView)(), "m_colTextboxes"), SortedList)("0"), RichTextBox).Text)
+        Assert.Equal("", CType(CType(Reach.Get(OpenForm(Of frmChatView)(), "m_colTextboxes"), SortedList)("0"), RichTextBox).Text)
     End Sub
 
     <Fact>
     Public Sub MessageGoesToTheStudentsScreens()
         Press(Bar("btnAllMessages"))
         Dim fMessage As frmStudMessage = OpenForm(Of frmStudMessage)()
-        CType(Field(fMessage, "txtMessage"), RichTextBox).Text = "Test starts in 5 minutes"
-        Press(CType(Field(fMessage, "btnSend"), Control))
+        CType(Reach.Get(fMessage, "txtMessage"), RichTextBox).Text = "Test starts in 5 minutes"
+        Press(CType(Reach.Get(fMessage, "btnSend"), Control))
         For Each oStud As clsUser In m_oStudents
             Assert.Equal("Test starts in 5 minutes", StateOf(oStud.STMUser, "Message/Tutor/Text"))
         Next
@@ -138,13 +138,13 @@ Public Class ClassroomControlsTests
     Public Sub ShutdownIsRecordedOnTheStudentsOnceConfirmed()
         Press(Bar("btnSessionPCControls"))
         Dim fShutdown As frmShutdown = OpenForm(Of frmShutdown)()
-        Assert.Contains(Model.ActiveSession.Label, CType(Field(fShutdown, "lblCaption"), Label).Text)
+        Assert.Contains(Model.ActiveSession.Label, CType(Reach.Get(fShutdown, "lblCaption"), Label).Text)
         Answer("No")
-        Press(CType(Field(fShutdown, "btnShutdown"), Control))
+        Press(CType(Reach.Get(fShutdown, "btnShutdown"), Control))
         Assert.Null(StateOf(m_oStudents(0).STMUser, "Workstation/Exit"))
 
         Answer("Yes")
-        Press(CType(Field(fShutdown, "btnShutdown"), Control))
+        Press(CType(Reach.Get(fShutdown, "btnShutdown"), Control))
         For Each oStud As clsUser In m_oStudents
             Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKSEXITMETHOD_NAME_SHUTDOWN, StateOf(oStud.STMUser, "Workstation/Exit"))
         Next
@@ -155,11 +155,11 @@ Public Class ClassroomControlsTests
     Public Sub TimerCountsTheActiveSessionDown()
         Press(Bar("btnSessionTimer"))
         Dim oTimer As clsActivityTimer = Model.ActiveSession.SessionTimer
-        WaitFor(Function() Field(oTimer.View, "btnStart") IsNot Nothing)
-        Press(CType(Field(oTimer.View, "btnStart"), Control))
+        WaitFor(Function() Reach.Get(oTimer.View, "btnStart") IsNot Nothing)
+        Press(CType(Reach.Get(oTimer.View, "btnStart"), Control))
         Assert.True(oTimer.CountDown)
         Assert.Equal(TimeSpan.FromMinutes(30), oTimer.EndTimerAfter)
-        Press(CType(Field(oTimer.View, "btnStart"), Control))
+        Press(CType(Reach.Get(oTimer.View, "btnStart"), Control))
         Assert.False(oTimer.CountDown)
     End Sub
 
@@ -218,17 +218,17 @@ Public Class ClassroomControlsTests
         Dim lblScale As Label = CType(Bar("lblVolScale"), Label)
         Dim picMute As PictureBox = CType(Bar("picMute"), PictureBox)
         Dim oVolume As Func(Of Object) = Function() StateOf(Workstation.STMUser, "mixer/waveoutmixRvolume")
-        TutorState.Friendly(lblScale, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, lblScale.Width - 1, 2, 0))
+        Reach.Call(lblScale, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, lblScale.Width - 1, 2, 0))
         Assert.Equal(100, oVolume())
-        TutorState.Friendly(lblScale, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 2, 0))
+        Reach.Call(lblScale, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 2, 0))
         Assert.Equal(0, oVolume())
-        TutorState.Friendly(lblScale, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, lblScale.Width \ 2, 2, 0))
+        Reach.Call(lblScale, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, lblScale.Width \ 2, 2, 0))
         Dim iVolume As Integer = CInt(oVolume())
         Assert.InRange(iVolume, 40, 60)
 
-        TutorState.Friendly(picMute, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0))
+        Reach.Call(picMute, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0))
         Assert.Equal(0, oVolume())
-        TutorState.Friendly(picMute, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0))
+        Reach.Call(picMute, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0))
         Assert.Equal(iVolume, oVolume())
     End Sub
 

@@ -7,7 +7,6 @@
 ' test joins the classroom as that handler does, and the modules are set as a granted licence
 ' sets them; the licence is never asked for.
 Imports System.Linq
-Imports System.Reflection
 Imports System.Threading
 Imports Tutor400
 
@@ -15,27 +14,33 @@ Imports Tutor400
 Public Class HeldEvents
     Inherits SynchronizationContext
 
-    Private ReadOnly m_oQueue As New Queue(Of Action)
+    Private ReadOnly m_lstPosted As New List(Of Action)
 
     Public Overrides Sub Post(ByVal d As SendOrPostCallback, ByVal state As Object)
-        SyncLock m_oQueue
-            m_oQueue.Enqueue(Sub() d(state))
+        SyncLock m_lstPosted
+            m_lstPosted.Add(Sub() d(state))
         End SyncLock
     End Sub
 
-    ''' <summary>Hands on what is held and what that posts in turn; the last iDropLast held now are dropped.</summary>
-    Public Sub Deliver(Optional ByVal iDropLast As Integer = 0)
-        Do
+    ''' <summary>Hands on the first iCount held, in turn with what they post, or all until none is left.</summary>
+    Public Sub Deliver(Optional ByVal iCount As Integer = Integer.MaxValue)
+        Do While iCount > 0
             Dim oHeld As List(Of Action)
-            SyncLock m_oQueue
-                oHeld = m_oQueue.ToList()
-                m_oQueue.Clear()
+            SyncLock m_lstPosted
+                oHeld = m_lstPosted.Take(iCount).ToList()
+                m_lstPosted.RemoveRange(0, oHeld.Count)
             End SyncLock
             If oHeld.Count = 0 Then Return
-            oHeld.RemoveRange(oHeld.Count - iDropLast, iDropLast)
-            iDropLast = 0
+            iCount -= oHeld.Count
             oHeld.ForEach(Sub(a) a())
         Loop
+    End Sub
+
+    ''' <summary>Drops the last one held.</summary>
+    Public Sub HoldBackLast()
+        SyncLock m_lstPosted
+            m_lstPosted.RemoveAt(m_lstPosted.Count - 1)
+        End SyncLock
     End Sub
 
 End Class
@@ -58,8 +63,8 @@ Public Class ClassroomState
             SynchronizationContext.SetSynchronizationContext(oContext)
         End Try
         ' The window takes its size as InitializeAppView gives it, so the classroom has room for icons.
-        Model.Size = CType([Global]("RegCURRENTUSER"), clsRegCurrentUser).AppSize
-        TutorState.Friendly(Model.View, "AppResize", FormWindowState.Normal, False)
+        Model.Size = CType(Reach.Global("RegCURRENTUSER"), clsRegCurrentUser).AppSize
+        Reach.Call(Model.View, "AppResize", FormWindowState.Normal, False)
         LogIn()
     End Sub
 
@@ -71,8 +76,9 @@ Public Class ClassroomState
     ''' </summary>
     Public Shared Sub LogIn()
         Model.ApplicationReadyToRocknRoll = True
-        Assert.True(TutorState.Friendly(MySTM, "Connect"))
-        Events.Deliver(iDropLast:=1)
+        Assert.True(Reach.Call(MySTM, "Connect"))
+        Events.HoldBackLast()
+        Events.Deliver()
         MySTM.Statemanager.Interface.WhoAmI(Workstation.STMUser)
         MySTM.JoinCurrentUserToClassroomAsTutor()
         Events.Deliver()
@@ -91,19 +97,15 @@ Public Class ClassroomState
 
     Public Shared ReadOnly Property MySTM As clsSTMController
         Get
-            Return CType([Global]("MySTM"), clsSTMController)
+            Return CType(Reach.Global("MySTM"), clsSTMController)
         End Get
     End Property
 
     Public Shared ReadOnly Property Workstation As clsUser
         Get
-            Return CType([Global]("MYWORKSTATION"), clsUser)
+            Return CType(Reach.Global("MYWORKSTATION"), clsUser)
         End Get
     End Property
-
-    Public Shared Function [Global](ByVal sName As String) As Object
-        Return GetType(clsAppModel).Assembly.GetType("Tutor400.modMain").GetField(sName).GetValue(Nothing)
-    End Function
 
     ''' <summary>The students waiting in the corridor, keyed by domain:number.</summary>
     Public Shared ReadOnly Property Corridor As SortedList
@@ -112,27 +114,10 @@ Public Class ClassroomState
         End Get
     End Property
 
-    Private Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-
-    ''' <summary>A field of the program's object that the program keeps to itself.</summary>
-    Public Shared Function Field(ByVal oTarget As Object, ByVal sName As String) As Object
-        ' A WithEvents field is a property over the field "_" & name.
-        Dim oType As Type = oTarget.GetType()
-        Do Until oType.GetField("_" & sName, ANY) IsNot Nothing OrElse oType.GetField(sName, ANY) IsNot Nothing
-            oType = oType.BaseType
-        Loop
-        Return If(oType.GetField("_" & sName, ANY), oType.GetField(sName, ANY)).GetValue(oTarget)
-    End Function
-
-    ''' <summary>Sets a property of the program's object that the program keeps to itself.</summary>
-    Public Shared Sub Assign(ByVal oTarget As Object, ByVal sName As String, ByVal oValue As Object)
-        oTarget.GetType().GetProperty(sName, ANY).SetValue(oTarget, oValue)
-    End Sub
-
     ''' <summary>A left click on a button of the program's own kind.</summary>
     Public Shared Sub Press(ByVal oButton As Control)
         For Each sName As String In {"OnMouseDown", "OnMouseUp"}
-            oButton.GetType().GetMethod(sName, ANY).Invoke(oButton, {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
+            Reach.Call(oButton, sName, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
         Next
         Events.Deliver()
     End Sub
@@ -165,7 +150,7 @@ Public Class ClassroomState
     ''' </summary>
     Public Shared Function Students() As List(Of clsUser)
         MySTM.CorridorHidden = False
-        CType(Field(Field(MySTM, "fCorridor"), "btnAcceptAll"), Button).PerformClick()
+        CType(Reach.Get(MySTM, "fCorridor.btnAcceptAll"), Button).PerformClick()
         Events.Deliver()
         MySTM.CorridorHidden = True
         Return Model.UsersList.Values.Where(Function(u) u.Accepted).ToList()

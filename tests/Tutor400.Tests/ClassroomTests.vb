@@ -25,7 +25,7 @@ Public Class ClassroomTests
     End Function
 
     Private Shared Function Menu(ByVal oStud As clsUser, ByVal sName As String) As MenuItem
-        Return CType(Field(oStud.View, sName), MenuItem)
+        Return CType(Reach.Get(oStud.View, sName), MenuItem)
     End Function
 
     Private Shared Sub Click(ByVal oStud As clsUser, ByVal eButton As MouseButtons)
@@ -40,7 +40,7 @@ Public Class ClassroomTests
         Assert.Same(Model.Sessions("0"), oStud.Session)
         Assert.Contains(oStud.STMUser, UsersOf(Model.Sessions("0").STMSession.UserListInterface))
         Assert.Contains(oStud.STMUser, UsersOf(MySTM.Classroom.UserListInterface))
-        Assert.Contains(oStud.View.picStud.Parent, CType(Field(Model.View, "pnlClassroom"), Panel).Controls.Cast(Of Control))
+        Assert.Contains(oStud.View.picStud.Parent, CType(Reach.Get(Model.View, "pnlClassroom"), Panel).Controls.Cast(Of Control))
         Assert.Empty(Corridor)
     End Sub
 
@@ -68,9 +68,9 @@ Public Class ClassroomTests
     <Fact>
     Public Sub StudentsOfAStartedSessionCannotBeMovedOrExcluded()
         Dim oStud As clsUser = Student()
-        Assign(Model.ActiveSession, "State", GUICommon.Enums.SessionStates.Active)
+        Reach.Set(Model.ActiveSession, "State", GUICommon.Enums.SessionStates.Active)
         Click(oStud, MouseButtons.Right)
-        Assign(Model.ActiveSession, "State", GUICommon.Enums.SessionStates.Prepared)
+        Reach.Set(Model.ActiveSession, "State", GUICommon.Enums.SessionStates.Prepared)
         Assert.False(Menu(oStud, "mChangeSession").Enabled)
         Assert.False(Menu(oStud, "mRemove").Enabled)
         Assert.False(Menu(oStud, "mSendToCorridor").Enabled)
@@ -96,9 +96,9 @@ Public Class ClassroomTests
         Dim oStud As clsUser = Student()
         For Each sName As String In {"Cy Dunn", "  "}
             Menu(oStud, "mEditName").PerformClick()
-            Dim txtName As RichTextBox = CType(Field(oStud.View, "txtNameEdit"), RichTextBox)
+            Dim txtName As RichTextBox = CType(Reach.Get(oStud.View, "txtNameEdit"), RichTextBox)
             txtName.Text = sName
-            TutorState.Friendly(oStud.View, "Name_KeyDown", txtName, New KeyEventArgs(Keys.Enter))
+            Reach.Call(oStud.View, "Name_KeyDown", txtName, New KeyEventArgs(Keys.Enter))
             Events.Deliver()
         Next
         ' A blank name is not taken.
@@ -128,7 +128,7 @@ Public Class ClassroomTests
         Click(oStud, MouseButtons.Left)
         Assert.Same(oStud, Model.MonitoredStudent)
         Assert.Same(Workstation.STMUser, StateOf(oStud.STMUser, "Monitor"))
-        Dim fScreen As Form = CType(Field(MySTM, "fScreenView"), Form)
+        Dim fScreen As Form = CType(Reach.Get(MySTM, "fScreenView"), Form)
         Assert.True(fScreen.Visible)
         Assert.Equal(oStud.Name, fScreen.Text)
 

@@ -4,7 +4,6 @@
 ' licence check: the state is the one TutorState builds up to the tutor login.
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports BrandPridelio.TutorCommon
 Imports Tutor400
 
@@ -25,7 +24,7 @@ Public Class FileMenuTests
             .ClassFileType = ClassFileType.Unknown
             .ApplicationShuttingDown = False
         End With
-        TutorState.Friendly(TutorState.Model.Controller, "RemoveLayoutStudents")
+        Reach.Call(TutorState.Model.Controller, "RemoveLayoutStudents")
         TutorState.Model.SaveClassfile = False
     End Sub
 
@@ -54,16 +53,16 @@ Public Class FileMenuTests
     Public Sub ClassSavedAsThenOpenedIsTheSameClass()
         TutorState.Model.Sessions("1").Controller.StudentAdd(New clsUser With {.ID = 7, .Name = "Cy Dunn", .WSDomain = "CLASSROOM", .WSNumber = "7", .Location = New Point(60, 120)})
         WhenShown(Of frmSaveClassfile)(Sub(f)
-                                           Dim txtName As TextBox = CType(Member(f, "txtClassName"), TextBox)
+                                           Dim txtName As TextBox = CType(Reach.Get(f, "txtClassName"), TextBox)
                                            txtName.Text = "5B"
-                                           Raise(txtName, "OnKeyUp", New KeyEventArgs(Keys.B))
+                                           Reach.Call(txtName, "OnKeyUp", New KeyEventArgs(Keys.B))
                                            Press(f, "btnSave")
                                        End Sub)
-        Assert.Equal(DialogResult.OK, TutorState.Friendly(TutorState.Model.Controller, "ShowSaveClassWindow"))
+        Assert.Equal(DialogResult.OK, Reach.Call(TutorState.Model.Controller, "ShowSaveClassWindow"))
         Dim sFile As String = Path.Combine(m_sDir, "5B.CCF")
         Assert.Equal({sFile, ClassFileType.ClassFile.ToString, "False"}, {TutorState.Model.ClassFileName, TutorState.Model.ClassFileType.ToString, TutorState.Model.SaveClassfile.ToString})
 
-        TutorState.Friendly(TutorState.Model.Controller, "RemoveLayoutStudents")
+        Reach.Call(TutorState.Model.Controller, "RemoveLayoutStudents")
         TutorState.Model.ClassName = "other"
         OpenFromDialog("5B")
         Assert.Equal({"5B", sFile}, {TutorState.Model.ClassName, TutorState.Model.ClassFileName})
@@ -85,7 +84,7 @@ Public Class FileMenuTests
 
         TutorState.Model.SaveClassfile = True
         WhenShown(Of frmSaveClassfile)(Sub(f) Press(f, "btnCancel"))
-        CType(Member(TutorState.Model.View, "mnuClassSave"), MenuItem).PerformClick()
+        CType(Reach.Get(TutorState.Model.View, "mnuClassSave"), MenuItem).PerformClick()
         Assert.Equal({"frmOpenClassFile", "frmOpenClassFile", "frmSaveClassfile"}, m_lstShown)
     End Sub
 
@@ -94,9 +93,9 @@ Public Class FileMenuTests
         Using fLogin As New frmTutorLogin(frmTutorLogin.ShowMode.AddRemove)
             fLogin.Show()
             WhenShown(Of frmAddTutor)(Sub(f)
-                                          Dim txtName As TextBox = CType(Member(f, "txtTutorName"), TextBox)
+                                          Dim txtName As TextBox = CType(Reach.Get(f, "txtTutorName"), TextBox)
                                           txtName.Text = "Dan Ek"
-                                          Raise(txtName, "OnKeyUp", New KeyEventArgs(Keys.K))
+                                          Reach.Call(txtName, "OnKeyUp", New KeyEventArgs(Keys.K))
                                           Press(f, "btnSave")
                                       End Sub)
             Press(fLogin, "btnAdd")
@@ -105,7 +104,7 @@ Public Class FileMenuTests
             Assert.True(Directory.Exists(Path.Combine(m_sDir, "Dan Ek")))
             ' The window is the tutor's again once the dialog has closed.
             Assert.True(fLogin.Enabled)
-            Dim lstTutors As ListView = CType(Member(fLogin, "lstTutors"), ListView)
+            Dim lstTutors As ListView = CType(Reach.Get(fLogin, "lstTutors"), ListView)
             Assert.Equal({"Anonymous", "Dan Ek"}, lstTutors.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
 
             lstTutors.Items(1).Selected = True
@@ -128,11 +127,11 @@ Public Class FileMenuTests
         Dim sReport As String = Path.Combine(m_sDir, "attendance.TXT")
         WhenShownNamed("DialogForm", Sub(f)
                                          ' Mono's file dialog: its file name box and its Save button.
-                                         Dim oDialog As Object = BaseField(f, "owner")
-                                         CType(BaseField(oDialog, "fileNameComboBox"), ComboBox).Text = sReport
-                                         CType(BaseField(oDialog, "openSaveButton"), Button).PerformClick()
+                                         Dim oDialog As Object = Reach.Get(f, "owner")
+                                         CType(Reach.Get(oDialog, "fileNameComboBox"), ComboBox).Text = sReport
+                                         CType(Reach.Get(oDialog, "openSaveButton"), Button).PerformClick()
                                      End Sub)
-        CType(Member(TutorState.Model.View, "mnuCreateAttendanceReport"), MenuItem).PerformClick()
+        CType(Reach.Get(TutorState.Model.View, "mnuCreateAttendanceReport"), MenuItem).PerformClick()
         Dim aLines() As String = File.ReadAllLines(sReport)
         Assert.StartsWith("Pridelio Study Attendance Report ", aLines(0))
         Assert.Equal({"Class name: 3A", "", "Session A (1 student)", "Ann Lee", "", "Session B (1 student)", "Cy Dunn", "", "Absent (1 student)", "Bo Park"}, aLines.Skip(1))
@@ -168,12 +167,12 @@ Public Class FileMenuTests
 
     ''' <summary>Writes the current class under a class name, as Save as does.</summary>
     Private Sub WriteClass(ByVal sClass As String, ByVal sFile As String)
-        TutorState.Friendly(TutorState.Model.Controller, "RemoveLayoutStudents")
+        Reach.Call(TutorState.Model.Controller, "RemoveLayoutStudents")
         TutorState.Model.ClassName = sClass
         TutorState.Model.Sessions("0").Controller.StudentAdd(New clsUser With {.ID = 1, .Name = "Ann Lee", .WSDomain = "CLASSROOM", .WSNumber = "1"})
         TutorState.Model.Sessions("0").Controller.StudentAdd(New clsUser With {.ID = 2, .Name = "Bo Park", .WSDomain = "CLASSROOM", .WSNumber = "2", .Location = New Point(60, 0)})
         Assert.True(TutorState.Run("WriteClassFile", Path.Combine(m_sDir, sFile)))
-        TutorState.Friendly(TutorState.Model.Controller, "RemoveLayoutStudents")
+        Reach.Call(TutorState.Model.Controller, "RemoveLayoutStudents")
         TutorState.Model.SaveClassfile = False
     End Sub
 
@@ -183,15 +182,15 @@ Public Class FileMenuTests
                                            ClassItem(f, sClass).Selected = True
                                            Press(f, "btnOK")
                                        End Sub)
-        TutorState.Friendly(TutorState.Model.Controller, "ShowOpenClassWindow")
+        Reach.Call(TutorState.Model.Controller, "ShowOpenClassWindow")
     End Sub
 
     Private Shared Function ClassList(ByVal fOpen As frmOpenClassFile) As IEnumerable(Of String)
-        Return CType(Member(fOpen, "lstClasses"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
+        Return CType(Reach.Get(fOpen, "lstClasses"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
     End Function
 
     Private Shared Function ClassItem(ByVal fOpen As frmOpenClassFile, ByVal sClass As String) As ListViewItem
-        Return CType(Member(fOpen, "lstClasses"), ListView).Items.Cast(Of ListViewItem).Single(Function(i) i.Text = sClass)
+        Return CType(Reach.Get(fOpen, "lstClasses"), ListView).Items.Cast(Of ListViewItem).Single(Function(i) i.Text = sClass)
     End Function
 
     ''' <summary>Acts on a window of type T as soon as it shows, from inside its modal loop.</summary>
@@ -234,29 +233,10 @@ Public Class FileMenuTests
 
     ''' <summary>A click on one of the program's own buttons.</summary>
     Private Shared Sub Press(ByVal oForm As Form, ByVal sName As String)
-        Dim oButton As Object = Member(oForm, sName)
-        Raise(oButton, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
-        Raise(oButton, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+        Dim oButton As Object = Reach.Get(oForm, sName)
+        Reach.Call(oButton, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+        Reach.Call(oButton, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
     End Sub
-
-    Private Shared Sub Raise(ByVal oControl As Object, ByVal sMethod As String, ByVal e As EventArgs)
-        oControl.GetType().GetMethod(sMethod, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {e.GetType()}, Nothing).Invoke(oControl, {e})
-    End Sub
-
-    Private Shared Function BaseField(ByVal oTarget As Object, ByVal sName As String) As Object
-        Dim t As Type = oTarget.GetType()
-        Do Until t.GetField(sName, BindingFlags.Instance Or BindingFlags.NonPublic) IsNot Nothing
-            t = t.BaseType
-        Loop
-        Return t.GetField(sName, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oTarget)
-    End Function
-
-    Private Shared Function Member(ByVal oTarget As Object, ByVal sName As String) As Object
-        Const ALL As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-        Dim oProperty As PropertyInfo = oTarget.GetType().GetProperty(sName, ALL)
-        If oProperty IsNot Nothing Then Return oProperty.GetValue(oTarget)
-        Return oTarget.GetType().GetField(sName, ALL).GetValue(oTarget)
-    End Function
 
 #End Region
 

@@ -15,13 +15,9 @@ Public Class MainWindowToolsTests
         End Get
     End Property
 
-    Private Shared Function Field(ByVal oTarget As Object, ByVal sName As String) As Object
-        Return ClassroomBehindLicence.Field(oTarget, sName)
-    End Function
-
     ''' <summary>Runs a handler of the main window as its control would.</summary>
     Private Shared Sub Click(ByVal sHandler As String)
-        TutorState.Friendly(Model.View, sHandler, Nothing, EventArgs.Empty)
+        Reach.Call(Model.View, sHandler, Nothing, EventArgs.Empty)
     End Sub
 
     ''' <summary>The icon of the state manager stand-in's student number iWs (STM.ini).</summary>
@@ -41,7 +37,7 @@ Public Class MainWindowToolsTests
 
     ''' <summary>The corridor's Accept all button, then the state manager's answers.</summary>
     Private Shared Sub AcceptAll()
-        TutorState.Friendly(Field(ClassroomBehindLicence.STMController, "fCorridor"), "btnAcceptAll_Click", Nothing, EventArgs.Empty)
+        Reach.Call(Reach.Get(ClassroomState.MySTM, "fCorridor"), "btnAcceptAll_Click", Nothing, EventArgs.Empty)
         ClassroomBehindLicence.Pump(Function() Model.UsersList.Values.Where(Function(u) u.Accepted).Count() = 4, 5000)
     End Sub
 
@@ -50,20 +46,20 @@ Public Class MainWindowToolsTests
     ''' panel's coordinates; the handlers read the pointer's place on the screen.
     ''' </summary>
     Private Shared Sub RubberBand(ByVal pFrom As Point, ByVal pTo As Point)
-        Dim oPanel As Control = CType(Field(Model.View, "pnlClassroom"), Control)
+        Dim oPanel As Control = CType(Reach.Get(Model.View, "pnlClassroom"), Control)
         Dim pOrigin As New Point(Model.View.Left + Model.ClassRoomBorders.Left, Model.View.Top + Model.ClassRoomBorders.Top)
         Cursor.Position = New Point(pOrigin.X + pFrom.X, pOrigin.Y + pFrom.Y)
-        TutorState.Friendly(Model.View, "pnlClassroom_MouseDown", oPanel, New MouseEventArgs(MouseButtons.Left, 1, pFrom.X, pFrom.Y, 0))
+        Reach.Call(Model.View, "pnlClassroom_MouseDown", oPanel, New MouseEventArgs(MouseButtons.Left, 1, pFrom.X, pFrom.Y, 0))
         Cursor.Position = New Point(pOrigin.X + pTo.X, pOrigin.Y + pTo.Y)
-        TutorState.Friendly(Model.View, "pnlClassroom_MouseMove", oPanel, New MouseEventArgs(MouseButtons.Left, 0, pTo.X, pTo.Y, 0))
-        TutorState.Friendly(Model.View, "pnlClassroom_MouseUp", oPanel, New MouseEventArgs(MouseButtons.Left, 1, pTo.X, pTo.Y, 0))
+        Reach.Call(Model.View, "pnlClassroom_MouseMove", oPanel, New MouseEventArgs(MouseButtons.Left, 0, pTo.X, pTo.Y, 0))
+        Reach.Call(Model.View, "pnlClassroom_MouseUp", oPanel, New MouseEventArgs(MouseButtons.Left, 1, pTo.X, pTo.Y, 0))
     End Sub
 
     <Fact>
     Public Sub AcceptingFromTheCorridorPutsTheStudentsInTheClassAndTheActiveSession()
         Using New ClassroomBehindLicence
             Click("lnkCorridor_LinkClicked")
-            Assert.True(CType(Field(ClassroomBehindLicence.STMController, "fCorridor"), Form).Visible)
+            Assert.True(CType(Reach.Get(ClassroomState.MySTM, "fCorridor"), Form).Visible)
             Model.ActiveSession = Model.Sessions("2")
             AcceptAll()
 
@@ -71,10 +67,10 @@ Public Class MainWindowToolsTests
                 Assert.True(Student(iWs).Accepted)
                 Assert.Equal("2", Student(iWs).SessionID)
             Next
-            Assert.Equal({1, 2, 3, 4}, WsIds(ClassroomBehindLicence.STMController.Classroom.UserListInterface))
+            Assert.Equal({1, 2, 3, 4}, WsIds(ClassroomState.MySTM.Classroom.UserListInterface))
             Assert.Equal({1, 2, 3, 4}, WsIds(Model.Sessions("2").STMSession.UserListInterface))
-            Assert.Empty(WsIds(ClassroomBehindLicence.STMController.Corridor.UserListInterface))
-            Assert.Equal(0, ClassroomBehindLicence.STMController.CorridorStudents.Count)
+            Assert.Empty(WsIds(ClassroomState.MySTM.Corridor.UserListInterface))
+            Assert.Equal(0, ClassroomState.MySTM.CorridorStudents.Count)
         End Using
     End Sub
 
@@ -106,7 +102,7 @@ Public Class MainWindowToolsTests
             AcceptAll()
             Student(4).Location = New Point(Student(4).Location.X, 120)
             Click("mnuIconAlignment_Click")
-            Dim fAlign As Form = CType(Field(Model.Controller, "fIconAlign"), Form)
+            Dim fAlign As Form = CType(Reach.Get(Model.Controller, "fIconAlign"), Form)
             Assert.True(fAlign.Visible)
             Assert.Equal(AlignmentMode.Move, Model.StudentAlignmentMode)
 
@@ -114,13 +110,13 @@ Public Class MainWindowToolsTests
             RubberBand(New Point(pFrom.X + 10, pFrom.Y + 10), New Point(Student(4).Location.X + 20, 140))
             Assert.Equal({False, False, True, True}, {Student(1).Hilight, Student(2).Hilight, Student(3).Hilight, Student(4).Hilight})
 
-            TutorState.Friendly(fAlign, "Button_Click", Field(fAlign, "btnTop"))
+            Reach.Call(fAlign, "Button_Click", Reach.Get(fAlign, "btnTop"))
             Assert.Equal(AlignmentMode.Top, Model.StudentAlignmentMode)
             Assert.Equal({pFrom.Y, pFrom.Y}, {Student(3).Location.Y, Student(4).Location.Y})
             Assert.False(Student(3).Hilight)
 
             ' Icons that meet on one point are set apart by 10 pixels each way.
-            TutorState.Friendly(fAlign, "Button_Click", Field(fAlign, "btnLeft"))
+            Reach.Call(fAlign, "Button_Click", Reach.Get(fAlign, "btnLeft"))
             RubberBand(New Point(pFrom.X + 10, pFrom.Y + 10), New Point(Student(4).Location.X + 20, pFrom.Y + 20))
             Assert.Equal(New Point(pFrom.X, pFrom.Y), Student(3).Location)
             Assert.Equal(New Point(pFrom.X + 10, pFrom.Y + 10), Student(4).Location)
@@ -144,7 +140,7 @@ Public Class MainWindowToolsTests
             Click("mnuPCName_Click")
             Assert.Equal("STUDENT-03", Student(3).Name)
             Assert.Equal("STUDENT-03", Student(3).STMUser.StateListInterface.GetProperty("name"))
-            Assert.True(CType(Field(Model.View, "mnuPCName"), MenuItem).Checked)
+            Assert.True(CType(Reach.Get(Model.View, "mnuPCName"), MenuItem).Checked)
             Assert.True(Model.SaveClassfile)
 
             Click("mnuIPAddress_Click")
@@ -161,14 +157,14 @@ Public Class MainWindowToolsTests
         Using New ClassroomBehindLicence
             Model.ActiveSession = Model.Sessions("3")
             Click("mnuIconAdd_Click")
-            Dim fIcons As Form = CType(Field(Model.View, "m_fIconAdd"), Form)
-            CType(Field(fIcons, "txtName"), Control).Text = "Eve Adams"
-            CType(Field(fIcons, "txtPCName"), Control).Text = "PC-09"
-            TutorState.Friendly(fIcons, "btnAdd_ButtonMouseClick", New Object() {Nothing})
-            Assert.Equal("", CType(Field(fIcons, "txtName"), Control).Text)
-            CType(Field(fIcons, "txtName"), Control).Text = "Ann Lee"
-            CType(Field(fIcons, "txtPCName"), Control).Text = "STUDENT-03"
-            TutorState.Friendly(fIcons, "btnAdd_ButtonMouseClick", New Object() {Nothing})
+            Dim fIcons As Form = CType(Reach.Get(Model.View, "m_fIconAdd"), Form)
+            CType(Reach.Get(fIcons, "txtName"), Control).Text = "Eve Adams"
+            CType(Reach.Get(fIcons, "txtPCName"), Control).Text = "PC-09"
+            Reach.Call(fIcons, "btnAdd_ButtonMouseClick", New Object() {Nothing})
+            Assert.Equal("", CType(Reach.Get(fIcons, "txtName"), Control).Text)
+            CType(Reach.Get(fIcons, "txtName"), Control).Text = "Ann Lee"
+            CType(Reach.Get(fIcons, "txtPCName"), Control).Text = "STUDENT-03"
+            Reach.Call(fIcons, "btnAdd_ButtonMouseClick", New Object() {Nothing})
             ClassroomBehindLicence.Pump(Function() Model.UsersList.Values.Where(Function(u) u.Accepted).Count() = 1, 3000)
 
             Dim oEve As clsUser = Model.UsersList.Values.First(Function(u) u.Name = "Eve Adams")
@@ -185,7 +181,7 @@ Public Class MainWindowToolsTests
         Using New ClassroomBehindLicence
             AcceptAll()
             Click("mnuCheckStudSW_Click")
-            Dim oList As ListView = CType(Field(Field(Model.Controller, "fUpdateSW"), "lstStudents"), ListView)
+            Dim oList As ListView = CType(Reach.Get(Model.Controller, "fUpdateSW.lstStudents"), ListView)
             Assert.Equal({"STUDENT-01", "STUDENT-02", "STUDENT-03", "STUDENT-04"}, oList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
             Assert.Equal({"127.0.0.102", "student02"}, {oList.Items(1).SubItems(1).Text, oList.Items(1).SubItems(2).Text})
             Assert.Equal(Student(2).VersionText, oList.Items(1).SubItems(3).Text)
@@ -197,7 +193,7 @@ Public Class MainWindowToolsTests
         Using New ClassroomBehindLicence
             AcceptAll()
             Click("mnuStudSettings_Click")
-            Dim oList As ListView = CType(Field(Model.View.fStudSettings, "lstSoundSetStuds"), ListView)
+            Dim oList As ListView = CType(Reach.Get(Model.View.fStudSettings, "lstSoundSetStuds"), ListView)
             ClassroomBehindLicence.Pump(Function() oList.Items.Count = 4, 3000)
             Assert.Equal(4, oList.Items.Count)
             Assert.All(oList.Items.Cast(Of ListViewItem), Sub(i) Assert.Equal("Querying...", i.SubItems(2).Text))
@@ -227,10 +223,10 @@ Public Class MainWindowToolsTests
     Public Sub AboutShowsTheApplicationAndCloses()
         Using New ClassroomBehindLicence
             Click("mnuAbout_Click")
-            Dim fAbout As Form = CType(Field(Model.Controller, "fAboutView"), Form)
+            Dim fAbout As Form = CType(Reach.Get(Model.Controller, "fAboutView"), Form)
             Assert.True(fAbout.Visible)
-            Assert.Equal(ClassroomBehindLicence.Global(Of Object)("BRAND").THISAPPLICATION_NAME, CType(Field(fAbout, "lblAppName"), Control).Text)
-            TutorState.Friendly(fAbout, "btnClose_Click", Nothing, EventArgs.Empty)
+            Assert.Equal(Reach.Global("BRAND").THISAPPLICATION_NAME, CType(Reach.Get(fAbout, "lblAppName"), Control).Text)
+            Reach.Call(fAbout, "btnClose_Click", Nothing, EventArgs.Empty)
             Assert.False(Model.AboutView)
             Assert.True(fAbout.IsDisposed)
         End Using
@@ -246,20 +242,20 @@ Public Class MainWindowToolsTests
             AcceptAll()
             Click("mnuSystemTest_Click")
             Dim fTest As Form = Model.View.SystemTestWindow
-            Assert.Equal(4, CType(Field(fTest, "rtxtStuds"), Control).Text.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length)
-            CType(Field(fTest, "chkStart"), CheckBox).Checked = True
+            Assert.Equal(4, CType(Reach.Get(fTest, "rtxtStuds"), Control).Text.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length)
+            CType(Reach.Get(fTest, "chkStart"), CheckBox).Checked = True
             Assert.Equal(1, Model.ActiveSession.STMSession.StateListInterface.GetProperty("SessionState"))
-            CType(Field(fTest, "chkStart"), CheckBox).Checked = False
+            CType(Reach.Get(fTest, "chkStart"), CheckBox).Checked = False
             Assert.Equal(3, Model.ActiveSession.STMSession.StateListInterface.GetProperty("SessionState"))
             fTest.Close()
             Assert.Null(Model.View.SystemTestWindow)
 
             Click("mnuSTMStatus_Click")
-            Dim oTree As TreeView = CType(Field(Field(Model.View, "m_fSTM"), "tView"), TreeView)
+            Dim oTree As TreeView = CType(Reach.Get(Model.View, "m_fSTM.tView"), TreeView)
             Dim oNames As List(Of String) = oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToList()
-            Assert.Contains("ClassRoom " & ClassroomBehindLicence.STMController.Classroom.Name, oNames)
+            Assert.Contains("ClassRoom " & ClassroomState.MySTM.Classroom.Name, oNames)
             Click("mnuSTMStatus_Click")
-            Assert.Null(Field(Model.View, "m_fSTM"))
+            Assert.Null(Reach.Get(Model.View, "m_fSTM"))
         End Using
     End Sub
 
@@ -268,13 +264,13 @@ Public Class MainWindowToolsTests
         Using New ClassroomBehindLicence
             Click("mnuDisableAudio_Click")
             Assert.Equal(AudioModeType.InputOnly, Model.AudioMode)
-            Assert.False(CType(Field(Field(Model.ClassroomControls, "m_oView"), "btnAllCall"), Control).Visible)
+            Assert.False(CType(Reach.Get(Model.ClassroomControls, "m_oView.btnAllCall"), Control).Visible)
             Click("mnuDisableMixer_Click")
-            Assert.True(ClassroomBehindLicence.STMController.MixerDisabled)
+            Assert.True(ClassroomState.MySTM.MixerDisabled)
 
             Model.ConnectionMode = ConnectionType.Slow_WLAN
             Click("mnuApplyConnectionSettings_Click")
-            Assert.Equal(CInt(ConnectionType.Slow_WLAN), ClassroomBehindLicence.STMController.Classroom.StateListInterface.GetProperty("Workstation/Net/ConnectionMode"))
+            Assert.Equal(CInt(ConnectionType.Slow_WLAN), ClassroomState.MySTM.Classroom.StateListInterface.GetProperty("Workstation/Net/ConnectionMode"))
         End Using
     End Sub
 
@@ -286,41 +282,41 @@ Public Class MainWindowToolsTests
     Public Sub TitleBarMovesMaximisesAndTheHandlesResize()
         Using New ClassroomBehindLicence(True)
             Dim oView As frmAppView = Model.View
-            Dim oTitle As Object = Field(oView, "picTitleStretch")
+            Dim oTitle As Object = Reach.Get(oView, "picTitleStretch")
             Cursor.Position = New Point(300, 10)
-            TutorState.Friendly(oView, "TitleBar_MouseDown", oTitle, New MouseEventArgs(MouseButtons.Left, 1, 300, 10, 0))
+            Reach.Call(oView, "TitleBar_MouseDown", oTitle, New MouseEventArgs(MouseButtons.Left, 1, 300, 10, 0))
             Cursor.Position = New Point(340, 40)
-            TutorState.Friendly(oView, "TitleBar_MouseMove", oTitle, New MouseEventArgs(MouseButtons.Left, 0, 300, 10, 0))
-            TutorState.Friendly(oView, "TitleBar_MouseUp", oTitle, New MouseEventArgs(MouseButtons.Left, 1, 300, 10, 0))
+            Reach.Call(oView, "TitleBar_MouseMove", oTitle, New MouseEventArgs(MouseButtons.Left, 0, 300, 10, 0))
+            Reach.Call(oView, "TitleBar_MouseUp", oTitle, New MouseEventArgs(MouseButtons.Left, 1, 300, 10, 0))
             Assert.Equal(New Point(40, 30), oView.Location)
             Assert.Equal(New Point(40, 30), Model.Location)
 
-            TutorState.Friendly(oView, "AppButton_MouseUp", Field(oView, "picAppMaximize"), New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+            Reach.Call(oView, "AppButton_MouseUp", Reach.Get(oView, "picAppMaximize"), New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
             Assert.Equal(FormWindowState.Maximized, Model.WinState)
             Assert.Equal(Screen.FromControl(oView).WorkingArea, oView.Bounds)
-            Dim oClose As Control = CType(Field(oView, "picAppClose"), Control)
+            Dim oClose As Control = CType(Reach.Get(oView, "picAppClose"), Control)
             Assert.Equal({12, oView.ClientSize.Width - 8}, {oClose.Top, oClose.Right})
-            TutorState.Friendly(oView, "picTitleStretch_DoubleClick", oTitle, EventArgs.Empty)
+            Reach.Call(oView, "picTitleStretch_DoubleClick", oTitle, EventArgs.Empty)
             Assert.Equal(FormWindowState.Normal, Model.WinState)
             Assert.Equal(New Rectangle(40, 30, 1100, 800), oView.Bounds)
 
             For Each sHandle As String In {"picResizeCorner", "picResizeRight"}
-                Dim oHandle As Object = Field(oView, sHandle)
+                Dim oHandle As Object = Reach.Get(oView, sHandle)
                 Cursor.Position = New Point(600, 600)
-                TutorState.Friendly(oView, "ResizeHandle_MouseDown", oHandle, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+                Reach.Call(oView, "ResizeHandle_MouseDown", oHandle, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
                 Cursor.Position = New Point(660, 640)
-                TutorState.Friendly(oView, "ResizeHandle_MouseMove", oHandle, New MouseEventArgs(MouseButtons.Left, 0, 1, 1, 0))
-                TutorState.Friendly(oView, "ResizeHandle_MouseUp", oHandle, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+                Reach.Call(oView, "ResizeHandle_MouseMove", oHandle, New MouseEventArgs(MouseButtons.Left, 0, 1, 1, 0))
+                Reach.Call(oView, "ResizeHandle_MouseUp", oHandle, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
             Next
             Assert.Equal(New Size(1220, 840), oView.Size)
             Assert.Equal(New Size(1220, 840), Model.Size)
             Assert.Equal(oView.ClientSize.Width - 8, oClose.Right)
 
-            Dim oCorner As Object = Field(oView, "picResizeCorner")
+            Dim oCorner As Object = Reach.Get(oView, "picResizeCorner")
             Cursor.Position = New Point(600, 600)
-            TutorState.Friendly(oView, "ResizeHandle_MouseDown", oCorner, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+            Reach.Call(oView, "ResizeHandle_MouseDown", oCorner, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
             Cursor.Position = New Point(0, 0)
-            TutorState.Friendly(oView, "ResizeHandle_MouseMove", oCorner, New MouseEventArgs(MouseButtons.Left, 0, 1, 1, 0))
+            Reach.Call(oView, "ResizeHandle_MouseMove", oCorner, New MouseEventArgs(MouseButtons.Left, 0, 1, 1, 0))
             Assert.Equal(New Size(1000, 700), oView.Size)
         End Using
     End Sub

@@ -3,7 +3,6 @@
 ' file it is saved in. The settings file is moved to the test's own folder.
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports BrandPridelio.TutorCommon
 Imports Tutor400
 
@@ -11,18 +10,17 @@ Imports Tutor400
 Public Class PreferencesTests
     Implements IClassFixture(Of TutorState), IDisposable
 
-    Private Shared ReadOnly m_tMain As Type = GetType(clsAppModel).Assembly.GetType("Tutor400.modMain")
     Private ReadOnly m_sDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "prefs-" & Guid.NewGuid().ToString("N"))).FullName
     Private ReadOnly m_oPrefs As frmPreferencies
 
     Public Sub New(ByVal oState As TutorState)
-        SetField(Settings, "m_sAppSettingFilename", Path.Combine(m_sDir, "Tutor.Settings"))
+        Reach.Set(Settings, "m_sAppSettingFilename", Path.Combine(m_sDir, "Tutor.Settings"))
         With TutorState.Model
             .AnonymousTutor = False
             .TutorPreference = New clsTutorPreferencies With {.Name = "Ann", .ClassDirectory = m_sDir, .ConfigFileName = Path.Combine(m_sDir, "Ann.TCF")}
             .ActiveSession = .Sessions("0")
         End With
-        CType(Member(AppGlobal("APPVIEW"), "mnuPreferencies"), MenuItem).PerformClick()
+        CType(Reach.Get(Reach.Global("APPVIEW"), "mnuPreferencies"), MenuItem).PerformClick()
         m_oPrefs = Application.OpenForms.OfType(Of frmPreferencies).Single()
     End Sub
 
@@ -58,8 +56,8 @@ Public Class PreferencesTests
     Public Sub LanguageChosenIsSavedAsTheTutorsAndTheDefaultLanguage()
         Click("chkListLanguage")
         Dim cboLanguages As ComboBox = Ctl(Of ComboBox)("cboLanguages")
-        cboLanguages.SelectedItem = cboLanguages.Items.Cast(Of clsCultureInfo).Single(Function(c) CStr(Member(c, "CultureID")) = "fi")
-        Assert.Equal("fi", CType(AppGlobal("LOCAL"), clsLocalization).CurrentCulture)
+        cboLanguages.SelectedItem = cboLanguages.Items.Cast(Of clsCultureInfo).Single(Function(c) CStr(Reach.Get(c, "CultureID")) = "fi")
+        Assert.Equal("fi", CType(Reach.Global("LOCAL"), clsLocalization).CurrentCulture)
         Assert.Equal("fi", ReadTutorFile().Culture)
 
         Click("chkSaveDefLang")
@@ -78,7 +76,7 @@ Public Class PreferencesTests
         Ctl(Of MenuItem)("mnuNameDesc").PerformClick()
         Dim thumbSlider As TrackBar = Ctl(Of TrackBar)("thumbSlider")
         thumbSlider.Value = thumbSlider.Maximum
-        Raise(thumbSlider, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+        Reach.Call(thumbSlider, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
 
         With ReadTutorFile()
             Assert.Equal({"Bea Moss", sMedia}, {.Name, .MediaFileFolder})
@@ -100,8 +98,8 @@ Public Class PreferencesTests
 
         Dim oSettings As clsAppSettings = ReadSettings()
         Assert.Equal(CInt(TutorLoginModes.Required), oSettings.TutorLoginMode)
-        Assert.Equal(StudentNameSelectionType.IPAddress, CType(Member(oSettings, "StudentNameSelection"), StudentNameSelectionType))
-        Assert.Equal(StudentIdentificationSelectionType.UserName, CType(Member(oSettings, "StudentIdentificationSelection"), StudentIdentificationSelectionType))
+        Assert.Equal(StudentNameSelectionType.IPAddress, CType(Reach.Get(oSettings, "StudentNameSelection"), StudentNameSelectionType))
+        Assert.Equal(StudentIdentificationSelectionType.UserName, CType(Reach.Get(oSettings, "StudentIdentificationSelection"), StudentIdentificationSelectionType))
     End Sub
 
     <Fact>
@@ -239,7 +237,7 @@ Public Class PreferencesTests
         Dim sData As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", m_sDir)
         Try
-            Dim sLogs As String = CType(AppGlobal("APPLOG"), clsAppLogWrapper).FilePath
+            Dim sLogs As String = CType(Reach.Global("APPLOG"), clsAppLogWrapper).FilePath
             Dim sOldLog As String = Path.Combine(Directory.CreateDirectory(Path.Combine(sLogs, "old")).FullName, "Tutor_old.log")
             File.WriteAllText(sOldLog, "x")
             Click("rbLogsExtended")
@@ -256,7 +254,7 @@ Public Class PreferencesTests
     <Fact>
     Public Sub IntervalsAskedAreSaved()
         Answer("20")
-        Raise(Ctl(Of LinkLabel)("lnkThumbNailInterval"), "OnLinkClicked", New LinkLabelLinkClickedEventArgs(New LinkLabel.Link()))
+        Reach.Call(Ctl(Of LinkLabel)("lnkThumbNailInterval"), "OnLinkClicked", New LinkLabelLinkClickedEventArgs(New LinkLabel.Link()))
         Answer("45")
         Click("lnkAutoscanPeriod")
 
@@ -301,9 +299,9 @@ Public Class PreferencesTests
     <Fact>
     Public Sub UnwritableSettingsAreKeptAndTheLinkSavesThemLater()
         Dim oSettings As clsAppSettings = Settings
-        Dim sFile As String = CStr(Member(oSettings, "m_sAppSettingFilename"))
+        Dim sFile As String = CStr(Reach.Get(oSettings, "m_sAppSettingFilename"))
         oSettings.ShowWriteErrors = False
-        SetField(oSettings, "m_sAppSettingFilename", Path.Combine(m_sDir, "missing", "Tutor.Settings"))
+        Reach.Set(oSettings, "m_sAppSettingFilename", Path.Combine(m_sDir, "missing", "Tutor.Settings"))
         Click("chkUnicast")
         Dim bUnicast As Boolean = TutorState.Model.UseUnicast
         Assert.Equal(Ctl(Of CheckBox)("chkUnicast").Checked, bUnicast)
@@ -312,9 +310,9 @@ Public Class PreferencesTests
         Assert.Equal(Color.Red, Ctl(Of LinkLabel)("lnkApplicationException").LinkColor)
         Assert.False(File.Exists(sFile))
 
-        SetField(oSettings, "m_sAppSettingFilename", sFile)
+        Reach.Set(oSettings, "m_sAppSettingFilename", sFile)
         Dim lnkApplicationException As LinkLabel = Ctl(Of LinkLabel)("lnkApplicationException")
-        Raise(lnkApplicationException, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(lnkApplicationException.Links(0)))
+        Reach.Call(lnkApplicationException, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(lnkApplicationException.Links(0)))
         Assert.True(oSettings.WritingPossible)
         Assert.Equal(bUnicast, ReadSettings().UseUnicast)
     End Sub
@@ -323,25 +321,21 @@ Public Class PreferencesTests
 
     Private Shared ReadOnly Property Settings As clsAppSettings
         Get
-            Return CType(AppGlobal("APPSETTINGS"), clsAppSettings)
+            Return CType(Reach.Global("APPSETTINGS"), clsAppSettings)
         End Get
     End Property
-
-    Private Shared Function AppGlobal(ByVal sName As String) As Object
-        Return m_tMain.GetField(sName).GetValue(Nothing)
-    End Function
 
     ''' <summary>The settings as a new start reads them from the file.</summary>
     Private Function ReadSettings() As clsAppSettings
         Dim oSettings As New clsAppSettings
         oSettings.Initialize()
-        SetField(oSettings, "m_sAppSettingFilename", Path.Combine(m_sDir, "Tutor.Settings"))
+        Reach.Set(oSettings, "m_sAppSettingFilename", Path.Combine(m_sDir, "Tutor.Settings"))
         Return oSettings
     End Function
 
     Private Function ReadStreamers() As SortedList
         Dim oSettings As clsAppSettings = ReadSettings()
-        Return CType(oSettings.GetType().GetMethod("ReadInstalledVideoStreamers", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oSettings, Nothing), SortedList)
+        Return CType(Reach.Call(oSettings, "ReadInstalledVideoStreamers"), SortedList)
     End Function
 
     Private Function ReadTutorFile() As clsTutorPreferencies
@@ -356,28 +350,28 @@ Public Class PreferencesTests
     End Function
 
     Private Function Ctl(Of T)(ByVal sName As String) As T
-        Return CType(Member(m_oPrefs, sName), T)
+        Return CType(Reach.Get(m_oPrefs, sName), T)
     End Function
 
     ''' <summary>A click on a check box, radio button, label or picture.</summary>
     Private Sub Click(ByVal sName As String)
-        Raise(Member(m_oPrefs, sName), "OnClick", EventArgs.Empty)
+        Reach.Call(Reach.Get(m_oPrefs, sName), "OnClick", EventArgs.Empty)
     End Sub
 
     Private Sub Press(ByVal sName As String)
-        Dim oButton As Object = Member(m_oPrefs, sName)
-        Raise(oButton, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
-        Raise(oButton, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+        Dim oButton As Object = Reach.Get(m_oPrefs, sName)
+        Reach.Call(oButton, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+        Reach.Call(oButton, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
     End Sub
 
     ''' <summary>A click on a value opens its editor in its place; Enter accepts the typed text.</summary>
     Private Sub Edit(ByVal sName As String, ByVal sText As String)
         Dim oLink As LinkLabel = Ctl(Of LinkLabel)(sName)
-        Raise(oLink, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+        Reach.Call(oLink, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
         Dim oEditor As TxtInput.InputCtrl = oLink.Parent.Controls.OfType(Of TxtInput.InputCtrl).Single()
-        Dim txtInput As TextBox = CType(Member(oEditor, "txtInputCtrl"), TextBox)
+        Dim txtInput As TextBox = CType(Reach.Get(oEditor, "txtInputCtrl"), TextBox)
         txtInput.Text = sText
-        Raise(txtInput, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        Reach.Call(txtInput, "OnKeyDown", New KeyEventArgs(Keys.Enter))
     End Sub
 
     ''' <summary>The next dialog the window opens gets this text and answer.</summary>
@@ -391,21 +385,6 @@ Public Class PreferencesTests
                                        oDialog.DialogResult = eAnswer
                                    End Sub
         tmrAnswer.Start()
-    End Sub
-
-    Private Shared Sub Raise(ByVal oControl As Object, ByVal sMethod As String, ByVal e As EventArgs)
-        oControl.GetType().GetMethod(sMethod, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {e.GetType()}, Nothing).Invoke(oControl, {e})
-    End Sub
-
-    Private Shared Function Member(ByVal oTarget As Object, ByVal sName As String) As Object
-        Const ALL As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-        Dim oProperty As PropertyInfo = oTarget.GetType().GetProperty(sName, ALL)
-        If oProperty IsNot Nothing Then Return oProperty.GetValue(oTarget)
-        Return oTarget.GetType().GetField(sName, ALL).GetValue(oTarget)
-    End Function
-
-    Private Shared Sub SetField(ByVal oTarget As Object, ByVal sName As String, ByVal oValue As Object)
-        oTarget.GetType().GetField(sName, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(oTarget, oValue)
     End Sub
 
 #End Region

@@ -3,7 +3,6 @@
 ' runs it, so this test project's own program (Main below) plays Tutor400 in a process of its own.
 ' It begins behind the licence check, in the state that TutorState builds up to the tutor login.
 Imports System.IO
-Imports System.Reflection
 Imports Tutor400
 
 <Collection("Tutor400")>
@@ -62,7 +61,7 @@ Public Class RestartTests
         Dim oState As New TutorState
         TutorState.Model.TutorPreference.Name = "Ann"
         TutorState.Model.SaveClassfile = False
-        Dim oMenu As MenuItem = CType(GetType(frmAppView).GetProperty(Environment.GetEnvironmentVariable(MENU), BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(TutorState.Model.View), MenuItem)
+        Dim oMenu As MenuItem = CType(Reach.Get(TutorState.Model.View, Environment.GetEnvironmentVariable(MENU)), MenuItem)
         oMenu.PerformClick()
     End Sub
 

@@ -5,7 +5,6 @@
 ' the students.
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports Tutor400
 
 <Collection("Tutor400")>
@@ -77,7 +76,7 @@ Public Class ScreensTests
         Dim lstA As ListView = FileList(fFiles, "0")
         WaitFor(Function() lstA.Items.Cast(Of ListViewItem).Any(Function(i) i.Text = "lesson.txt"))
         SelectItem(lstA, "lesson.txt")
-        TutorState.Friendly(fFiles, "ListView_GotFocus", lstA, EventArgs.Empty)
+        Reach.Call(fFiles, "ListView_GotFocus", lstA, EventArgs.Empty)
         Answer(DialogResult.Yes)
         Press(Ctl(Of CmdButton.CmdButton)(fFiles, "btnRemoveFile"))
         Assert.False(File.Exists(Path.Combine(sRoot, "A", "lesson.txt")))
@@ -91,7 +90,7 @@ Public Class ScreensTests
         Dim oSes As clsSession = Model.Sessions("0")
         Dim lstTutor As ListView = Ctl(Of ListView)(fFiles, "lstTutorFiles")
         SelectItem(lstTutor, "reading.txt")
-        TutorState.Friendly(fFiles, "ListView_GotFocus", lstTutor, EventArgs.Empty)
+        Reach.Call(fFiles, "ListView_GotFocus", lstTutor, EventArgs.Empty)
         Press(Ctl(Of CmdButton.CmdButton)(fFiles, "btnCopyLaunch"))
         ' The stand-in copies the file to the session's share and the session's students open it.
         Assert.Equal({"$SHARE$SessionFiles/reading.txt"}, States(oSes.STMSession, STM.Names.Workstation.Documents._Path))
@@ -104,7 +103,7 @@ Public Class ScreensTests
         Answer(DialogResult.Yes, Sub(fDialog)
                                      bSaveOffered = Ctl(Of CheckBox)(fDialog, "chkAllowSave").Enabled
                                      Ctl(Of CheckBox)(fDialog, "chkAllowSave").Checked = True
-                                     TutorState.Friendly(fDialog, "btnCloseFiles_ButtonMouseClick", fDialog)
+                                     Reach.Call(fDialog, "btnCloseFiles_ButtonMouseClick", fDialog)
                                  End Sub)
         Press(Ctl(Of CmdButton.CmdButton)(fFiles, "btnCloseFile"))
         Assert.True(bSaveOffered)
@@ -116,7 +115,7 @@ Public Class ScreensTests
         Dim fFiles As frmSessionFiles = OpenSessionFiles("sheet.txt")
         Dim lstTutor As ListView = Ctl(Of ListView)(fFiles, "lstTutorFiles")
         SelectItem(lstTutor, "sheet.txt")
-        TutorState.Friendly(fFiles, "ListView_GotFocus", lstTutor, EventArgs.Empty)
+        Reach.Call(fFiles, "ListView_GotFocus", lstTutor, EventArgs.Empty)
         Ctl(Of MenuItem)(fFiles, "mnuAddToHandouts").PerformClick()
         ScreensClassroom.Events.Deliver()
         Assert.Equal({Path.Combine(m_sDir, "files", "TUTOR", "sheet.txt")}, States(Model.Sessions("0").STMSession, STM.Names.Workstation.Handouts._Path))
@@ -152,9 +151,9 @@ Public Class ScreensTests
     ''' <summary>A program running on the students cannot be denied, and a denied one cannot be launched.</summary>
     <Fact>
     Public Sub LaunchedProgramsAreNotDeniedAndDeniedOnesNotLaunched()
-        Dim oRoom As Object = ScreensClassroom.STM.Classroom
+        Dim oRoom As Object = ClassroomState.MySTM.Classroom
         OpenProgramLaunch()
-        Dim fPrg As frmLaunchFilePrg = CType(ScreensClassroom.Field(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
+        Dim fPrg As frmLaunchFilePrg = CType(Reach.Get(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
         Ctl(Of TextBox)(fPrg, "txtInput").Text = "calc"
         Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
 
@@ -196,10 +195,10 @@ Public Class ScreensTests
     <Fact>
     Public Sub ProgramLaunchRecordsTheProgramOnTheStudentsKeepsTheShortcutAndCloses()
         OpenProgramLaunch()
-        Dim fPrg As frmLaunchFilePrg = CType(ScreensClassroom.Field(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
+        Dim fPrg As frmLaunchFilePrg = CType(Reach.Get(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
         Ctl(Of TextBox)(fPrg, "txtInput").Text = "Gedit ""notes.txt"""
         Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
-        Dim oRoom As Object = ScreensClassroom.STM.Classroom
+        Dim oRoom As Object = ClassroomState.MySTM.Classroom
         Assert.Equal({"gedit.exe"}, States(oRoom, STM.Names.Workstation.Programs._Path).Where(Function(n) n.EndsWith(".exe")))
         Dim oPrograms As STM.Objects.IStateList = DirectCast(oRoom, STM.Objects.IStateListOwner).StateListInterface.GetStateInterface(STM.Names.Workstation.Programs._Path)
         Assert.Equal("notes.txt", CStr(oPrograms.GetProperty("gedit.exe" & STM.Names._Separator & "ARGS")))
@@ -208,7 +207,7 @@ Public Class ScreensTests
 
         ' The program typed is kept as a shortcut in the tutor's file when the window closes.
         Ctl(Of TextBox)(fPrg, "txtInput").Text = "gedit"
-        TutorState.Friendly(fPrg, "lnkAddShortcut_Click", fPrg, EventArgs.Empty)
+        Reach.Call(fPrg, "lnkAddShortcut_Click", fPrg, EventArgs.Empty)
         Assert.Equal({"gedit.exe"}, Ctl(Of ListView)(fPrg, "ListView1").Items.Cast(Of ListViewItem).Select(Function(i) CStr(i.Tag)))
 
         ' Closing all ends the program on the students.
@@ -225,12 +224,12 @@ Public Class ScreensTests
 
     <Fact>
     Public Sub HomeworkHandsOutAllowsReturningAndEndsIt()
-        Model.HomeWorkTarget = ScreensClassroom.STM.Classroom
+        Model.HomeWorkTarget = ClassroomState.MySTM.Classroom
         Dim fHw As frmHomeWorkView = Model.Controller.HomeWorkView
         Dim sFile As String = Path.Combine(m_sDir, "task.txt")
         File.WriteAllText(sFile, "x")
         Drop(fHw, "lstFiles_DragDrop", Ctl(Of ListView)(fHw, "lstFiles"), New DataObject(DataFormats.FileDrop, New String() {sFile}))
-        Dim oRoom As Object = ScreensClassroom.STM.Classroom
+        Dim oRoom As Object = ClassroomState.MySTM.Classroom
         Assert.Equal({sFile}, States(oRoom, STM.Names.Workstation.Handouts._Path))
         Assert.Equal({sFile}, Ctl(Of ListView)(fHw, "lstFiles").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
 
@@ -255,10 +254,9 @@ Public Class ScreensTests
 
     <Fact>
     Public Sub VideoStreamSelectFindsTheStreamerAndCreatesALiveStream()
-        Dim oSettings As clsAppSettings = CType(ScreensClassroom.Global("APPSETTINGS"), clsAppSettings)
-        Dim fSettingsFile As FieldInfo = GetType(clsAppSettings).GetField("m_sAppSettingFilename", BindingFlags.Instance Or BindingFlags.NonPublic)
-        Dim sSettingsFile As String = CStr(fSettingsFile.GetValue(oSettings))
-        fSettingsFile.SetValue(oSettings, Path.Combine(m_sDir, "Tutor.Settings"))
+        Dim oSettings As clsAppSettings = CType(Reach.Global("APPSETTINGS"), clsAppSettings)
+        Dim sSettingsFile As String = CStr(Reach.Get(oSettings, "m_sAppSettingFilename"))
+        Reach.Set(oSettings, "m_sAppSettingFilename", Path.Combine(m_sDir, "Tutor.Settings"))
         Try
             ' The streamer chosen in Preferences, and one that is not there.
             oSettings.AddStreamer("127.0.0.1", "", "", False)
@@ -273,17 +271,17 @@ Public Class ScreensTests
             Model.VideoStreamSelectView = Nothing
 
             Assert.Equal("Classroom streamer", CStr(Model.VideoStreamServer.Server(Streamer.Properties.ServerName)))
-            Assert.True(CBool(TutorState.Friendly(Model.Controller, "IsVideoServerReady", Model.VideoStreamServer)))
+            Assert.True(CBool(Reach.Call(Model.Controller, "IsVideoServerReady", Model.VideoStreamServer)))
             With Model.ActiveSession.SelectedVideoStream
-                Assert.True(CBool(.Item(ScreensClassroom.STM.STREAM_NEWLIVESTREAM)))
-                Assert.StartsWith(Model.TutorPreference.Name & " ", CStr(.Item(ScreensClassroom.STM.STREAM_GUINAME)))
+                Assert.True(CBool(.Item(ClassroomState.MySTM.STREAM_NEWLIVESTREAM)))
+                Assert.StartsWith(Model.TutorPreference.Name & " ", CStr(.Item(ClassroomState.MySTM.STREAM_GUINAME)))
             End With
 
             ' A streamer that does not answer is no ready server.
             Answer(DialogResult.No)
-            Assert.False(CBool(TutorState.Friendly(Model.Controller, "IsVideoServerReady", Model.AliveStreamServers("127.0.0.9"))))
+            Assert.False(CBool(Reach.Call(Model.Controller, "IsVideoServerReady", Model.AliveStreamServers("127.0.0.9"))))
         Finally
-            fSettingsFile.SetValue(oSettings, sSettingsFile)
+            Reach.Set(oSettings, "m_sAppSettingFilename", sSettingsFile)
         End Try
     End Sub
 
@@ -307,34 +305,34 @@ Public Class ScreensTests
     ''' <summary>A menu item of the main window clicked.</summary>
     Private Shared Sub APPVIEW_Click(ByVal sItem As String)
         ' The window's load puts the item in its menu.
-        If ScreensClassroom.Field(Model.View, sItem) Is Nothing Then TutorState.Friendly(Model.View, "AddProgramMenuItems", Model.View, EventArgs.Empty)
-        Dim mnu As MenuItem = CType(ScreensClassroom.Field(Model.View, sItem), MenuItem)
+        If Reach.Get(Model.View, sItem) Is Nothing Then Reach.Call(Model.View, "AddProgramMenuItems", Model.View, EventArgs.Empty)
+        Dim mnu As MenuItem = CType(Reach.Get(Model.View, sItem), MenuItem)
         mnu.PerformClick()
         ScreensClassroom.Events.Deliver()
     End Sub
 
     ''' <summary>Nothing in the program's menus opens Program launch: it opens when the model gets a target.</summary>
     Private Shared Sub OpenProgramLaunch()
-        Model.FilePrgTarget = ScreensClassroom.STM.Classroom
+        Model.FilePrgTarget = ClassroomState.MySTM.Classroom
         ScreensClassroom.Events.Deliver()
     End Sub
 
     Private Shared Function BRAND_File() As String
-        Return CStr(CType(ScreensClassroom.Global("BRAND"), Object).ANONYMOUS_TUTOR_TUTORFILE)
+        Return CStr(CType(Reach.Global("BRAND"), Object).ANONYMOUS_TUTOR_TUTORFILE)
     End Function
 
     Private Shared Function FileList(ByVal fFiles As frmSessionFiles, ByVal sID As String) As ListView
-        Return CType(CType(ScreensClassroom.Field(fFiles, "m_colFileLists"), SortedList)(sID), ListView)
+        Return CType(CType(Reach.Get(fFiles, "m_colFileLists"), SortedList)(sID), ListView)
     End Function
 
     ''' <summary>A control of the window, by its field name.</summary>
     Private Shared Function Ctl(Of T)(ByVal oForm As Object, ByVal sName As String) As T
-        Return CType(ScreensClassroom.Field(oForm, sName), T)
+        Return CType(Reach.Get(oForm, sName), T)
     End Function
 
     ''' <summary>The data dropped on the list, as its drop handler takes it.</summary>
     Private Shared Sub Drop(ByVal oForm As Form, ByVal sHandler As String, ByVal lst As ListView, ByVal oData As DataObject)
-        TutorState.Friendly(oForm, sHandler, lst, New DragEventArgs(oData, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        Reach.Call(oForm, sHandler, lst, New DragEventArgs(oData, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
         ScreensClassroom.Events.Deliver()
     End Sub
 
@@ -348,7 +346,7 @@ Public Class ScreensTests
     Private Shared Sub Press(ByVal btn As CmdButton.CmdButton)
         Dim oArgs As New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0)
         For Each sEvent As String In {"OnMouseDown", "OnMouseUp"}
-            btn.GetType().GetMethod(sEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(btn, {oArgs})
+            Reach.Call(btn, sEvent, oArgs)
         Next
         ScreensClassroom.Events.Deliver()
     End Sub

@@ -1,4 +1,5 @@
-' A connected classroom for the session activities' tests.
+' A connected classroom for the session activities' tests, and Reach, by which all the tests reach
+' the program's Friend members.
 Imports System.Reflection
 Imports System.Threading
 Imports GUICommon.Enums
@@ -15,12 +16,12 @@ Imports Tutor400
 Public Class SessionActivitiesClassroom
     Implements IDisposable
 
-    Public Shared Events As SessionActivitiesEvents
+    Public Shared Events As HeldEvents
     Private ReadOnly m_oState As TutorState
 
     Public Sub New()
         ' The stand-in posts its events to the context its Initialize finds.
-        Events = New SessionActivitiesEvents
+        Events = New HeldEvents
         Dim oContext As SynchronizationContext = SynchronizationContext.Current
         WindowsFormsSynchronizationContext.AutoInstall = False
         SynchronizationContext.SetSynchronizationContext(Events)
@@ -62,39 +63,6 @@ Public Class SessionActivitiesClassroom
 
     Public Sub Dispose() Implements IDisposable.Dispose
         m_oState.Dispose()
-    End Sub
-
-End Class
-
-''' <summary>The stand-in's events, queued as it posts them and delivered when the test says.</summary>
-Public Class SessionActivitiesEvents
-    Inherits SynchronizationContext
-
-    Private ReadOnly m_lstPosted As New List(Of Action)
-
-    Public Overrides Sub Post(ByVal d As SendOrPostCallback, ByVal state As Object)
-        SyncLock m_lstPosted
-            m_lstPosted.Add(Sub() d(state))
-        End SyncLock
-    End Sub
-
-    ''' <summary>Delivers the first iCount events queued, or all until none is left.</summary>
-    Public Sub Deliver(Optional ByVal iCount As Integer = Integer.MaxValue)
-        For i As Integer = 1 To iCount
-            Dim a As Action
-            SyncLock m_lstPosted
-                If m_lstPosted.Count = 0 Then Return
-                a = m_lstPosted(0)
-                m_lstPosted.RemoveAt(0)
-            End SyncLock
-            a()
-        Next
-    End Sub
-
-    Public Sub HoldBackLast()
-        SyncLock m_lstPosted
-            m_lstPosted.RemoveAt(m_lstPosted.Count - 1)
-        End SyncLock
     End Sub
 
 End Class

@@ -131,7 +131,7 @@ Public Class StartTests
     ''' <summary>Opens a class as the Open class dialog's handler does: the students of the class
     ''' before are removed, the file is read and its students take their places.</summary>
     Private Shared Sub OpenClass(ByVal sFile As String)
-        TutorState.Friendly(TutorState.Model.Controller, "RemoveLayoutStudents")
+        Reach.Call(TutorState.Model.Controller, "RemoveLayoutStudents")
         If sFile Is Nothing Then Return
         Dim aArgs() As Object = {sFile, "", Nothing}
         Assert.True(TutorState.Run("ReadClassFile", aArgs), CStr(aArgs(1)))
@@ -159,45 +159,37 @@ Public Class TutorState
             m_tMain.GetField(aParts(0)).SetValue(Nothing, Activator.CreateInstance(m_tMain.Assembly.GetType("Tutor400." & aParts(1)), True))
         Next
         Model.OSVersion = CType(If(Environment.OSVersion.Version.Major >= 6, 6, 5), BrandPridelio.TutorCommon.WinOSVersion)
-        [Global]("APPSETTINGS").Initialize()
-        [Global]("LOCAL").Initialize()
-        [Global]("AUDIOSOURCES").Initialize()
-        [Global]("ACTIVITIES").Initialize()
+        Reach.Global("APPSETTINGS").Initialize()
+        Reach.Global("LOCAL").Initialize()
+        Reach.Global("AUDIOSOURCES").Initialize()
+        Reach.Global("ACTIVITIES").Initialize()
         Run("CreateSessions")
         Model.Controller = New clsAppController With {.Model = Model, .View = Model.View}
         Model.ClassroomControls = New clsClassroomControlsModel
-        Friendly(Model.ClassroomControls, "Initialize")
-        Friendly([Global]("MySTM"), "Initialize", Model.View)
-        Friendly(Model.Controller, "PopulateSessions")
+        Reach.Call(Model.ClassroomControls, "Initialize")
+        Reach.Call(Reach.Global("MySTM"), "Initialize", Model.View)
+        Reach.Call(Model.Controller, "PopulateSessions")
         Dim oTabs As New clsSesTabsView With {.Model = Model}
-        Model.View.GetType().GetProperty("SesTabView", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Model.View, oTabs)
+        Reach.Set(Model.View, "SesTabView", oTabs)
         oTabs.Initialize(New Point(230, 12))
-        Friendly(Model.Controller, "PopulateActivities", Model.TutorPreference.Activities, True)
+        Reach.Call(Model.Controller, "PopulateActivities", Model.TutorPreference.Activities, True)
     End Sub
 
     Public Shared ReadOnly Property Model As clsAppModel
         Get
-            Return CType([Global]("APPMODEL"), clsAppModel)
+            Return CType(Reach.Global("APPMODEL"), clsAppModel)
         End Get
     End Property
-
-    Private Shared Function [Global](ByVal sName As String) As Object
-        Return m_tMain.GetField(sName).GetValue(Nothing)
-    End Function
 
     ''' <summary>Calls a procedure of the program's module; ByRef arguments come back in aArgs.</summary>
     Public Shared Function Run(ByVal sName As String, ByVal ParamArray aArgs() As Object) As Object
         Return m_tMain.GetMethod(sName, BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, aArgs)
     End Function
 
-    Public Shared Function Friendly(ByVal oTarget As Object, ByVal sName As String, ByVal ParamArray aArgs() As Object) As Object
-        Return oTarget.GetType().GetMethod(sName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(oTarget, aArgs)
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        [Global]("MySTM").Dispose()
+        Reach.Global("MySTM").Dispose()
         Model.Dispose()
-        CType([Global]("APPVIEW"), Form).Dispose()
+        CType(Reach.Global("APPVIEW"), Form).Dispose()
     End Sub
 
 End Class
