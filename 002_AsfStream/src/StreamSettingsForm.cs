@@ -902,6 +902,7 @@ namespace AsfStream
 				// Settings are read from the live streamer before it is stopped and disposed, and
 				// the new streamer is built from that copy.
 				StreamConfigs str_cfg = streamerContainer.Streamer.GetSettings();
+				string settingsFile = streamerContainer.Streamer.SettingsFile;
 				streamerContainer.Streamer.Stop();
 				streamerContainer.Streamer.Close();
 				streamerContainer.Streamer.Dispose();
@@ -910,6 +911,7 @@ namespace AsfStream
 				str_cfg.audiodevice = ((AVDevice)audiodevs[cmb_audiodev.SelectedIndex]).ID;
 				str_cfg.videodevice = ((AVDevice)videodevs[cmb_videodev.SelectedIndex]).ID;
 				streamerContainer.Streamer = new Streamer(str_cfg);
+				streamerContainer.Streamer.SettingsFile = settingsFile;
 				// The lists are cleared first because InitProperties only adds rows.
 				this.lbx_InputConnectors.Items.Clear();
 				this.lbx_inputconnectors2.Items.Clear();
@@ -931,12 +933,14 @@ namespace AsfStream
 				// Only the audio device is replaced. The video device and all other settings come
 				// from the copied settings.
 				StreamConfigs str_cfg = streamerContainer.Streamer.GetSettings();
+				string settingsFile = streamerContainer.Streamer.SettingsFile;
 				streamerContainer.Streamer.Stop();
 				streamerContainer.Streamer.Close();
 				streamerContainer.Streamer.Dispose();
 				streamerContainer.Streamer = null;
 				str_cfg.audiodevice = ((AVDevice)audiodevs[cmb_audiodev.SelectedIndex]).ID;
 				streamerContainer.Streamer = new Streamer(str_cfg);
+				streamerContainer.Streamer.SettingsFile = settingsFile;
 				// Update the audio input connectors
 				this.connectors2 = streamerContainer.Streamer.AllAudioInputConnectors;
 				int i = 0;
@@ -960,12 +964,14 @@ namespace AsfStream
 		{
 			if(streamerContainer.Streamer != null)
 			{
+				string settingsFile = streamerContainer.Streamer.SettingsFile;
 				streamerContainer.Streamer.Stop();
 				streamerContainer.Streamer.Close();
 				streamerContainer.Streamer.Dispose();
 				streamerContainer.Streamer = null;
 				// The rebuilt streamer takes the selected video index and 0.
 				streamerContainer.Streamer = new Streamer(this.cmb_videodev.SelectedIndex, 0);
+				streamerContainer.Streamer.SettingsFile = settingsFile;
 				// The lists are cleared first because InitProperties only adds rows.
 				this.lbx_InputConnectors.Items.Clear();
 				this.lbx_inputconnectors2.Items.Clear();

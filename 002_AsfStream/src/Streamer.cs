@@ -166,6 +166,14 @@ namespace AsfStream
 			catch(Exception)
 			{
 			}
+
+			try
+			{
+				TunerType=(ETunerInputType)configs.tunertype;
+			}
+			catch(Exception)
+			{
+			}
 		}
 
 		/// <summary>
@@ -268,6 +276,14 @@ namespace AsfStream
 			catch(Exception)
 			{
 			}
+
+			try
+			{
+				TunerType=(ETunerInputType)configs.tunertype;
+			}
+			catch(Exception)
+			{
+			}
 		}
 
 		/// <summary>
@@ -353,6 +369,14 @@ namespace AsfStream
 			try
 			{
 				CurrentTVFormat=new TVFormat(configs.currenttvformat);
+			}
+			catch(Exception)
+			{
+			}
+
+			try
+			{
+				TunerType=(ETunerInputType)configs.tunertype;
 			}
 			catch(Exception)
 			{

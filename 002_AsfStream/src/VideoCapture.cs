@@ -1266,6 +1266,11 @@ namespace AsfStream
 			}
 		}
 
+		public virtual string SettingsFile
+		{
+			get { return m_settingsFile; }
+			set { m_settingsFile = value; }
+		}
 		public virtual int CurrentVideoDevice
 		{
 			get { return VideoDevice; }

@@ -117,6 +117,33 @@ namespace AsfStream.Tests
         }
 
         [Fact]
+        public void SaveSettingsAfterADeviceChangeWritesTheNewDevice()
+        {
+            StreamSettingsForm form = OpenDialog();
+            Find<ComboBox>(form, "cmb_videodev").SelectedIndex = 1;
+            Application.DoEvents();
+
+            Click(form, "btn_save");
+
+            XmlDocument saved = new XmlDocument();
+            saved.Load(Path.Combine(m_Dir, "streamsetting.xml"));
+            Assert.Equal("1", saved.DocumentElement["VideoDevice"].InnerText);
+        }
+
+        [Fact]
+        public void SavedAntennaComesBackInANewDialog()
+        {
+            StreamSettingsForm form = OpenDialog();
+            Find<ComboBox>(form, "cmb_inputtype").SelectedIndex = 1;
+            Application.DoEvents();
+
+            Click(form, "btn_save");
+            StreamSettingsForm again = OpenDialog();
+
+            Assert.Equal("Antenna", Find<ComboBox>(again, "cmb_inputtype").Text);
+        }
+
+        [Fact]
         public void RestoreDefaultsRebuildsTheStreamerWithTheDeviceDefaults()
         {
             StreamSettingsForm form = OpenDialog();
