@@ -226,6 +226,10 @@ namespace ScreenTransfer {
 				this.mPicBuffer.Size = this.Size;
 				this.mPicBuffer.SizeMode = PictureBoxSizeMode.Zoom;
 				this.mPicBuffer.Paint += new PaintEventHandler(this.mPicBuffer_Paint);
+				this.mPicBuffer.MouseMove += new MouseEventHandler(ScreenView_MouseMove);
+				this.mPicBuffer.MouseDown += new MouseEventHandler(ScreenView_MouseDown);
+				this.mPicBuffer.MouseUp += new MouseEventHandler(ScreenView_MouseUp);
+				this.mPicBuffer.MouseClick += new MouseEventHandler(ScreenView_MouseClick);
 
 				this.mErrorLabel = new Label();
 				this.mErrorLabel.BackColor = Color.Black;

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using CMCCommon;
 using Input;
@@ -17,6 +18,13 @@ namespace ScreenTransfer.Tests
         public Bitmap Picture
         {
             get { return (Bitmap)Controls.OfType<PictureBox>().Single().Image; }
+        }
+
+        /// <summary>Raises the mouse event aEvent (Move, Down, Up, Click) of the fallback picture, as a pointer over it does.</summary>
+        public void PictureMouse(string aEvent, MouseButtons aButton, Point aPoint)
+        {
+            typeof(Control).GetMethod("OnMouse" + aEvent, BindingFlags.NonPublic | BindingFlags.Instance)
+                .Invoke(Controls.OfType<PictureBox>().Single(), new object[] { new MouseEventArgs(aButton, 1, aPoint.X, aPoint.Y, 0) });
         }
 
         public void Key(Keys aKey)
@@ -84,6 +92,40 @@ namespace ScreenTransfer.Tests
             });
         }
 
+        /// <summary>Shows the sender's picture, then turns remote control on and waits for the view to take inputs.</summary>
+        private void StartRemoteControl()
+        {
+            mSender.Paint(Color.Red, Color.Blue);
+            Assert.True(Shows(Color.Red, Color.Blue));
+            mClient.RemoteControl = true;
+            Assert.True(TestSender.Within(() => mView.CaptureInputs));
+        }
+
+        /// <summary>Reads the next control block and adds the inputs and general commands it holds.</summary>
+        private void ReceiveInputs(List<INPUT> aInputs, List<GeneralCommand> aCommands)
+        {
+            byte[] data = mSender.ReceiveControl();
+            for (int pos = 0; pos < data.Length;)
+            {
+                if (data[pos] == PacketType.Inputs)
+                {
+                    INPUT[] read;
+                    pos += Inputs.Decode(data, pos, data.Length - pos, out read);
+                    aInputs.AddRange(read);
+                }
+                else if (data[pos] == PacketType.GeneralCmd)
+                {
+                    GeneralCommand command;
+                    pos += GeneralCmd.Decode(data, pos, data.Length - pos, out command);
+                    aCommands.Add(command);
+                }
+                else
+                {
+                    break;
+                }
+            }
+        }
+
         [Fact]
         public void PictureAppearsAndUpdates()
         {
@@ -129,11 +171,7 @@ namespace ScreenTransfer.Tests
         [Fact]
         public void RemoteControlSendsTheViewsInputs()
         {
-            mSender.Paint(Color.Red, Color.Blue);
-            Assert.True(Shows(Color.Red, Color.Blue));
-
-            mClient.RemoteControl = true;
-            Assert.True(TestSender.Within(() => mView.CaptureInputs));
+            StartRemoteControl();
             mView.Key(Keys.A);
             mView.Unfocus();
             mView.LeftDown(new Point(200, 140));
@@ -142,26 +180,7 @@ namespace ScreenTransfer.Tests
             List<GeneralCommand> commands = new List<GeneralCommand>();
             while (inputs.Count < 2 || commands.Count < 1)
             {
-                byte[] data = mSender.ReceiveControl();
-                for (int pos = 0; pos < data.Length;)
-                {
-                    if (data[pos] == PacketType.Inputs)
-                    {
-                        INPUT[] read;
-                        pos += Inputs.Decode(data, pos, data.Length - pos, out read);
-                        inputs.AddRange(read);
-                    }
-                    else if (data[pos] == PacketType.GeneralCmd)
-                    {
-                        GeneralCommand command;
-                        pos += GeneralCmd.Decode(data, pos, data.Length - pos, out command);
-                        commands.Add(command);
-                    }
-                    else
-                    {
-                        break;
-                    }
-                }
+                ReceiveInputs(inputs, commands);
             }
 
             Assert.Equal(Constants.INPUT_KEYBOARD, inputs[0].type);
@@ -171,6 +190,30 @@ namespace ScreenTransfer.Tests
             Assert.Equal(Constants.MOUSEEVENTF_LEFTDOWN | Constants.MOUSEEVENTF_ABSOLUTE, inputs[1].mi.dwFlags);
             Assert.InRange(inputs[1].mi.dx / (double)int.MaxValue, 0.48, 0.52);
             Assert.InRange(inputs[1].mi.dy / (double)int.MaxValue, 0.48, 0.52);
+        }
+
+        [Fact]
+        public void RemoteControlSendsMovesAndClicksOnTheFallbackPicture()
+        {
+            StartRemoteControl();
+            mView.PictureMouse("Move", MouseButtons.None, new Point(100, 70));
+            mView.PictureMouse("Down", MouseButtons.Left, new Point(300, 210));
+            mView.PictureMouse("Up", MouseButtons.Left, new Point(300, 210));
+            mView.PictureMouse("Click", MouseButtons.Left, new Point(300, 210));
+
+            List<INPUT> inputs = new List<INPUT>();
+            Assert.True(TestSender.Within(() =>
+            {
+                ReceiveInputs(inputs, new List<GeneralCommand>());
+                return inputs.Count >= 3;
+            }));
+
+            Assert.Equal(new[] { Constants.MOUSEEVENTF_MOVE, Constants.MOUSEEVENTF_LEFTDOWN, Constants.MOUSEEVENTF_LEFTUP },
+                inputs.Select(i => i.mi.dwFlags & ~Constants.MOUSEEVENTF_ABSOLUTE));
+            Assert.InRange(inputs[0].mi.dx / (double)int.MaxValue, 0.23, 0.27);
+            Assert.InRange(inputs[0].mi.dy / (double)int.MaxValue, 0.23, 0.27);
+            Assert.InRange(inputs[2].mi.dx / (double)int.MaxValue, 0.73, 0.77);
+            Assert.InRange(inputs[2].mi.dy / (double)int.MaxValue, 0.73, 0.77);
         }
     }
 }
