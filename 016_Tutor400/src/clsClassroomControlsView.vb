@@ -29,10 +29,15 @@ Partial Public Class clsClassroomControlsView
     ''' <summary>
     ''' Only controls declared WithEvents can be wired with Handles clauses. picBG, picSpeaker
     ''' and the plain labels raise no events handled that way here.
+    ''' Auto-properties with New initializers are assigned only after the clsMenuServer constructor
+    ''' returns, so code run from the base constructor sees Nothing here.
     ''' </summary>
     Private WithEvents picVolSlider As New System.Windows.Forms.PictureBox
     Private WithEvents picMute As New System.Windows.Forms.PictureBox
     Private WithEvents lblVolScale As New System.Windows.Forms.Label
+    ''' <summary>
+    ''' Each action has an All button and a Session button; add new actions as a pair.
+    ''' </summary>
     Private WithEvents btnAllCall As New CmdButton.CmdButton
     Private WithEvents btnSessionCall As New CmdButton.CmdButton
     Private WithEvents btnAllPCControls As New CmdButton.CmdButton
@@ -56,7 +61,9 @@ Partial Public Class clsClassroomControlsView
     ''' update controls directly without Invoke.
     ''' </summary>
     Private WithEvents tmrThumbNailStartDelay As New System.Windows.Forms.Timer
+    'the following timer is used as a delay when whiteboard is activated
     Private WithEvents tmrWhiteBoardStartDelay As New System.Windows.Forms.Timer
+    'the following timer is used as a delay when web browser is activated
     Private WithEvents tmrWebBrowserStartDelay As New System.Windows.Forms.Timer
 
     ''' <summary>

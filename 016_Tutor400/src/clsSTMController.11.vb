@@ -595,7 +595,7 @@ Partial Public Class clsSTMController
                 ' The test activity checks the IDs, as for an ID sent as a message.
                 If oUser.Session IsNot Nothing AndAlso oUser.Session.Controller.ActivityView IsNot Nothing Then oUser.Session.Controller.ActivityView.StudentIDChanged()
             Case STM.Names.License._Error
-                If oValue Is Nothing Then oUser.LicenseResult = Pridelio.Licensing.ServerClientCommon.Result.Succesful Else oUser.LicenseResult = CType(oValue, Pridelio.Licensing.ServerClientCommon.Result)
+                If oValue Is Nothing Then oUser.LicenseResult = Pridelio.Licensing.ServerClientCommon.Result.UNKNOWN Else oUser.LicenseResult = CType(oValue, Pridelio.Licensing.ServerClientCommon.Result)
             Case Else
                 If oUser.View IsNot Nothing Then oUser.View.SetStudPicture()
         End Select

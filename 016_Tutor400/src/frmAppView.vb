@@ -66,6 +66,8 @@ Partial Public Class frmAppView : Inherits System.Windows.Forms.Form
     ''' <summary>
     ''' Windows Forms timers raise Tick on the UI thread, so their handlers may touch controls
     ''' directly, but a slow handler stalls the whole window.
+    ''' These two timers are neither WithEvents nor added to components, so their Tick handlers need
+    ''' AddHandler and components.Dispose() does not release them.
     ''' </summary>
     Private WithEvents tmrTutorPlayerWatchDog As New System.Windows.Forms.Timer
     Private WithEvents tmrSTMInitWatchDog As New System.Windows.Forms.Timer

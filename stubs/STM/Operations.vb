@@ -140,6 +140,7 @@ Namespace STM
             If a_bForceInitialInherit Then
                 For Each sPath As String In Leaves(ses.State, "")
                     Manager.SetState(room, user, sPath, ses.State.GetProperty(sPath), StateOperation.Set)
+                    user.HandedDown(sPath) = ses
                 Next
             End If
             Ev.Post(Sub() Ev.RaiseSessionUserChanged(room, ses, user, StateOperation.state_JOINED))
@@ -182,6 +183,7 @@ Namespace STM
             For Each it As Item In Manager.Reach(room, target, a_pProperties)
                 For Each sName As String In a_pProperties.Names
                     Manager.SetState(room, it, sName, a_pProperties.GetProperty(sName), StateOperation.Set)
+                    If TypeOf it Is User Then DirectCast(it, User).HandedDown(sName) = If(it Is target, Nothing, target)
                     Workstation(it, sName, True)
                     Collect(room, it, sName, a_pProperties.GetProperty(sName))
                     PlayerFile(room, it, sName, a_pProperties.GetProperty(sName))
@@ -199,6 +201,12 @@ Namespace STM
                 For Each sName As String In a_pProperties.Names
                     If Manager.RemoveState(room, it, sName, StateOperation.Delete) Then Workstation(it, sName, False)
                     PlayerFile(room, it, sName, Nothing)
+                Next
+            Next
+            ' A user holds a state that its session or classroom handed down only through it, so it goes with the giver's.
+            For Each user As User In room.Users
+                For Each sName As String In a_pProperties.Names
+                    If user.HandedDown.ContainsKey(sName) AndAlso user.HandedDown(sName) Is target AndAlso Manager.RemoveState(room, user, sName, StateOperation.Delete) Then Workstation(user, sName, False)
                 Next
             Next
             Return True

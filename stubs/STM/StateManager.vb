@@ -130,6 +130,7 @@ Namespace STM
         ''' <summary>Removes a state from a_pItem and tells the hooked handlers; False if it was not there.</summary>
         Friend Function RemoveState(ByVal a_pRoom As ClassRoom, ByVal a_pItem As Item, ByVal a_strPath As String, ByVal a_Operation As StateOperation) As Boolean
             Dim node As StateNode = a_pItem.State.Remove(a_strPath)
+            If TypeOf a_pItem Is User Then DirectCast(a_pItem, User).HandedDown.Remove(a_strPath)
             If node Is Nothing Then Return False
             ClientEvents.StateChanged(a_pRoom, a_pItem, a_strPath, node, a_Operation)
             Return True

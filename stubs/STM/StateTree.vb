@@ -136,6 +136,8 @@ Namespace STM
         Private ReadOnly m_iWsId As Integer
         Private ReadOnly m_strDomain As String
         Private ReadOnly m_Info As UserInfo
+        ''' <summary>The states, by path, that this user holds because a session or classroom handed them down, with that giver.</summary>
+        Friend ReadOnly HandedDown As New Dictionary(Of String, Item)
 
         Friend Sub New(ByVal a_Type As UserType, ByVal a_iWsId As Integer, ByVal a_strDomain As String, ByVal a_Info As UserInfo)
             m_Type = a_Type

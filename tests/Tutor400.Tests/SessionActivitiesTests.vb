@@ -63,6 +63,8 @@ Public Class SessionActivitiesTests
             Dim sCollected As String = Collect(Sub() Click(oView, "btnEndActivity"))
             Assert.Equal({3, 0}, {SessionState(), CInt(Student(3).GetSTMProperty("player_locked"))})
             Assert.Null(Ses.GetSTMProperty("activity_record_mode"))
+            ' The students held the record mode through their session, so it went from them with it.
+            Assert.All({1, 2, 3, 4}, Sub(i) Assert.Null(Student(i).GetSTMProperty("activity_record_mode")))
             Assert.Equal("StudentAudioFile 4 Nothing to collect", sCollected)
         End Using
     End Sub
