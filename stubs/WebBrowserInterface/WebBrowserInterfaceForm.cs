@@ -161,8 +161,9 @@ namespace WebBrowserInterface
             OnStatusTextChanged(EventArgs.Empty);
         }
 
-        /// <summary>Loads the current page again.</summary>
-        public override void Refresh()
+        /// <summary>Loads the current page again. It hides Control.Refresh, as the browser control's own Refresh
+        /// does, so a repaint that Windows Forms asks for (a dialog disabling its owner) loads nothing.</summary>
+        public new void Refresh()
         {
             if (m_Current >= 0)
                 Load((string)m_History[m_Current], m_Current);

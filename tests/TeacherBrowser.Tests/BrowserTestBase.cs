@@ -41,9 +41,17 @@ namespace TeacherBrowser.Tests
             Console.SetOut(m_OldOut);
             using (RegistryKey key = Registry.CurrentUser.OpenSubKey(SessionSettingsKey, true))
             {
-                foreach (string value in key.GetValueNames().Where(v => v.StartsWith(SessionName)))
-                    key.DeleteValue(value);
+                if (key != null)
+                    foreach (string value in key.GetValueNames().Where(v => v.StartsWith(SessionName)))
+                        key.DeleteValue(value);
             }
+        }
+
+        /// <summary>The folder that the browser keeps its favorites in.</summary>
+        protected static string FavoritesFolder()
+        {
+            string favorites = Environment.GetFolderPath(Environment.SpecialFolder.Favorites);
+            return favorites.Length > 0 ? favorites : Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Favorites");
         }
 
         /// <summary>Opens the browser as Main does; the connection then opens session 2 of classroom 1.</summary>

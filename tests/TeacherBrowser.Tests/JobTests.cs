@@ -155,23 +155,14 @@ namespace TeacherBrowser.Tests
         [Fact]
         public void FavoritesAreAddedFiledInNewFoldersAndRemoved()
         {
-            string favorites = Environment.GetFolderPath(Environment.SpecialFolder.Favorites);
-            if (favorites.Length == 0)
-                favorites = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Favorites");
+            string favorites = FavoritesFolder();
             string folder = SessionName + "Folder";
             Start();
             Type("example.com");
             MenuItem menu = Field<MenuItem>("MainMenuItemFavorites");
             try
             {
-                OnDialog<FavoriteForm>(dialog =>
-                {
-                    Select(dialog, "Favorites");
-                    dialog.textBoxBookMarkName.Text = SessionName;
-                    dialog.buttonAddFavorite.PerformClick();
-                });
-                menu.MenuItems[0].PerformClick();
-                Assert.Equal("http://example.com/", menu.MenuItems.Cast<MenuItem>().Single(m => m.Text == SessionName).Tag);
+                Assert.Equal("http://example.com/", AddFavorite());
 
                 OnDialog<FavoriteForm>(dialog =>
                 {
@@ -197,6 +188,27 @@ namespace TeacherBrowser.Tests
                 File.Delete(Path.Combine(favorites, SessionName + ".url"));
                 if (Directory.Exists(Path.Combine(favorites, folder)))
                     Directory.Delete(Path.Combine(favorites, folder));
+            }
+        }
+
+        [Fact]
+        public void TheFrontSessionsPageStaysInTheAddressBarAndInANewFavoriteAfterSettings()
+        {
+            Start();
+            Deliver("3 1 3 " + SessionName + "b");
+            Type("example.com");
+            OnDialog<FormSettings>(dialog => dialog.buttonSave.PerformClick());
+            Click("ToolBarButtonsSettingsButton");
+            Pump();
+            try
+            {
+                Assert.Equal("http://example.com/", AddFavorite());
+                Pump();
+                Assert.Equal("http://example.com/", Field<ComboBox>("comboBoxAddress").Text);
+            }
+            finally
+            {
+                File.Delete(Path.Combine(FavoritesFolder(), SessionName + ".url"));
             }
         }
 
@@ -229,6 +241,21 @@ namespace TeacherBrowser.Tests
                 ToSession2 + "SETFOLLOWMODE=0 | SESSIONNUM=2",
                 "Message 15: the browser leaves the classroom"
             }, Sent());
+        }
+
+        /// <summary>Adds the page as a favorite named for the session in the Favorites dialog; gives the address that
+        /// the Favorites menu reads back from it.</summary>
+        private object AddFavorite()
+        {
+            MenuItem menu = Field<MenuItem>("MainMenuItemFavorites");
+            OnDialog<FavoriteForm>(dialog =>
+            {
+                Select(dialog, "Favorites");
+                dialog.textBoxBookMarkName.Text = SessionName;
+                dialog.buttonAddFavorite.PerformClick();
+            });
+            menu.MenuItems[0].PerformClick();
+            return menu.MenuItems.Cast<MenuItem>().Single(m => m.Text == SessionName).Tag;
         }
 
         private static void Select(FavoriteForm dialog, string node)
