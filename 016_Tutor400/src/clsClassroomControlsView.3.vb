@@ -45,15 +45,15 @@ Partial Public Class clsClassroomControlsView
 
     ''' <summary>
     ''' Lays the bar out on the main window between the classroom and the status line: the All
-    ''' buttons above the Session buttons, then the gauges, feedback, poll and volume.
+    ''' buttons above the Session buttons, then feedback and poll; the gauges and volume below.
     ''' </summary>
     Friend Sub Initialize()
-        Dim oBorders As clsRectangleArea = APPMODEL.ClassRoomBorders
         With picBG
             .BackColor = BRAND.APPBG_COLOR
-            .SetBounds(oBorders.Left, oBorders.Bottom + 2, oBorders.Right - oBorders.Left, APPVIEW.lblAppStatus.Top - oBorders.Bottom - 4)
             .Anchor = AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom
         End With
+        PlaceBar()
+        AddHandler APPMODEL.ClassRoomBordersChanged, AddressOf PlaceBar
         APPVIEW.Controls.Add(picBG)
         picBG.BringToFront()
 
@@ -78,9 +78,10 @@ Partial Public Class clsClassroomControlsView
         Next
         btnStudFeedback.Location = New Point(iLeft + BUTTON_GAP, BUTTON_GAP)
         btnPollQuery.Location = New Point(btnStudFeedback.Left, btnStudFeedback.Bottom + BUTTON_GAP)
-        iLeft = btnStudFeedback.Right + 2 * BUTTON_GAP
 
-        Dim iTop As Integer = BUTTON_GAP
+        ' The gauges and the volume lie in a second row below the buttons, inside the bar.
+        iLeft = BUTTON_GAP
+        Dim iTop As Integer = btnPollQuery.Bottom + 2 * BUTTON_GAP
         For Each lbl As Label() In New Label()() {New Label() {lblFollowIdleBG, lblFollowIdle, lblFollowIdlePercent}, New Label() {lblFollowConfusedBG, lblFollowConfused, lblFollowConfusedPercent}, New Label() {lblFollowLostBG, lblFollowLost, lblFollowLostPercent}}
             lbl(0).SetBounds(iLeft, iTop, 60, 14)
             lbl(0).BackColor = Color.White
@@ -96,7 +97,7 @@ Partial Public Class clsClassroomControlsView
         iLeft += 110
 
         With picVolumeBG
-            .SetBounds(iLeft, BUTTON_GAP, 120, picBG.Height - 2 * BUTTON_GAP)
+            .SetBounds(iLeft, btnPollQuery.Bottom + 2 * BUTTON_GAP, 120, 48)
             .BackColor = Color.Transparent
         End With
         picBG.Controls.Add(picVolumeBG)
@@ -123,6 +124,15 @@ Partial Public Class clsClassroomControlsView
         ModuleInfoChanged()
         CultureChanged()
         picBG.Visible = True
+    End Sub
+
+    ''' <summary>
+    ''' The bar lies between the classroom and the status line wherever the window's layout puts
+    ''' them, also when the window is laid out after the bar was made.
+    ''' </summary>
+    Private Sub PlaceBar()
+        Dim oBorders As clsRectangleArea = APPMODEL.ClassRoomBorders
+        picBG.SetBounds(oBorders.Left, oBorders.Bottom + 2, oBorders.Right - oBorders.Left, APPVIEW.lblAppStatus.Top - oBorders.Bottom - 4)
     End Sub
 
     Friend Sub CultureChanged()
@@ -241,6 +251,7 @@ Partial Public Class clsClassroomControlsView
         tmrThumbNailStartDelay.Dispose()
         tmrWhiteBoardStartDelay.Dispose()
         tmrWebBrowserStartDelay.Dispose()
+        RemoveHandler APPMODEL.ClassRoomBordersChanged, AddressOf PlaceBar
         If picBG.Parent IsNot Nothing Then picBG.Parent.Controls.Remove(picBG)
         picBG.Dispose()
         m_oModel = Nothing

@@ -10,8 +10,8 @@ Imports GUICommon
 Partial Public Class clsClassroomControlsView
 
     Private Const VOLUME_MAX As Integer = 100
-    Private m_oDelayedTarget As Object
-    Private m_bDelayedStart As Boolean
+    Private ReadOnly m_colDelayedTarget As New Dictionary(Of Timer, Object)
+    Private ReadOnly m_colDelayedStart As New Dictionary(Of Timer, Boolean)
     Private m_iVolumeBeforeMute As Integer = VOLUME_MAX
 
     ''' <summary>
@@ -158,49 +158,52 @@ Partial Public Class clsClassroomControlsView
     End Sub
 
     Private Sub StartDelayed(ByVal tmr As Timer, ByVal oTarget As Object, ByVal bStart As Boolean)
-        m_oDelayedTarget = oTarget
-        m_bDelayedStart = bStart
+        m_colDelayedTarget(tmr) = oTarget
+        m_colDelayedStart(tmr) = bStart
         tmr.Enabled = True
     End Sub
 
     Private Sub tmrThumbNailStartDelay_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrThumbNailStartDelay.Tick
         tmrThumbNailStartDelay.Enabled = False
-        is_thumbnail = m_bDelayedStart
+        Dim oTarget As Object = m_colDelayedTarget(tmrThumbNailStartDelay), bStart As Boolean = m_colDelayedStart(tmrThumbNailStartDelay)
+        is_thumbnail = bStart
         ' The students send their thumbnails to the tutor while it shows them.
-        If m_oDelayedTarget Is APPMODEL Then
-            MySTM.ThumbNail(MySTM.Classroom, MYWORKSTATION, m_bDelayedStart)
-            APPMODEL.ThumbNailView = m_bDelayedStart
+        If oTarget Is APPMODEL Then
+            MySTM.ThumbNail(MySTM.Classroom, MYWORKSTATION, bStart)
+            APPMODEL.ThumbNailView = bStart
         Else
-            MySTM.ThumbNail(m_oDelayedTarget, MYWORKSTATION, m_bDelayedStart)
-            CType(m_oDelayedTarget, clsSession).ThumbNailView = m_bDelayedStart
+            MySTM.ThumbNail(oTarget, MYWORKSTATION, bStart)
+            CType(oTarget, clsSession).ThumbNailView = bStart
         End If
     End Sub
 
     Private Sub tmrWhiteBoardStartDelay_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrWhiteBoardStartDelay.Tick
         tmrWhiteBoardStartDelay.Enabled = False
-        If m_bDelayedStart AndAlso m_oDelayedTarget Is MySTM.Classroom Then
+        Dim oTarget As Object = m_colDelayedTarget(tmrWhiteBoardStartDelay), bStart As Boolean = m_colDelayedStart(tmrWhiteBoardStartDelay)
+        If bStart AndAlso oTarget Is MySTM.Classroom Then
             ' The whole class is every session, as IsAnySessionWhiteBoard and
             ' CloseAnySessionWhiteBoard see it.
             For Each oSes As clsSession In APPMODEL.Sessions.Values
                 If Not oSes.is_whiteboard Then MySTM.WhiteBoardStart(oSes)
             Next
-        ElseIf m_bDelayedStart Then
-            MySTM.WhiteBoardStart(m_oDelayedTarget)
-        ElseIf m_oDelayedTarget Is MySTM.Classroom Then
+        ElseIf bStart Then
+            MySTM.WhiteBoardStart(oTarget)
+        ElseIf oTarget Is MySTM.Classroom Then
             APPMODEL.Controller.CloseAnySessionWhiteBoard()
         Else
-            MySTM.WhiteBoardStop(m_oDelayedTarget)
+            MySTM.WhiteBoardStop(oTarget)
         End If
     End Sub
 
     Private Sub tmrWebBrowserStartDelay_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrWebBrowserStartDelay.Tick
         tmrWebBrowserStartDelay.Enabled = False
-        If m_oDelayedTarget Is MySTM.Classroom Then
+        Dim oTarget As Object = m_colDelayedTarget(tmrWebBrowserStartDelay), bStart As Boolean = m_colDelayedStart(tmrWebBrowserStartDelay)
+        If oTarget Is MySTM.Classroom Then
             For Each oSes As clsSession In APPMODEL.Sessions.Values
-                If oSes.is_externalapp(etUtilType.BROWSER) <> m_bDelayedStart Then MySTM.Browser(oSes, m_bDelayedStart)
+                If oSes.is_externalapp(etUtilType.BROWSER) <> bStart Then MySTM.Browser(oSes, bStart)
             Next
         Else
-            MySTM.Browser(m_oDelayedTarget, m_bDelayedStart)
+            MySTM.Browser(oTarget, bStart)
         End If
     End Sub
 

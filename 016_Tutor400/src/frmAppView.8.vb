@@ -3,8 +3,8 @@
 ''' </summary>
 Partial Public Class frmAppView
 
-    ''' <summary>Height kept below the classroom for the classroom controls.</summary>
-    Private Const CLASSROOM_CONTROLS_HEIGHT As Integer = 60
+    ''' <summary>Height kept below the classroom for the classroom controls' two rows.</summary>
+    Private Const CLASSROOM_CONTROLS_HEIGHT As Integer = 112
 
     Public Property Model As clsAppModel
         Get

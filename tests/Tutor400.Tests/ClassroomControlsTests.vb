@@ -191,6 +191,17 @@ Public Class ClassroomControlsTests
     End Sub
 
     <Fact>
+    Public Sub WebOfTheWholeClassAndWhiteboardOfTheSessionStartedTogetherEachReachTheirOwnTarget()
+        Press(Bar("btnAllWebBrowser"))
+        Press(Bar("btnSessionWhiteBoard"))
+        WaitFor(Function() Model.Sessions.Values.All(Function(s) s.is_externalapp(etUtilType.BROWSER)) AndAlso Model.ActiveSession.is_whiteboard())
+        Assert.False(Model.Sessions.Values.Any(Function(s) s IsNot Model.ActiveSession AndAlso s.is_whiteboard()))
+        Press(Bar("btnAllWebBrowser"))
+        Press(Bar("btnSessionWhiteBoard"))
+        WaitFor(Function() Not Model.Sessions.Values.Any(Function(s) s.is_externalapp(etUtilType.BROWSER) OrElse s.is_whiteboard()))
+    End Sub
+
+    <Fact>
     Public Sub HomeworkButtonOpensTheHomeworkOfTheActiveSession()
         Press(Bar("btnSessionHomeWork"))
         Assert.Same(Model.ActiveSession, Model.HomeWorkTarget)
