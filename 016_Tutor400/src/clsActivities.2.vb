@@ -25,4 +25,39 @@ Partial Public Class clsActivities
     Public Const ACTIVITY_VIDEOPAIRING As Integer = clsActivity.ACT_VIDEOPAIRING
     Public Const ACTIVITY_INTERPRETING_STS As Integer = clsActivity.ACT_INTERPRETING_STS
     Public Const ACTIVITY_INTERPRETING As Integer = clsActivity.ACT_INTERPRETING
+
+    Private m_oProductItems As SortedList
+
+    ''' <summary>
+    ''' The activities the sessions offer (TutorPreference.Activities): what GetProductActivities
+    ''' gives the licensed product, taken once the licence's module check is done; until then what
+    ''' it gives a product without a licence, the custom activities alone.
+    ''' </summary>
+    Friend ReadOnly Property ProductItems As SortedList
+        Get
+            If m_oProductItems Is Nothing Then
+                m_oProductItems = New SortedList
+                AddCustomActivities(APPSETTINGS.Folder, m_oProductItems)
+            End If
+            Return m_oProductItems
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Takes the licensed product's activities, its module licences being known, and gives them to
+    ''' the sessions. The licences' products stand for the catalogue's product lines as the
+    ''' Preferences' activity boxes treat them: Study 1200 (92) every activity, Study 700 (91) the
+    ''' licensed modules with discussion, the others self access, tutoring and the exam.
+    ''' </summary>
+    Friend Sub TakeProductActivities()
+        Dim eProduct As ProductID = ProductID.ProductID_PridelioStudio
+        If APPMODEL.License.ProductID = 92 Then eProduct = ProductID.ProductID_All
+        If APPMODEL.License.ProductID = 91 Then eProduct = ProductID.ProductID_Colibri
+        Dim oList As SortedList = GetProductActivities(eProduct)
+        ' A licence answered again (after a reconnection) with the same activities leaves the
+        ' sessions and their running activities as they are.
+        If String.Join(",", oList.Keys.Cast(Of Object)) = String.Join(",", ProductItems.Keys.Cast(Of Object)) Then Return
+        m_oProductItems = oList
+        APPMODEL.Controller.PopulateActivities(m_oProductItems, True)
+    End Sub
 End Class

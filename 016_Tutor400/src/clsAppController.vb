@@ -303,6 +303,7 @@ Public Class clsAppController
             End Try
 
             Model.ModuleLicensesReady = True
+            ACTIVITIES.TakeProductActivities()
         End Sub
 
         ''' <summary>

@@ -119,7 +119,9 @@ Public Class clsAppModel
         Controller.CultureChanged()
 
         clsAppController.PopulateStudents()
-        Controller.PopulateActivities(TutorPreference.Activities, True)
+        ' The lists offer the product's activities once the licence's module check takes them
+        ' (ACTIVITIES.TakeProductActivities); till then the sessions hold the catalogue's default.
+        Controller.PopulateActivities(ACTIVITIES.Items, False)
         If Not Sessions.ContainsKey(ActiveSessionID) Then ActiveSessionID = "0"
         ActiveSession = Sessions(ActiveSessionID)
 

@@ -41,10 +41,10 @@ Public Class clsTutorPreferencies
         End Get
     End Property
 
-    ''' <summary>The activities a session of this tutor can run: the activity catalogue.</summary>
+    ''' <summary>The activities a session of this tutor can run: those of the licensed product.</summary>
     Public ReadOnly Property Activities As SortedList
         Get
-            Return modMain.ACTIVITIES.Items
+            Return modMain.ACTIVITIES.ProductItems
         End Get
     End Property
 

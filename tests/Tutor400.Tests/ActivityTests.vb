@@ -1,6 +1,7 @@
-' Session A's activities as the tutor runs them from the activity list: the exam, the AP exam and
-' the TEM4 and TEM8 oral tests, and the test dialog of the TEM tests. Each step is a click on the
-' activity's panel; what the students would read is read back from the state-manager stand-in.
+' Session A's activities as the tutor runs them from the activity list, which offers the licensed
+' product's: the exam, the AP exam and the TEM4 and TEM8 oral tests, and the test dialog of the TEM
+' tests. Each step is a click on the activity's panel; what the students would read is read back
+' from the state-manager stand-in.
 ' The classroom begins behind the licence check (SessionActivitiesClassroom).
 Imports System.IO
 Imports System.Linq
@@ -63,6 +64,24 @@ Public Class ActivityTests
         cbo.SelectedItem = cbo.Items.Cast(Of Object).Single(Function(a) CInt(Reach.Get(a, "Type")) = iType)
         SessionActivitiesClassroom.Events.Deliver()
         Assert.Equal(iType, CInt(Reach.Get(View, "ActivityType")))
+    End Sub
+
+    ''' <summary>
+    ''' The list offers the licensed product's activities, a module's only with its licence, and the
+    ''' custom activities of the settings folder.
+    ''' </summary>
+    <Fact>
+    Public Sub TheListOffersAModuleOnlyWithItsLicenceAndTheCustomActivities()
+        File.WriteAllText(Path.Combine(m_sDir, "quiz.activity"), "<CustomActivity Id=""quiz"" Name=""Pub quiz"" />")
+        Reach.Set(Reach.Global("APPSETTINGS"), "m_sFolder", m_sDir)
+        Dim cbo As ComboBox = CType(Reach.Get(Session, "View.cboxActivities"), ComboBox)
+        Dim pOffered As Func(Of Integer, IEnumerable(Of Object)) = Function(iType) cbo.Items.Cast(Of Object).Where(Function(a) CInt(Reach.Get(a, "Type")) = iType)
+        For Each bLicensed As Boolean In {False, True}
+            TutorState.Model.InterpretingSTSLicenseAvailable = bLicensed
+            TutorState.Model.Controller.CheckModuleLicenses()
+            Assert.Equal("Pub quiz", Reach.Get(pOffered(clsActivity.ACT_CUSTOM_ACTIVITY).Single(), "Name"))
+            Assert.Equal(bLicensed, pOffered(clsActivity.ACT_INTERPRETING_STS).Any())
+        Next
     End Sub
 
     <Fact>

@@ -1,7 +1,8 @@
 ' The main window's File menu (class files, attendance report, exit) and Tools > Admin > Add/Remove
 ' tutors, as the tutor uses them once logged in: each dialog is driven on the window itself, and its
 ' result read back from the files written and from the program's state. The tests begin behind the
-' licence check: the state is the one TutorState builds up to the tutor login.
+' licence check: the state is the one TutorState builds up to the tutor login, and the module check
+' that a granted licence makes gives the sessions their activities.
 Imports System.IO
 Imports System.Linq
 Imports BrandPridelio.TutorCommon
@@ -25,6 +26,7 @@ Public Class FileMenuTests
             .ApplicationShuttingDown = False
         End With
         Reach.Call(TutorState.Model.Controller, "RemoveLayoutStudents")
+        TutorState.Model.Controller.CheckModuleLicenses()
         TutorState.Model.SaveClassfile = False
     End Sub
 
@@ -173,6 +175,7 @@ Public Class FileMenuTests
         TutorState.Model.Sessions("0").Controller.StudentAdd(New clsUser With {.ID = 2, .Name = "Bo Park", .WSDomain = "CLASSROOM", .WSNumber = "2", .Location = New Point(60, 0)})
         Assert.True(TutorState.Run("WriteClassFile", Path.Combine(m_sDir, sFile)))
         Reach.Call(TutorState.Model.Controller, "RemoveLayoutStudents")
+        TutorState.Model.Controller.CheckModuleLicenses()
         TutorState.Model.SaveClassfile = False
     End Sub
 

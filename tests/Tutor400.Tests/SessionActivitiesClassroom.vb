@@ -39,6 +39,9 @@ Public Class SessionActivitiesClassroom
             For Each oSes As clsSession In .Sessions.Values
                 oSes.Controller.ModuleInfoChanged()
             Next
+            ' The exam wizard is installed, and the network is a wireless one, where discussions are held.
+            .ExamWizardInstalled = True
+            .ConnectionMode = BrandPridelio.TutorCommon.ConnectionType.FastWLAN
             For i As Integer = 1 To 4
                 .Sessions("1").Controller.StudentAdd(New clsUser With {.ID = i, .Name = "Student " & i, .WSDomain = "CLASSROOM", .WSNumber = i.ToString, .ComputerName = "STUDENT-0" & i, .LoginName = "student0" & i, .Location = New Point(60 * i, 60)})
             Next
@@ -56,7 +59,13 @@ Public Class SessionActivitiesClassroom
         Events.HoldBackLast()
         ' What a licence's answer does, as soon as it comes: its time-out stops; a granted licence
         ' goes on to check the modules, recording among them, which joining the classroom waits for.
+        ' Here Study 1200's, its module licences giving pronunciation and conference interpreting.
         CType(Reach.Get(oSTM, "tmrLicenseTimeOut"), Windows.Forms.Timer).Enabled = False
+        With TutorState.Model
+            .License.ProductID = 92
+            .PronounceAvailable = True
+            .InterpretingSTSLicenseAvailable = True
+        End With
         TutorState.Model.Controller.CheckModuleLicenses()
         Events.Deliver()
     End Sub

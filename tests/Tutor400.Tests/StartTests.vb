@@ -172,7 +172,7 @@ Public Class TutorState
         Dim oTabs As New clsSesTabsView With {.Model = Model}
         Reach.Set(Model.View, "SesTabView", oTabs)
         oTabs.Initialize(New Point(230, 12))
-        Reach.Call(Model.Controller, "PopulateActivities", Model.TutorPreference.Activities, True)
+        Reach.Call(Model.Controller, "PopulateActivities", Reach.Get(Reach.Global("ACTIVITIES"), "Items"), False)
     End Sub
 
     Public Shared ReadOnly Property Model As clsAppModel
