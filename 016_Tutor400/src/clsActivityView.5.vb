@@ -79,8 +79,20 @@ Partial Public MustInherit Class clsActivityView
         End Get
     End Property
 
+    ''' <summary>Set while the Start button's release is handled.</summary>
+    Private m_bStartClicked As Boolean
+
+    ''' <summary>
+    ''' A state set by the Start button's click reaches the view as the state manager's answer does,
+    ''' once the click's own lines have run (they disable Start until the state handler sets it).
+    ''' </summary>
     Private Sub m_oSession_StateChanged(ByVal iState As SessionStates) Handles m_oSession.StateChanged
-        SessionStateChanged(iState)
+        If m_bStartClicked Then picActBG.BeginInvoke(New Action(Of SessionStates)(AddressOf SessionStateChanged), iState) Else SessionStateChanged(iState)
+    End Sub
+
+    Private Sub btnStartActivity_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles btnStartActivity.MouseUp
+        m_bStartClicked = True
+        picActBG.BeginInvoke(New Action(Sub() m_bStartClicked = False))
     End Sub
 
     Private Sub m_oSession_AudioSourceChanged(ByVal oAudioSource As clsAudioSource) Handles m_oSession.AudioSourceChanged

@@ -25,6 +25,8 @@ Public Module ActivitySteps
             Dim e As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
             Reach.Call(oButton, "OnMouseDown", e)
             Reach.Call(oButton, "OnMouseUp", e)
+            ' What the click handed on to the window's queue.
+            Application.DoEvents()
         ElseIf TypeOf oButton Is Button Then
             CType(oButton, Button).PerformClick()
         Else

@@ -153,7 +153,7 @@ Public Class SessionActivitiesTests
     End Sub
 
     <Fact>
-    Public Sub VideoPairingStartsTheWebcamsOfEachPair()
+    Public Sub VideoPairingStartsTheWebcamsOfEachPairAndItsButtonPausesAndContinuesIt()
         Using New SessionActivitiesClassroom
             Dim oView As clsActivityView = Choose(GUIActivityTypes.ActivityVideoVocabulary)
             CType(Reach.Get(oView, "txtGroupSize"), TextBox).Text = "2"
@@ -163,6 +163,11 @@ Public Class SessionActivitiesTests
             Assert.Equal(1, SessionState())
             Assert.Equal({True, True}, {1, 3}.Select(Function(i) CBool(Student(i).GetSTMProperty("Webcam"))))
             Assert.True(CBool(Student(3).GetSTMProperty("Audio/Discussion")))
+            ' Its own button pauses and continues it.
+            Click(oView, "btnStartActivity")
+            Assert.Equal(2, SessionState())
+            Click(oView, "btnStartActivity")
+            Assert.Equal(1, SessionState())
             Collect(Sub() Click(oView, "btnEndActivity"))
             Assert.Equal(3, SessionState())
             Assert.Null(Student(3).GetSTMProperty("Webcam"))
@@ -350,6 +355,8 @@ Public Class SessionActivitiesTests
         Dim e As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
         Reach.Call(btn, "OnMouseDown", e)
         Reach.Call(btn, "OnMouseUp", e)
+        ' What the click handed on to the window's queue.
+        Application.DoEvents()
         SessionActivitiesClassroom.Events.Deliver()
     End Sub
 
