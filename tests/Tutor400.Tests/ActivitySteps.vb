@@ -10,17 +10,18 @@ Public Module ActivitySteps
     Private ReadOnly m_lstWaiting As New List(Of System.Windows.Forms.Timer)
 
     ''' <summary>
-    ''' Clicks a button of the program's, by its field name, as the tutor does: once it is enabled
-    ''' (an activity's panel rests for a second after each start, pause and end).
+    ''' Clicks a button of the program's, by its field name, as the tutor does: once it and the panels
+    ''' it stands on can be clicked (an activity's panel rests for a second after each start, pause
+    ''' and end).
     ''' </summary>
     Public Sub Click(ByVal oOwner As Object, ByVal sButton As String)
         Dim oButton As Control = CType(Reach.Get(oOwner, sButton), Control)
         Dim dEnd As Date = Now.AddSeconds(3)
-        Do Until oButton.Enabled OrElse Now > dEnd
+        Do Until Clickable(oButton) OrElse Now > dEnd
             Application.DoEvents()
             Thread.Sleep(20)
         Loop
-        Assert.True(oButton.Enabled, sButton & " is disabled")
+        Assert.True(Clickable(oButton), sButton & " cannot be clicked")
         If TypeOf oButton Is CmdButton.CmdButton Then
             Dim e As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
             Reach.Call(oButton, "OnMouseDown", e)
@@ -34,6 +35,14 @@ Public Module ActivitySteps
         End If
         SessionActivitiesClassroom.Events.Deliver()
     End Sub
+
+    Private Function Clickable(ByVal c As Control) As Boolean
+        Do While c IsNot Nothing
+            If Not c.Enabled Then Return False
+            c = c.Parent
+        Loop
+        Return True
+    End Function
 
     ''' <summary>A student's workstation sets one of its states, as the student's program does.</summary>
     Public Sub StudentSets(ByVal oStud As clsUser, ByVal sPath As String, ByVal oValue As Object)

@@ -337,36 +337,5 @@ Public Class SessionActivitiesTests
         Return CType(Reach.Get(Ses, "Users"), SortedList(Of String, clsUser))(iID.ToString)
     End Function
 
-    Private Shared Sub Click(ByVal oView As Object, ByVal sButton As String)
-        Click(CType(Reach.Get(oView, sButton), Control))
-    End Sub
-
-    ''' <summary>
-    ''' Clicks a button as the tutor does, once it and the panels it stands on can be clicked: an
-    ''' activity's panel rests for a second after each state change.
-    ''' </summary>
-    Private Shared Sub Click(ByVal btn As Control)
-        Dim dEnd As Date = Now.AddSeconds(3)
-        Do Until Clickable(btn) OrElse Now > dEnd
-            Application.DoEvents()
-            Thread.Sleep(20)
-        Loop
-        Assert.True(Clickable(btn), btn.Name & " cannot be clicked")
-        Dim e As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
-        Reach.Call(btn, "OnMouseDown", e)
-        Reach.Call(btn, "OnMouseUp", e)
-        ' What the click handed on to the window's queue.
-        Application.DoEvents()
-        SessionActivitiesClassroom.Events.Deliver()
-    End Sub
-
-    Private Shared Function Clickable(ByVal c As Control) As Boolean
-        Do While c IsNot Nothing
-            If Not c.Enabled Then Return False
-            c = c.Parent
-        Loop
-        Return True
-    End Function
-
 End Class
 
