@@ -94,8 +94,10 @@ namespace AsfStream
 
 			Init(settings.videodevice, settings.audiodevice, temp, 0, 0);
 
-			CountryCode = settings.countrycode;
-			Channel = settings.channel;
+			if(settings.countrycode != -1)
+				CountryCode = settings.countrycode;
+			if(settings.channel != -1)
+				Channel = settings.channel;
       
 			// Connectors are matched by name. With duplicates the last one wins, and with no match
 			// the current connector stays as it is.
@@ -155,8 +157,10 @@ namespace AsfStream
     
 			Init(settings.videodevice, settings.audiodevice, temp, 0, 0);
 
-			CountryCode = settings.countrycode;
-			Channel = settings.channel;
+			if(settings.countrycode != -1)
+				CountryCode = settings.countrycode;
+			if(settings.channel != -1)
+				Channel = settings.channel;
       
 			foreach(AudioInputConnector con in AllAudioInputConnectors)
 			{
@@ -349,6 +353,11 @@ namespace AsfStream
 		{
 			if (!m_bRunning)
 			{
+				// An existing file that may not be overwritten could never receive the recording.
+				if(!overWrite && File.Exists(szSaveFileName))
+				{
+					return false;
+				}
 				// The graph must be stopped before filters can be removed from it and reconnected.
 				DsError.ThrowExceptionForHR(m_mediaCtrl.Stop());
 				this.breakGraphConnections();
