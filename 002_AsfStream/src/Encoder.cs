@@ -88,10 +88,17 @@ namespace AsfStream
 			configs.videodevice=videodev;
 			
 			Init(configs.videodevice,configs.audiodevice,tmpFile,0,0);
-			// Unlike Streamer, these settings are applied without the -1 check or a try block, so
-			// an unsupported value throws out of the constructor after the graph is built.
-			CountryCode=configs.countrycode;
-			Channel=configs.channel;
+			// Unlike Streamer, these settings are applied without a try block, so an unsupported
+			// value throws out of the constructor after the graph is built.
+			if(configs.countrycode!=-1)
+			{
+				CountryCode=configs.countrycode;
+			}
+
+			if(configs.channel!=-1)
+			{
+				Channel=configs.channel;
+			}
 
 			// With no matching name the current connector is kept; with duplicates the last match
 			// wins.
@@ -144,8 +151,15 @@ namespace AsfStream
 			}
 
 			Init(configs.videodevice,configs.audiodevice,tmpFile,0,0);
-			CountryCode=configs.countrycode;
-			Channel=configs.channel;
+			if(configs.countrycode!=-1)
+			{
+				CountryCode=configs.countrycode;
+			}
+
+			if(configs.channel!=-1)
+			{
+				Channel=configs.channel;
+			}
 
 			foreach(AudioInputConnector ai in AllAudioInputConnectors)
 			{
@@ -308,6 +322,11 @@ namespace AsfStream
 		{
 			if (!m_bRunning)
 			{
+				// An existing file that may not be overwritten could never receive the recording.
+				if(!overWrite && File.Exists(szSaveFileName))
+				{
+					return false;
+				}
 				// The writer is set running, then the graph is stopped and restarted so the writer
 				// takes part in the new run and begins writing to the temporary file.
 				DsError.ThrowExceptionForHR( asfWriter.Run(0) );
