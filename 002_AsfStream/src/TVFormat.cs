@@ -36,7 +36,7 @@ namespace AsfStream
 
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            return this.IntValue;
         }
 
         public override string ToString()
