@@ -1424,8 +1424,8 @@ namespace NSessionInformation
 
 
 		/// <summary>
-		/// Runs on a thread-pool thread from System.Timers.Timer, not the UI thread, and it calls
-		/// browser.Stop from that thread. If the follow policy is on, loading is stopped and the
+		/// Runs on a thread-pool thread from System.Timers.Timer, not the UI thread, so the browser
+		/// work is run on the browser's own thread. If the follow policy is on, loading is stopped and the
 		/// partially loaded layout is still sent, but only when it differs from the last one sent.
 		/// </summary>
 		public void OnSiteTimeOut(object sender, System.Timers.ElapsedEventArgs e)
@@ -1436,12 +1436,15 @@ namespace NSessionInformation
 
 			if (GetFollowPolicy() == TRUE)
 			{
-				browser.Stop();
-
-				if (HasFramelistChanged())
+				browser.Invoke(new MethodInvoker(delegate
 				{
-					SendFrameList();
-				}
+					browser.Stop();
+
+					if (HasFramelistChanged())
+					{
+						SendFrameList();
+					}
+				}));
 			}
 
 			// Blocks this timer thread for one second after handling the timeout.
