@@ -517,9 +517,9 @@ namespace TeacherBrowser
         {
             //set the enumerator to the start of the collection
             IEnumerator iEnum = null;
-            // Every character found in Path.InvalidPathChars is removed wherever it occurs in the
-            // name, so a name made only of such characters becomes "".
-            iEnum = Path.InvalidPathChars.GetEnumerator();
+            // Every character found in Path.GetInvalidFileNameChars() is removed wherever it occurs
+            // in the name, so a name made only of such characters becomes "".
+            iEnum = Path.GetInvalidFileNameChars().GetEnumerator();
 
             while (iEnum.MoveNext())
             {
