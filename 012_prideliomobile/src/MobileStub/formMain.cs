@@ -718,15 +718,16 @@ namespace MobileStub
             }
 
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)lvLessons.SelectedItems[0].Tag;
-            pridelio.mobile.JSONClass c = (pridelio.mobile.JSONClass)lvClass.SelectedItems[0].Tag;
+            pridelio.mobile.JSONClass c = lvClass.SelectedIndices.Count > 0 ? (pridelio.mobile.JSONClass)lvClass.SelectedItems[0].Tag : (cbLessonsClass.SelectedItem != null ? (pridelio.mobile.JSONClass)((myListBoxItem)cbLessonsClass.SelectedItem).Tag : null);
             ShowStatus("Deleting lesson " + l.title);
             pridelio.mobile.JSONSimpleResponse r = comms.DeleteLesson(l.lessonId);
             if (r != null)
             {
                 ShowStatus(r.errorCode == 0 ? "OK" : r.errorMessage);
                 // The lessons are reloaded after any response, including an error, using the class
-                // selected in lvClass.
-                PopulateClasslLessons(c.id, usrProfile.type);
+                // selected in lvClass, or else the one committed in cbLessonsClass.
+                if (c != null)
+                    PopulateClasslLessons(c.id, usrProfile.type);
             }
         }
 
@@ -755,7 +756,7 @@ namespace MobileStub
 
                     if (cbResultsLesson.SelectedItem != null)
                     {
-                        int lid = ((pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag).id;
+                        int lid = ((pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag).lessonId;
                         PopulateLessonStudentResults(lid);
                     }
 
@@ -855,6 +856,11 @@ namespace MobileStub
             // Current profile data is fetched first so that the dialog opens with the server's
             // values.
             pridelio.mobile.JSONUserProfileResponse profileResp = comms.UserProfile(usrProfile.id);
+            if (profileResp == null)
+            {
+                ShowStatus("No response from server");
+                return;
+            }
             ShowStatus("Waiting for user input");
             formProfileDetails dlgProfile = new formProfileDetails(profileResp.data, usrProfile.type);
             if (dlgProfile.ShowDialog(this) == DialogResult.OK)
@@ -1139,6 +1145,11 @@ namespace MobileStub
             pridelio.mobile.JSONStudent usr = (pridelio.mobile.JSONStudent)((List<object>)lbResults.SelectedItems[0].Tag)[0];
             // A lesson must be committed in cbResultsLesson, because its Tag supplies the lesson
             // id and password.
+            if (cbResultsLesson.SelectedItem == null)
+            {
+                ShowStatus("No lesson selected");
+                return;
+            }
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag;
 
             ShowStatus("Requesting lesson file download");
@@ -1163,6 +1174,11 @@ namespace MobileStub
             }
 
             pridelio.mobile.JSONStudent usr = (pridelio.mobile.JSONStudent)((List<object>)lbResults.SelectedItems[0].Tag)[0];
+            if (cbResultsLesson.SelectedItem == null)
+            {
+                ShowStatus("No lesson selected");
+                return;
+            }
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag;
 
             ShowStatus("Requesting upload of student files");
@@ -1194,6 +1210,11 @@ namespace MobileStub
             }
 
             pridelio.mobile.JSONStudent usr = (pridelio.mobile.JSONStudent)((List<object>)lbResults.SelectedItems[0].Tag)[0];
+            if (cbResultsLesson.SelectedItem == null)
+            {
+                ShowStatus("No lesson selected");
+                return;
+            }
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag;
 
             ShowStatus("Requesting computation of student upload complete");
@@ -1223,6 +1244,11 @@ namespace MobileStub
             }
 
             pridelio.mobile.JSONStudent usr = (pridelio.mobile.JSONStudent)((List<object>)lbResults.SelectedItems[0].Tag)[0];
+            if (cbResultsLesson.SelectedItem == null)
+            {
+                ShowStatus("No lesson selected");
+                return;
+            }
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag;
 
             // The review flag is set for this one student and lesson. The rows are then reloaded
