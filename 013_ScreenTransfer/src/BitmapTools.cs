@@ -77,9 +77,9 @@ namespace ScreenTransfer
                 {
                     int dstStrideAdj = dest.Stride/4;
                     int srcStrideAdj = source.Stride/4;
-                    // This uses the clipped destination width rather than the computed width, so a
-                    // source narrower than destRect copies bytes past the source row.
-                    int numBytes = destRect.Width*4;
+                    // This uses the computed width, so the copy stays within both clipped
+                    // rectangles.
+                    int numBytes = width*4;
 
                     for (int y = 0; y < height; y++)
                     {
@@ -679,10 +679,10 @@ namespace ScreenTransfer
                 {
                     double sx = x*scaleX; // x position from source image
 
-                    // When sy is a whole number, dy is 0, so the whole weight falls on the lower
-                    // row c3/c4 and not on c1/c2.
-                    double dy = Math.Ceiling(sy) - sy; // height at the bottom of the pixel
-                    double dx = Math.Ceiling(sx) - sx; // width at the right of the pixel
+                    // When sy is a whole number, dy is 1, so the whole weight falls on the current
+                    // row c1/c2 and not on c3/c4.
+                    double dy = 1 - (sy - Math.Floor(sy)); // height at the bottom of the pixel
+                    double dx = 1 - (sx - Math.Floor(sx)); // width at the right of the pixel
 
                     int col = 0; // actual color to select
 
