@@ -84,7 +84,6 @@ namespace ScreenViewExample
             {
                 return;
             }
-            // A client is used once: Stop closes it for good.
             mClient = new Client();
             mClient.Start(mOwnIp, mSenderIp, false, new Dictionary<short, string>(), mView);
             mClient.RemoteControl = mRemoteControl.Checked;

@@ -91,10 +91,6 @@ namespace ScreenTransfer
             uint minimumPeriod = TimerNative.SetMinimumPeriod();
             Logging.LogInformation("Screen_Client", "Set minimum sleep time to " + minimumPeriod);
             this.mRS = new RSEncoding(Common.MaxPacketsPerEncoding);
-            this.mReceiver = new ScreenDataReceiver();
-            this.mReceiver.DataReceived += new ScreenDataReceiver.OnDataReceived(this.DataReceivedHandler);
-            this.mReceiver.DataCorrupted += new ScreenDataReceiver.OnDataCorrupted(this.DataCorruptedHandler);
-            this.mReceiver.DataStreamActivated += new ScreenDataReceiver.OnDataStreamActivate(this.DataStreamActivated);
             this.mStartDraw = new AutoResetEvent(false);
             this.mDraw = null;
             this.mRunDraw = false;
@@ -286,6 +282,13 @@ namespace ScreenTransfer
             {
                 Logging.LogInformation("Screen_Client", "Data socket exists, break from initialize");
                 return;
+            }
+            if (this.mReceiver == null)
+            {
+                this.mReceiver = new ScreenDataReceiver();
+                this.mReceiver.DataReceived += new ScreenDataReceiver.OnDataReceived(this.DataReceivedHandler);
+                this.mReceiver.DataCorrupted += new ScreenDataReceiver.OnDataCorrupted(this.DataCorruptedHandler);
+                this.mReceiver.DataStreamActivated += new ScreenDataReceiver.OnDataStreamActivate(this.DataStreamActivated);
             }
             this.mOldSize = new System.Drawing.Size(0, 0);
             this.mRemoteControl = false;
@@ -677,8 +680,7 @@ namespace ScreenTransfer
                             }
                             if (this.mCompleteSets.Count > 50)
                             {
-                                this.mRunDraw = false;
-                                break;
+                                Logging.LogWarning("Screen_Client", "Draw queue is long: " + this.mCompleteSets.Count + " sets");
                             }
                             set = this.mCompleteSets[0];
                             this.mCompleteSets.RemoveAt(0);
