@@ -39,7 +39,17 @@ namespace ScreenTransfer
         {
             byte[] dataLengthArray = new byte[8];
 
-            stream.Read(dataLengthArray, 0, dataLengthArray.Length);
+            int headerRead = 0;
+            while (headerRead < dataLengthArray.Length)
+            {
+                int n = stream.Read(dataLengthArray, headerRead, dataLengthArray.Length - headerRead);
+                if (n <= 0)
+                {
+                    break;
+                }
+
+                headerRead += n;
+            }
             // Negative lengths are treated as zero, so an empty or corrupt header yields an empty
             // array.
             dataLength = Math.Max(0L, BitConverter.ToInt64(dataLengthArray, 0));
