@@ -29,6 +29,11 @@ namespace ScreenTransfer
             set { packetCount = value; }
         }
 
+        public int PacketId
+        {
+            get { return packetId; }
+        }
+
         public byte[] PacketData
         {
             get { return packetData; }
@@ -115,7 +120,7 @@ namespace ScreenTransfer
                 // default codeRate of 0 releases after one packet.
                 if (ecc > codeRate)
                 {
-                    InterleavingPacket[] packets = queue.ToArray();
+                    InterleavingPacket[] packets = queue.OrderBy(p => p.PacketId).ToArray();
                     byte[][] data = new byte[packets.Length][];
                     for (int i = 0; i < packets.Length; ++i)
                     {
@@ -152,7 +157,7 @@ namespace ScreenTransfer
     class InterleavingQueueSender
     {
         /// <summary>
-        /// Static, so every sender shares one counter and each constructor resets it to zero.
+        /// Static, so every sender shares one counter and set ids stay unique across senders.
         /// </summary>
         static long nextPacketSetId;
 
@@ -160,8 +165,6 @@ namespace ScreenTransfer
 
         public InterleavingQueueSender()
         {
-            nextPacketSetId = 0;
-            
             packetSets = new SortedList<long, Queue<InterleavingPacket>>();
         }
 
@@ -186,8 +189,7 @@ namespace ScreenTransfer
                 queue.Enqueue(packet);
             }
 
-            // Add throws on a duplicate id, which can happen after another sender resets the
-            // shared counter.
+            // Ids come from the shared counter, which no constructor resets, so each key is new.
             packetSets.Add(nextPacketSetId, queue);
 
             nextPacketSetId++;
