@@ -86,14 +86,20 @@ namespace ScreenTransfer
 		}
 
 		/// <summary>
-		/// Copies stride*height bytes into a new bitmap. This is correct only when this stride
-		/// equals the stride GDI+ picks for the new bitmap.
+		/// Copies the pixels row by row into a new bitmap, so this stride may differ from the
+		/// stride GDI+ picks for the new bitmap.
 		/// </summary>
 		public unsafe Bitmap ToBitmap()
 		{
 			Bitmap bmp = new Bitmap(width, height, format);
 			BitmapData bmpData = bmp.LockBits(new Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.WriteOnly, bmp.PixelFormat);
-			Common.MemCpy(bmpData.Scan0.ToPointer(), scan0.ToPointer(), stride*height);
+			byte* dst = (byte*)bmpData.Scan0.ToPointer();
+			byte* src = (byte*)scan0.ToPointer();
+			int rowBytes = Math.Min(stride, bmpData.Stride);
+			for (int y = 0; y < height; y++)
+			{
+				Common.MemCpy(dst + y*bmpData.Stride, src + y*stride, rowBytes);
+			}
 			bmp.UnlockBits(bmpData);
 			return bmp;
 		}
