@@ -212,6 +212,43 @@ namespace ScreenTransfer
         public void Dispose()
         {
             FreeCombinedData();
+
+            if (captureGraphics1 != null)
+            {
+                captureGraphics1.Dispose();
+            }
+            if (captureGraphics2 != null)
+            {
+                captureGraphics2.Dispose();
+            }
+            if (captureTmpBuffer1 != null)
+            {
+                captureTmpBuffer1.Dispose();
+            }
+            if (captureTmpBuffer2 != null)
+            {
+                captureTmpBuffer2.Dispose();
+            }
+            if (buffer1 != null)
+            {
+                buffer1.Dispose();
+            }
+            if (buffer2 != null)
+            {
+                buffer2.Dispose();
+            }
+            if (captureBuffer != null)
+            {
+                captureBuffer.Dispose();
+            }
+            captureGraphics1 = null;
+            captureGraphics2 = null;
+            captureTmpBuffer1 = null;
+            captureTmpBuffer2 = null;
+            buffer1 = null;
+            buffer2 = null;
+            captureBuffer = null;
+            GC.SuppressFinalize(this);
         }
 
         ~ScreenCapture()
@@ -975,6 +1012,10 @@ namespace ScreenTransfer
                                     + combinedStartPos
                                     * bpp));
 
+                    if (combinedBitmap != null)
+                    {
+                        combinedBitmap.Dispose();
+                    }
                     combinedBitmap
                         = new Bitmap(subSetWidth
                     , combinedWidth
