@@ -875,13 +875,22 @@ namespace ScreenTransfer
             byte[] encodeData = block.Encode();
 
             // Locked on the stream so StopRecord cannot close the file in the middle of a write.
-            lock (mRecordFile)
+            FileStream recordFile = mRecordFile;
+            if (recordFile == null)
             {
+                return;
+            }
+            lock (recordFile)
+            {
+                if (!recordFile.CanWrite)
+                {
+                    return;
+                }
                 // Write into the file
-                mRecordFile.Write(encodeData, 0, encodeData.Length);
+                recordFile.Write(encodeData, 0, encodeData.Length);
                 // Flushed after every block so the recording is usable even if the process ends
                 // without StopRecord.
-                mRecordFile.Flush();
+                recordFile.Flush();
             }
         }
 
