@@ -62,6 +62,7 @@ namespace CallaVio
                 nextSmallImageIndex++;
                 ret = nextSmallImageIndex;
             }
+            ShellInterop.DestroyIcon(info.hIcon);
             return ret;
         }
 
@@ -89,6 +90,7 @@ namespace CallaVio
                 nextLargeImageIndex++;
                 ret = nextLargeImageIndex;
             }
+            ShellInterop.DestroyIcon(info.hIcon);
             return ret;
         }
         
@@ -112,6 +114,7 @@ namespace CallaVio
         public string getFileTypeDescription(string fileName)
         {
             SHFILEINFO info = getFileTypeInfo(true, fileName);
+            ShellInterop.DestroyIcon(info.hIcon);
             return info.szTypeName;
         }
 

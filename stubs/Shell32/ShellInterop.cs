@@ -1,10 +1,11 @@
 // Stand-in for shell32.dll's SHGetFileInfo, which Mono lacks. CallaVio compiles this file in place of
 // its ShellInterop.cs (the DllImport): same class and signature, managed. It answers as the shell does
 // for a file type that no program has registered: the type name is the extension in capitals and
-// " File", the icon a blank one of the asked size.
+// " File", the icon a blank one of the asked size, which DestroyIcon frees.
 using System;
 using System.Drawing;
 using System.IO;
+using System.Runtime.InteropServices;
 
 internal sealed class ShellInterop
 {
@@ -28,5 +29,14 @@ internal sealed class ShellInterop
             }
         }
         return new IntPtr(1);
+    }
+
+    // For user32's DestroyIcon: under Mono the blank icon's handle is a GDI+ image.
+    [DllImport("gdiplus.dll")]
+    private static extern int GdipDisposeImage(IntPtr image);
+
+    public static bool DestroyIcon(IntPtr hIcon)
+    {
+        return GdipDisposeImage(hIcon) == 0;
     }
 }
