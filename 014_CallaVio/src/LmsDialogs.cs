@@ -184,7 +184,7 @@ namespace CallaVio {
                                 // Ο χρήστης δεν έχει δώσει ορθά τα στοιχεία του
                                 MessageHandler.Instance.postErrorCode(LmsDialogsErrorCodes.LmsDialogErrors.LmsInitFailed);
                             }
-                            DialogResult = System.Windows.Forms.DialogResult.OK;
+                            SetDialogResultOK();
                         } else {
                             m_UserLoginOK = true;
                             if (autologin == true) {
@@ -198,7 +198,7 @@ namespace CallaVio {
                         if (autologin == true) {
                             this.Hide();
                         }
-                        DialogResult = System.Windows.Forms.DialogResult.OK;
+                        SetDialogResultOK();
                         MessageHandler.Instance.postMessageCode(LmsDialogsMessageCodes.LmsDialogMessages.ConnectionEstablished);
                     }
                 } else {
@@ -454,6 +454,18 @@ namespace CallaVio {
         private object AsyncLogin(Object parameters)
         {
             return Login();
+        }
+
+        ///<summary>
+        /// Login runs on the background worker: the window's state is set on its own thread.
+        ///</summary>
+        private void SetDialogResultOK()
+        {
+            if (InvokeRequired) {
+                Invoke(new MethodInvoker(SetDialogResultOK));
+            } else {
+                DialogResult = System.Windows.Forms.DialogResult.OK;
+            }
         }
 
         private void BackgroundWorkCompleted(object result)
