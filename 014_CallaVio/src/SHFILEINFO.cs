@@ -9,7 +9,7 @@ namespace CallaVio {
 	public struct SHFILEINFO
 	{
 		public IntPtr hIcon;//icon
-		public IntPtr iIcon;//icondex
+		public int iIcon;//icondex
 		public uint dwAttributes;//SFGAO_ flags
 		[MarshalAs(UnmanagedType.ByValTStr, SizeConst=260)]
 		public string szDisplayName;
