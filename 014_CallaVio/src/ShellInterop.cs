@@ -6,12 +6,12 @@ using IPersistFile = System.Runtime.InteropServices.ComTypes.IPersistFile;
 
 
 /// <summary>
-/// SHGetFileInfo is declared without a CharSet, so the path string is marshalled as ANSI. Callers
+/// SHGetFileInfo is declared with a Unicode CharSet, so the path string is marshalled as UTF-16. Callers
 /// here ignore its return value.
 /// </summary>
 internal sealed class ShellInterop
 {
-    [DllImport("shell32.dll", EntryPoint = "SHGetFileInfo")]
+    [DllImport("shell32.dll", EntryPoint = "SHGetFileInfo", CharSet = CharSet.Unicode)]
     public static extern IntPtr SHGetFileInfo(
             string pszPath,
             uint dwFileAttributes,
@@ -19,4 +19,7 @@ internal sealed class ShellInterop
             uint cbSizeFileInfo,
             uint uFlags
             );
+
+    [DllImport("user32.dll")]
+    public static extern bool DestroyIcon(IntPtr hIcon);
 }
