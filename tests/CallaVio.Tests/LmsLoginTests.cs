@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
+using System.Threading;
 using System.Windows.Forms;
 using Xunit;
 
@@ -62,6 +63,18 @@ namespace CallaVio.Tests
             // The LMS stand-in signs nobody in.
             Assert.Equal(new[] { "LmsInitFailed" }, m_Posted);
             Assert.False(m_Login.UserLoginOK);
+        }
+
+        [Fact]
+        public void OkClosesTheModalWindowOnItsOwnThread()
+        {
+            Fill("ann", "secret", "localhost");
+            int closedOn = 0;
+            m_Login.FormClosing += (sender, e) => closedOn = Thread.CurrentThread.ManagedThreadId;
+            m_Login.Shown += (sender, e) => ((Button)m_Login.Controls["btnOK"]).PerformClick();
+
+            Assert.Equal(DialogResult.OK, m_Login.ShowDialog());
+            Assert.Equal(Thread.CurrentThread.ManagedThreadId, closedOn);
         }
 
         [Fact]
