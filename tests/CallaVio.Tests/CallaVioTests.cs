@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.IO;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
@@ -106,6 +107,28 @@ namespace CallaVio.Tests
         public void FiltersByExtension(int filter, string extension, bool shown)
         {
             Assert.Equal(shown, new FileInfoManager(new ImageList(), new ImageList()).isFilteredFile(filter, extension));
+        }
+    }
+
+    [Collection("Forms")]
+    public class LocalizerTests
+    {
+        [Fact]
+        public void ReadsTheTextsFromTheResourceFolderUnderTheCurrentOne()
+        {
+            Directory.CreateDirectory("lang");
+            File.Copy("resources.resources", Path.Combine("lang", "resources.resources"), true);
+            try
+            {
+                Localizer.Instance.setResourcePath("lang");
+                Assert.True(Localizer.Instance.setLocalCulture(null));
+            }
+            finally
+            {
+                Localizer.Instance.setResourcePath("");
+                Localizer.Instance.setLocalCulture(null);
+                Directory.Delete("lang", true);
+            }
         }
     }
 
