@@ -47,6 +47,20 @@ namespace AsfStream.Tests
         }
 
         [Fact]
+        public void StartWithOverwriteOffRefusesAnExistingFileAndKeepsIt()
+        {
+            string file = Path.Combine(m_Dir, "old.avi");
+            File.WriteAllText(file, "old");
+            AviEncoder avi = Keep(new AviEncoder(0, 0, (AVCodec)AviEncoder.AllVideoCodecs[1], (AVCodec)AviEncoder.AllAudioCodecs[1]));
+            Encoder encoder = Keep(new Encoder(1, 1));
+
+            Assert.False(avi.Start(file, false));
+            Assert.False(encoder.Start(file, false));
+            Assert.False(avi.IsEncoding || encoder.IsEncoding);
+            Assert.Equal("old", File.ReadAllText(file));
+        }
+
+        [Fact]
         public void SettingsFileFallsBackFieldByFieldAndMatchesConnectorsByName()
         {
             File.WriteAllText(Path.Combine(m_Dir, "settings.xml"),
@@ -61,6 +75,17 @@ namespace AsfStream.Tests
             Assert.Equal("Video SVideo", streamer.CurrentVideoInputConnector.Name);
             Assert.Equal(InputConnectorType.Video_SVideo, streamer.CurrentVideoInputConnector.ConnectorType);
             Assert.Same(VideoProfiles.LAN_Low, streamer.CurrentVideoProfile);
+        }
+
+        [Fact]
+        public void EncodersKeepTheTunerChannelWhereTheSettingsFileHoldsTheNotSavedMark()
+        {
+            // -1 is what SaveSettings writes for a device without a tuner.
+            string file = Path.Combine(m_Dir, "settings.xml");
+            File.WriteAllText(file, "<StreamSettings><Channel>-1</Channel><CountryCode>-1</CountryCode><CurrentTVFormat>16</CurrentTVFormat></StreamSettings>");
+
+            Assert.Equal(4, Keep(new Encoder(file, 0)).Channel);
+            Assert.Equal(4, Keep(new AviEncoder(file)).Channel);
         }
 
         [Fact]
