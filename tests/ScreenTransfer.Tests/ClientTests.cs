@@ -154,6 +154,15 @@ namespace ScreenTransfer.Tests
         }
 
         [Fact]
+        public void StartsAgainAfterStop()
+        {
+            mClient.Stop();
+            mClient.Start("127.0.0.1", "127.0.0.1", false, new Dictionary<short, string>(), mView);
+            mSender.Paint(Color.Red, Color.Blue);
+            Assert.True(Shows(Color.Red, Color.Blue));
+        }
+
+        [Fact]
         public void GapInTheReliableStreamAsksForAFullUpdate()
         {
             mSender.Paint(Color.Red, Color.Blue);

@@ -59,6 +59,16 @@ namespace ScreenTransfer.Tests
 
     public class CodecTests
     {
+        private static Bitmap Filled(int aWidth, int aHeight, Color aColor)
+        {
+            Bitmap bitmap = new Bitmap(aWidth, aHeight, PixelFormat.Format32bppRgb);
+            using (Graphics g = Graphics.FromImage(bitmap))
+            {
+                g.Clear(aColor);
+            }
+            return bitmap;
+        }
+
         [Fact]
         public void DrawChangesScalesHalfSizeBlocksIntoPlace()
         {
@@ -75,6 +85,32 @@ namespace ScreenTransfer.Tests
             Bitmap result = screen.ToBitmap();
             Assert.Equal(Color.Red.ToArgb(), result.GetPixel(63, 31).ToArgb());
             Assert.Equal(Color.Blue.ToArgb(), result.GetPixel(32, 63).ToArgb());
+        }
+
+        [Fact]
+        public void EqualSizeCopyStopsAtTheSourcesRightEdge()
+        {
+            // A cursor background at the screen's right edge: 10 of its 32 columns lie on the screen.
+            RawBitmap screen = new RawBitmap(Filled(40, 40, Color.Red));
+            RawBitmap background = new RawBitmap(Filled(32, 32, Color.Lime));
+            BitmapTools.CopyAndResizeBitmap(screen, new Rectangle(30, 0, 32, 32), background, new Rectangle(0, 0, 32, 32));
+
+            Bitmap result = background.ToBitmap();
+            Assert.Equal(Color.Red.ToArgb(), result.GetPixel(9, 0).ToArgb());
+            Assert.Equal(Color.Lime.ToArgb(), result.GetPixel(10, 0).ToArgb());
+        }
+
+        [Fact]
+        public void BilinearHalvingKeepsEachPixelInPlace()
+        {
+            Bitmap source = Filled(4, 2, Color.Blue);
+            using (Graphics g = Graphics.FromImage(source))
+            {
+                g.FillRectangle(Brushes.Red, 0, 0, 1, 2);
+            }
+            RawBitmap half = new RawBitmap(2, 1, PixelFormat.Format32bppRgb);
+            BitmapTools.ResizeBitmapBilinear(source, half);
+            Assert.Equal(Color.Red.ToArgb(), half.ToBitmap().GetPixel(0, 0).ToArgb());
         }
 
         [Fact]
