@@ -1,6 +1,9 @@
 using System.Collections;
 using System.IO;
 using System.Runtime.Serialization.Formatters.Binary;
+using System.Threading;
+using System.Windows.Forms;
+using Microsoft.Win32;
 using NFrameList;
 using NSessionInformation;
 using WebBrowserInterface;
@@ -102,6 +105,44 @@ namespace TeacherBrowser.Tests
 
             Type("example.org");
             Assert.Equal(1, session.GetFrameList().Count());
+        }
+
+        [Fact]
+        public void AFollowedPageThatOutlastsTheBrowseTimeoutIsStoppedAndItsFramesSentOnTheBrowsersThread()
+        {
+            const string Key = @"SOFTWARE\Pridelio\Shared Components\Browser Control";
+            using (RegistryKey key = Registry.LocalMachine.CreateSubKey(Key))
+                key.SetValue("BrowseTimeout", "100");
+            CSessionInformation session;
+            try
+            {
+                session = Start();
+            }
+            finally
+            {
+                using (RegistryKey key = Registry.LocalMachine.OpenSubKey(Key, true))
+                    key.DeleteValue("BrowseTimeout");
+            }
+            Type("a.example");
+            Click("ToolBarButtonsFollowButton");
+            Sent();
+            // Windows Forms' own check makes a control touched from the timeout's thread throw.
+            Control.CheckForIllegalCrossThreadCalls = true;
+            try
+            {
+                Type("b.example", false);
+                // The page never finishes loading: the stand-in's load timer is stopped.
+                ((System.Windows.Forms.Timer)typeof(WebBrowserInterfaceForm).GetField("m_LoadTimer", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(session.GetBrowser())).Stop();
+                Thread.Sleep(500);
+                Pump();
+            }
+            finally
+            {
+                Control.CheckForIllegalCrossThreadCalls = false;
+            }
+
+            Assert.Equal(new[] { "Message 14 to classroom 1, session 2: CLEARFRAMES=1 | CREATEFRAME=_MyMainFrame_|http://b.example/|| | LOADFRAMES=1 | SESSIONNUM=2" }, Sent());
+            Assert.Equal(WebBrowserReadyState.Interactive, session.GetBrowser().ReadyState);
         }
     }
 }
