@@ -15,8 +15,7 @@ namespace CallaVio
             // assigned back to take effect.
             Image img = imgList.Images[index];
             ((Bitmap)img).MakeTransparent(transp);
-            Bitmap bmp = (Bitmap)img;
-            imgList.Images[index] = bmp;
+            imgList.Images[index] = img;
         }
     }
 }
