@@ -54,8 +54,7 @@ namespace CallaVio {
 				m_cultinfo = cult;
 				// Localizer gets instantiated statically before having the Environment.CurrentDirectory local path set,
 				// so this way use Directory.GetCurrentDirectory().
-				string ss1 = m_strlocalResource;
-				rm = ResourceManager.CreateFileBasedResourceManager(ss1, Path.Combine(Directory.GetCurrentDirectory(), m_strtemppath.TrimStart('\\', '/')), null);		
+				rm = ResourceManager.CreateFileBasedResourceManager(m_strlocalResource, Path.Combine(Directory.GetCurrentDirectory(), m_strtemppath.TrimStart('\\', '/')), null);		
 				if (rm.GetString("login_title").CompareTo(string.Empty) == 0) {
 					blnRet = false;	
 				} else {
