@@ -21,8 +21,8 @@ namespace AsfStream
     public void Dispose()
     {
       if (this.Moniker != null)
-        DShowNET.DsCom.ReleaseComObject((object) this.Moniker);
-      this.Moniker = (IMoniker) null;
+        DShowNET.DsCom.ReleaseComObject(this.Moniker);
+      this.Moniker = null;
     }
   }
 }

@@ -19,7 +19,7 @@ namespace AsfStream
       {
         StringBuilder buf = new StringBuilder(1000, 1000);
         DsError.AMGetErrorText(hr, buf, 1000);
-        throw new DeviceInUseException("Selected capture device is used by another program.", new Exception("DirectShow Error: " + ((object) buf).ToString()));
+        throw new DeviceInUseException("Selected capture device is used by another program.", new Exception("DirectShow Error: " + buf.ToString()));
       }
       else
       {
@@ -28,7 +28,7 @@ namespace AsfStream
         {
           StringBuilder buf = new StringBuilder(1000, 1000);
           DsError.AMGetErrorText(hr, buf, 1000);
-          throw new NotSupportedException("DirectShow Error: " + ((object) buf).ToString());
+          throw new NotSupportedException("DirectShow Error: " + buf.ToString());
         }
       }
     }
