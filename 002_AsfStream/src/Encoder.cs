@@ -800,8 +800,7 @@ namespace AsfStream
 			{
 				if(previewWindow==null) return;
 
-				int rv=value;
-				previewWindow.put_Left(rv);
+				previewWindow.put_Left(value);
 			}
 		}
 
@@ -819,8 +818,7 @@ namespace AsfStream
 			{
 				if(previewWindow==null) return;
 
-				int rv=value;
-				previewWindow.put_Top(rv);
+				previewWindow.put_Top(value);
 			}
 		}
 
@@ -838,8 +836,7 @@ namespace AsfStream
 			{
 				if(previewWindow==null) return;
 
-				int rv=value;
-				previewWindow.put_Width(rv);
+				previewWindow.put_Width(value);
 			}
 		}
 
@@ -857,8 +854,7 @@ namespace AsfStream
 			{
 				if(previewWindow==null) return;
 
-				int rv=value;
-				previewWindow.put_Height(rv);
+				previewWindow.put_Height(value);
 			}
 		}
 

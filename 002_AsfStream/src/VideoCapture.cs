@@ -1177,11 +1177,10 @@ namespace AsfStream
 				Guid iid = typeof(IAMTVTuner).GUID;
 				capGraph.FindInterface(category, mediaType, capFilter, ref iid, out obj);
 				IAMTVTuner iamTv = (IAMTVTuner) obj;
-				int country = value;
 				// Without a tuner, nothing happens, and a failing put is not reported.
 				if(iamTv != null)
 				{
-					hr = iamTv.put_CountryCode(country);
+					hr = iamTv.put_CountryCode(value);
 				}
 			}
 		}
@@ -1217,10 +1216,9 @@ namespace AsfStream
 				Guid iid = typeof(IAMTVTuner).GUID;
 				capGraph.FindInterface(category, mediaType, capFilter, ref iid, out obj);
 				IAMTVTuner iamTv = (IAMTVTuner) obj;
-				int lVal = value;
 				if(iamTv != null)
 				{
-					hr = iamTv.put_Channel(lVal, AMTunerSubChannel.Default, AMTunerSubChannel.Default);
+					hr = iamTv.put_Channel(value, AMTunerSubChannel.Default, AMTunerSubChannel.Default);
 				}
 				// Unlike CountryCode, a failed channel change throws. With no tuner, hr stays 0
 				// and nothing happens.
