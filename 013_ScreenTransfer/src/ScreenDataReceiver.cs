@@ -920,16 +920,16 @@ namespace ScreenTransfer
                 retLen = mRecordFile.Read(tmpBuffer, RecordBlock.HeaderLen, dataLength);
                 if(retLen != 0)
                 {
-                    int readStep = 0;
                     int timeStamp = 0;
+                    int length = 0;
                     data = new byte[dataLength];
                     // decode data and timestamp
-                    RecordBlock.Decode(tmpBuffer, 0, dataLength + RecordBlock.HeaderLen, ref readStep, ref data, ref timeStamp);
+                    RecordBlock.Decode(tmpBuffer, 0, dataLength + RecordBlock.HeaderLen, ref timeStamp, ref data, ref length);
 
                     // Wait until the block's recorded time has elapsed
-                    if (readStep > (DateTime.Now - mRecordStartTime).TotalMilliseconds)
+                    if (timeStamp > (DateTime.Now - mRecordStartTime).TotalMilliseconds)
                     {
-                        Thread.Sleep(readStep - (int)(DateTime.Now - mRecordStartTime).TotalMilliseconds);
+                        Thread.Sleep(timeStamp - (int)(DateTime.Now - mRecordStartTime).TotalMilliseconds);
                     }
                 }
             }
