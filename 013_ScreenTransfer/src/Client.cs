@@ -655,7 +655,6 @@ namespace ScreenTransfer
 
         private void DrawProc()
         {
-            List<DecompressedUpdateSet> syncRoot;
             DecompressedUpdateSet set;
             bool sync;
             this.mFrameTime = new Stopwatch();
@@ -672,7 +671,7 @@ namespace ScreenTransfer
                     }
                     while (this.mRunDraw)
                     {
-                        lock (syncRoot = this.mCompleteSets)
+                        lock (this.mCompleteSets)
                         {
                             if (this.mCompleteSets.Count == 0)
                             {
@@ -728,8 +727,7 @@ namespace ScreenTransfer
         private bool CheckSync()
         {
             int count;
-            List<DecompressedUpdateSet> syncRoot;
-            lock (syncRoot = this.mCompleteSets)
+            lock (this.mCompleteSets)
             {
                 count = this.mCompleteSets.Count;
             }
@@ -778,13 +776,11 @@ namespace ScreenTransfer
 
         private void RestartStream()
         {
-            List<DecompressedUpdateSet> syncRoot;
-            lock (syncRoot = this.mCompleteSets)
+            lock (this.mCompleteSets)
             {
                 this.mCompleteSets.Clear();
             }
-            SortedList<int, DecompressedUpdateSet> list2;
-            lock (list2 = this.mIncompleteSets)
+            lock (this.mIncompleteSets)
             {
                 this.mIncompleteSets.Clear();
             }
@@ -945,8 +941,7 @@ namespace ScreenTransfer
                 }
                 if (updateEnded)
                 {
-                    List<DecompressedUpdateSet> syncRoot;
-                    lock (syncRoot = this.mCompleteSets)
+                    lock (this.mCompleteSets)
                     {
                         if (this.mScreenBroken && fullUpdate)
                         {
