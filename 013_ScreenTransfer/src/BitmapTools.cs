@@ -329,29 +329,29 @@ namespace ScreenTransfer
                 IntPtr destScan0 = dstBitmap.Scan0;
                 IntPtr originalScan0 = srcBitmap.Scan0;
                 int bytesPerPixel = BitmapTools.GetBytesPerPixel(srcBitmap.PixelFormat);
-                void* pointer = destScan0.ToPointer();
-                void* voidPtr2 = originalScan0.ToPointer();
-                byte* numPtr = (byte*) (((byte*) pointer) +
+                void* dstPointer = destScan0.ToPointer();
+                void* srcPointer = originalScan0.ToPointer();
+                byte* dstBits = (byte*) (((byte*) dstPointer) +
                                         ((dstRect.Y*dstBitmap.Stride) + (dstRect.X*bytesPerPixel)));
-                byte* numPtr2 = (byte*) (((byte*) voidPtr2) +
+                byte* srcBits = (byte*) (((byte*) srcPointer) +
                                          ((srcRect.Y*srcBitmap.Stride) + (srcRect.X*bytesPerPixel)));
                 for (int i = 0; i < srcRect.Height; i++)
                 {
-                    byte* numPtr3 = (byte*) (numPtr2 + (i*srcBitmap.Stride));
-                    byte* numPtr4 = (byte*) (numPtr + (i*dstBitmap.Stride));
+                    byte* srcPixel = (byte*) (srcBits + (i*srcBitmap.Stride));
+                    byte* dstPixel = (byte*) (dstBits + (i*dstBitmap.Stride));
                     for (int j = 0; j < srcRect.Width; j++)
                     {
-                        double num4 = ((byte*) (numPtr3 + 3))[0]/255.0;
+                        double alpha = ((byte*) (srcPixel + 3))[0]/255.0;
                         for (int k = 0; k < 3; k++)
                         {
                             // The result is truncated, not rounded, so a half-transparent blend of
                             // 255 over 0 gives 127.
-                            numPtr4[0] = (byte) ((numPtr4[0]*(1.0 - num4)) + (numPtr3[0]*num4));
-                            numPtr4++;
-                            numPtr3++;
+                            dstPixel[0] = (byte) ((dstPixel[0]*(1.0 - alpha)) + (srcPixel[0]*alpha));
+                            dstPixel++;
+                            srcPixel++;
                         }
-                        numPtr3++;
-                        numPtr4 += 1;
+                        srcPixel++;
+                        dstPixel += 1;
                     }
                 }
             }
@@ -549,14 +549,14 @@ namespace ScreenTransfer
             int maxH = h*dstStride;
 
             int srcIncrement = (srcStride)*2;
-            for (int num = 0, num3 = 0; num < maxH; num += dstStride, num3 += srcIncrement)
+            for (int dstRow = 0, srcRow = 0; dstRow < maxH; dstRow += dstStride, srcRow += srcIncrement)
             {
-                int num2 = 0;
+                int x = 0;
                 int src = 0;
-                while (num2 < w)
+                while (x < w)
                 {
-                    dstBPtr[num + num2] = srcBPtr[num3 + src];
-                    num2++;
+                    dstBPtr[dstRow + x] = srcBPtr[srcRow + src];
+                    x++;
                     src += 2;
                 }
             }
