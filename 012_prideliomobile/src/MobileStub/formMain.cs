@@ -238,12 +238,12 @@ namespace MobileStub
                                 usrProfile = r2.data.profiles[0];
                                 this.lblUser.Text = usrProfile.name +" - "+ usrProfile.schoolName;
                                 this.mainMenu.Text = usrProfile.name;
-                                pnlTeacher.Visible = usrProfile.type == 2;
-                                pnlStudento.Visible = usrProfile.type == 1;
+                                pnlTeacher.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeStudent;
+                                pnlStudento.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeTeacher;
                                 // Type 2 shows the panel with cbClasses and type 1 the tabbed
                                 // panel. Types 0 and 3 show the "cannot be used" message. Other
                                 // values leave every panel hidden.
-                                pnlConnectionError.Visible = usrProfile.type == 0 || usrProfile.type == 3;
+                                pnlConnectionError.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeShoolAdmin || usrProfile.type == pridelio.mobile.JSONConstants.typeSysAdmin;
                                 ShowStatus("Welcome, " + usrProfile.name + " ...");
 
                                 // login success; go directly to classes
@@ -264,9 +264,9 @@ namespace MobileStub
                                     comms.userProfile = usrProfile;
                                     this.lblUser.Text = usrProfile.name + " - " + usrProfile.schoolName;
                                     this.mainMenu.Text = usrProfile.name;
-                                    pnlTeacher.Visible = usrProfile.type == 2;
-                                    pnlStudento.Visible = usrProfile.type == 1;
-                                    pnlConnectionError.Visible = usrProfile.type == 0 || usrProfile.type == 3;
+                                    pnlTeacher.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeStudent;
+                                    pnlStudento.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeTeacher;
+                                    pnlConnectionError.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeShoolAdmin || usrProfile.type == pridelio.mobile.JSONConstants.typeSysAdmin;
                                     ShowStatus("Welcome, " + usrProfile.name + " ...");
 
                                     // login success; go directly to classes
@@ -308,7 +308,7 @@ namespace MobileStub
                 if (resp.data != null)
                 {
                     // active and finished  if we are a teacher, active only if we are a student
-                    if (profileType == 2) // if we are a professor
+                    if (profileType == pridelio.mobile.JSONConstants.typeStudent) // if we are a student
                     {
                         // Profile type 2 only fills the cbClasses combo on the teacher panel.
                         // lvClass and cbLessonsClass stay empty for this type.
@@ -364,11 +364,11 @@ namespace MobileStub
             // cbResultsLesson.
             switch (profileType)
             { 
-                case 1:
+                case pridelio.mobile.JSONConstants.typeTeacher:
                     resp = comms.ClassLessonsTeacher(classid);
                     break;
                     
-                case 2:
+                case pridelio.mobile.JSONConstants.typeStudent:
                     resp = comms.ClassLessonsStudent(classid);
                     break;
                     
@@ -378,7 +378,7 @@ namespace MobileStub
             }
             if (resp != null && resp.data != null)
             {
-                if (profileType == 2)
+                if (profileType == pridelio.mobile.JSONConstants.typeStudent)
                 {
                     // lesson list with progress per lesson
                     string date;
@@ -390,12 +390,12 @@ namespace MobileStub
                         // greater than 0 shows the sync date without the "Corrig" prefix. Any
                         // status outside 0 to 4 leaves the date null, so the column is blank.
                         date = null;
-                        if (l.status == 0) {
+                        if (l.status == pridelio.mobile.JSONConstants.statusNew) {
                             dd = (( l.dateCreated > 0 ) ? pridelio.mobile.MobileTool.ConvertJavaDate( l.dateCreated ) : DateTime.MinValue );
                             date = (l.dateCreated <= 0 ? string.Empty : dd.ToString());
                         }
 
-                        if (l.status == 1)
+                        if (l.status == pridelio.mobile.JSONConstants.statusInProgress)
                         {
                             // A review date takes precedence over the last sync date.
                             // DateTime.MinValue is only a placeholder, and the text below never
@@ -404,7 +404,7 @@ namespace MobileStub
                             date = (l.reviewDate <= 0 ? (l.lastSyncedDate <= 0 ? string.Empty : dd.ToString()) : "Corrig le " + dd.ToString());
                         }
 
-                        if (l.status == 2)
+                        if (l.status == pridelio.mobile.JSONConstants.statusCompleted)
                         {
                             dd = (( l.completedDate > 0 ) ? pridelio.mobile.MobileTool.ConvertJavaDate( l.completedDate ) : DateTime.MinValue );
                             // A completed lesson with no completion date shows "Aucune" rather
@@ -412,13 +412,13 @@ namespace MobileStub
                             date = (l.completedDate <= 0 ? "Aucune" : dd.ToString());
                         }
 
-                        if (l.status == 3)
+                        if (l.status == pridelio.mobile.JSONConstants.statusInReview)
                         {
                             dd = (( l.completedDate > 0 ) ? pridelio.mobile.MobileTool.ConvertJavaDate( l.completedDate ) : DateTime.MinValue );
                             date = (l.completedDate <= 0 ? string.Empty : "Termin le " + dd.ToString());
                         }
                         
-                        if (l.status == 4)
+                        if (l.status == pridelio.mobile.JSONConstants.statusReviewed)
                         {
                             dd = (( l.reviewDate > 0 ) ? pridelio.mobile.MobileTool.ConvertJavaDate( l.reviewDate ) : DateTime.MinValue );
                             date = (l.reviewDate <= 0 ? string.Empty : dd.ToString());
