@@ -24,7 +24,7 @@ namespace MobileStub
             this.pnlLeft = new System.Windows.Forms.Panel();
             this.btLogout = new System.Windows.Forms.Button();
             this.lblUser = new System.Windows.Forms.Label();
-            this.pnlStudento = new System.Windows.Forms.Panel();
+            this.pnlTeacher = new System.Windows.Forms.Panel();
             this.tabMain = new System.Windows.Forms.TabControl();
             this.tabClasses = new System.Windows.Forms.TabPage();
             this.btDownloadLesson = new System.Windows.Forms.Button();
@@ -62,7 +62,7 @@ namespace MobileStub
             this.menuProfileInfo = new System.Windows.Forms.ToolStripMenuItem();
             this.menuSeparator = new System.Windows.Forms.ToolStripSeparator();
             this.menuLogout = new System.Windows.Forms.ToolStripMenuItem();
-            this.pnlTeacher = new System.Windows.Forms.Panel();
+            this.pnlStudent = new System.Windows.Forms.Panel();
             this.btAddClass = new System.Windows.Forms.Button();
             this.btMarkWorkComplete = new System.Windows.Forms.Button();
             this.btSubmitWork = new System.Windows.Forms.Button();
@@ -85,13 +85,13 @@ namespace MobileStub
             this.pnlConnectionError = new System.Windows.Forms.Panel();
             this.lblConnectionError = new System.Windows.Forms.Label();
             this.statusBar.SuspendLayout();
-            this.pnlStudento.SuspendLayout();
+            this.pnlTeacher.SuspendLayout();
             this.tabMain.SuspendLayout();
             this.tabClasses.SuspendLayout();
             this.tabResults.SuspendLayout();
             this.pnlTop.SuspendLayout();
             this.menuStripMain.SuspendLayout();
-            this.pnlTeacher.SuspendLayout();
+            this.pnlStudent.SuspendLayout();
             this.pnlConnectionError.SuspendLayout();
             this.SuspendLayout();
             // 
@@ -148,16 +148,16 @@ namespace MobileStub
             this.lblUser.Text = "Aucune";
             this.lblUser.Visible = false;
             // 
-            // pnlStudento
+            // pnlTeacher
             // 
-            this.pnlStudento.BackColor = System.Drawing.Color.White;
-            this.pnlStudento.Controls.Add(this.tabMain);
-            this.pnlStudento.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.pnlStudento.Location = new System.Drawing.Point(10, 46);
-            this.pnlStudento.Name = "pnlStudento";
-            this.pnlStudento.Size = new System.Drawing.Size(858, 500);
-            this.pnlStudento.TabIndex = 2;
-            this.pnlStudento.Visible = false;
+            this.pnlTeacher.BackColor = System.Drawing.Color.White;
+            this.pnlTeacher.Controls.Add(this.tabMain);
+            this.pnlTeacher.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.pnlTeacher.Location = new System.Drawing.Point(10, 46);
+            this.pnlTeacher.Name = "pnlTeacher";
+            this.pnlTeacher.Size = new System.Drawing.Size(858, 500);
+            this.pnlTeacher.TabIndex = 2;
+            this.pnlTeacher.Visible = false;
             // 
             // tabMain
             // 
@@ -554,29 +554,29 @@ namespace MobileStub
             this.menuLogout.Text = "Logout";
             this.menuLogout.Click += new System.EventHandler(this.menuLogout_Click);
             // 
-            // pnlTeacher
+            // pnlStudent
             // 
-            this.pnlTeacher.BackColor = System.Drawing.Color.White;
-            this.pnlTeacher.Controls.Add(this.btAddClass);
-            this.pnlTeacher.Controls.Add(this.btMarkWorkComplete);
-            this.pnlTeacher.Controls.Add(this.btSubmitWork);
-            this.pnlTeacher.Controls.Add(this.btDownloadWork);
-            this.pnlTeacher.Controls.Add(this.lblClassLessons);
-            this.pnlTeacher.Controls.Add(this.lblDatesCaption);
-            this.pnlTeacher.Controls.Add(this.lblTeacherCaption);
-            this.pnlTeacher.Controls.Add(this.lblClassDates);
-            this.pnlTeacher.Controls.Add(this.lblClassTeacher);
-            this.pnlTeacher.Controls.Add(this.lblClassDescription);
-            this.pnlTeacher.Controls.Add(this.lblClassTitle);
-            this.pnlTeacher.Controls.Add(this.lblClassCaption);
-            this.pnlTeacher.Controls.Add(this.lvResults);
-            this.pnlTeacher.Controls.Add(this.cbClasses);
-            this.pnlTeacher.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.pnlTeacher.Location = new System.Drawing.Point(10, 46);
-            this.pnlTeacher.Name = "pnlTeacher";
-            this.pnlTeacher.Size = new System.Drawing.Size(858, 500);
-            this.pnlTeacher.TabIndex = 4;
-            this.pnlTeacher.Visible = false;
+            this.pnlStudent.BackColor = System.Drawing.Color.White;
+            this.pnlStudent.Controls.Add(this.btAddClass);
+            this.pnlStudent.Controls.Add(this.btMarkWorkComplete);
+            this.pnlStudent.Controls.Add(this.btSubmitWork);
+            this.pnlStudent.Controls.Add(this.btDownloadWork);
+            this.pnlStudent.Controls.Add(this.lblClassLessons);
+            this.pnlStudent.Controls.Add(this.lblDatesCaption);
+            this.pnlStudent.Controls.Add(this.lblTeacherCaption);
+            this.pnlStudent.Controls.Add(this.lblClassDates);
+            this.pnlStudent.Controls.Add(this.lblClassTeacher);
+            this.pnlStudent.Controls.Add(this.lblClassDescription);
+            this.pnlStudent.Controls.Add(this.lblClassTitle);
+            this.pnlStudent.Controls.Add(this.lblClassCaption);
+            this.pnlStudent.Controls.Add(this.lvResults);
+            this.pnlStudent.Controls.Add(this.cbClasses);
+            this.pnlStudent.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.pnlStudent.Location = new System.Drawing.Point(10, 46);
+            this.pnlStudent.Name = "pnlStudent";
+            this.pnlStudent.Size = new System.Drawing.Size(858, 500);
+            this.pnlStudent.TabIndex = 4;
+            this.pnlStudent.Visible = false;
             // 
             // btAddClass
             // 
@@ -795,8 +795,8 @@ namespace MobileStub
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi;
             this.BackColor = System.Drawing.Color.White;
             this.ClientSize = new System.Drawing.Size(878, 568);
+            this.Controls.Add(this.pnlStudent);
             this.Controls.Add(this.pnlTeacher);
-            this.Controls.Add(this.pnlStudento);
             this.Controls.Add(this.pnlConnectionError);
             this.Controls.Add(this.pnlLeft);
             this.Controls.Add(this.pnlRight);
@@ -808,7 +808,7 @@ namespace MobileStub
             this.Text = "Mobile";
             this.statusBar.ResumeLayout(false);
             this.statusBar.PerformLayout();
-            this.pnlStudento.ResumeLayout(false);
+            this.pnlTeacher.ResumeLayout(false);
             this.tabMain.ResumeLayout(false);
             this.tabClasses.ResumeLayout(false);
             this.tabClasses.PerformLayout();
@@ -818,8 +818,8 @@ namespace MobileStub
             this.pnlTop.PerformLayout();
             this.menuStripMain.ResumeLayout(false);
             this.menuStripMain.PerformLayout();
-            this.pnlTeacher.ResumeLayout(false);
-            this.pnlTeacher.PerformLayout();
+            this.pnlStudent.ResumeLayout(false);
+            this.pnlStudent.PerformLayout();
             this.pnlConnectionError.ResumeLayout(false);
             this.ResumeLayout(false);
             this.PerformLayout();
@@ -830,9 +830,9 @@ namespace MobileStub
 
         private System.Windows.Forms.StatusStrip statusBar;
         private System.Windows.Forms.Panel pnlLeft;
-        private System.Windows.Forms.Panel pnlStudento;
-        private System.Windows.Forms.Panel pnlTop;
         private System.Windows.Forms.Panel pnlTeacher;
+        private System.Windows.Forms.Panel pnlTop;
+        private System.Windows.Forms.Panel pnlStudent;
         private System.Windows.Forms.Label lblUser;
         private System.Windows.Forms.Button btLogout;
         private System.Windows.Forms.TabControl tabMain;

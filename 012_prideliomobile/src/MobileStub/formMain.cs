@@ -238,8 +238,8 @@ namespace MobileStub
                                 usrProfile = r2.data.profiles[0];
                                 this.lblUser.Text = usrProfile.name +" - "+ usrProfile.schoolName;
                                 this.mainMenu.Text = usrProfile.name;
-                                pnlTeacher.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeStudent;
-                                pnlStudento.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeTeacher;
+                                pnlStudent.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeStudent;
+                                pnlTeacher.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeTeacher;
                                 // Type 2 shows the panel with cbClasses and type 1 the tabbed
                                 // panel. Types 0 and 3 show the "cannot be used" message. Other
                                 // values leave every panel hidden.
@@ -264,8 +264,8 @@ namespace MobileStub
                                     comms.userProfile = usrProfile;
                                     this.lblUser.Text = usrProfile.name + " - " + usrProfile.schoolName;
                                     this.mainMenu.Text = usrProfile.name;
-                                    pnlTeacher.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeStudent;
-                                    pnlStudento.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeTeacher;
+                                    pnlStudent.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeStudent;
+                                    pnlTeacher.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeTeacher;
                                     pnlConnectionError.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeShoolAdmin || usrProfile.type == pridelio.mobile.JSONConstants.typeSysAdmin;
                                     ShowStatus("Welcome, " + usrProfile.name + " ...");
 
@@ -294,8 +294,8 @@ namespace MobileStub
         private void Logout()
         {
             comms.Logout();
+            pnlStudent.Visible = false;
             pnlTeacher.Visible = false;
-            pnlStudento.Visible = false;
             pnlConnectionError.Visible = false;
         }
 
@@ -310,7 +310,7 @@ namespace MobileStub
                     // active and finished  if we are a teacher, active only if we are a student
                     if (profileType == pridelio.mobile.JSONConstants.typeStudent) // if we are a student
                     {
-                        // Profile type 2 only fills the cbClasses combo on the teacher panel.
+                        // Profile type 2 only fills the cbClasses combo on the student panel.
                         // lvClass and cbLessonsClass stay empty for this type.
                         foreach (pridelio.mobile.JSONClass c in resp.data)
                             this.cbClasses.Items.Add(new myListBoxItem(c.title, c));
