@@ -448,10 +448,10 @@ namespace MobileStub
             }
         }
 
-        private void PopulateLessonResults(int lessonID)
+        private void PopulateLessonResults(int classId)
         {
             // get students' results for the lesson
-            pridelio.mobile.JSONClassStudentsResponse resp = comms.ClassStudents(lessonID);
+            pridelio.mobile.JSONClassStudentsResponse resp = comms.ClassStudents(classId);
             if (resp != null)
             {
                 if (resp.data != null)
@@ -702,11 +702,11 @@ namespace MobileStub
 
         }
 
-        private void PopulateLessonStudents(int lid)
+        private void PopulateLessonStudents(int cid)
         {
             // PopulateLessonResults appends one row per student, so the list must be empty first.
             lbResults.Items.Clear();
-            PopulateLessonResults(lid);
+            PopulateLessonResults(cid);
         }
 
         private void btDeleteLesson_Click(object sender, EventArgs e)
