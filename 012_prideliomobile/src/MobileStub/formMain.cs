@@ -733,13 +733,12 @@ namespace MobileStub
 
         private void tabMain_Selected(object sender, TabControlEventArgs e)
         {
-            int wid = e.TabPageIndex;
-            switch (wid)
+            switch (e.TabPageIndex)
             {
                 case 0:  // first tab
                     break;
 
-                case 1:  // second bmain
+                case 1:  // second tab
                     // first pass - update content
                     e.TabPage.Refresh();
 
