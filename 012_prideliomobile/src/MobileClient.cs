@@ -191,8 +191,7 @@ namespace pridelio.mobile
             if (userLogin == string.Empty)
                 return null;
 
-            string e = HashPassword(password);
-            string[] parms = new string[] { Constants.Login, userLogin, deviceId, e };
+            string[] parms = new string[] { Constants.Login, userLogin, deviceId, HashPassword(password) };
 
             string jsonResponse = HttpGet(string.Format("{0}LOGIN={1}&DEVICEID={2}&PASSWORD={3}", parms));
             if (jsonResponse == null)
@@ -745,9 +744,9 @@ namespace pridelio.mobile
             clas.endDate = endDate;
             clas.deleteProgress = false;
             clas.teacher.id = userProfile.id;
-            string e = JsonConvert.SerializeObject(clas);
+            string jsonRequest = JsonConvert.SerializeObject(clas);
 
-            string jsonResponse = HttpRequest(Constants.ClassCreate, MyHttpMethod.Put, e);
+            string jsonResponse = HttpRequest(Constants.ClassCreate, MyHttpMethod.Put, jsonRequest);
             if (jsonResponse == null)
                 return null;
             JSONClassUpdateResponse response = JsonConvert.DeserializeObject<JSONClassUpdateResponse>(jsonResponse);
@@ -797,12 +796,10 @@ namespace pridelio.mobile
 
         public JSONSimpleResponse RegisterStudent(string userName, string userLogin, string password, string deviceId)
         {
-            string e = HashPassword(password);
-
             JSONSignUpRequest request = new JSONSignUpRequest();
             request.name = userName;
             request.login = userLogin;
-            request.password = e;
+            request.password = HashPassword(password);
             request.deviceId = deviceId;
             string jsonRequest = JsonConvert.SerializeObject(request);
 
@@ -816,12 +813,10 @@ namespace pridelio.mobile
 
         public JSONSimpleResponse RegisterTeacher(string userName, string userLogin, string password, string activationCode, string deviceId)
         {
-            string e = HashPassword(password);
-
             JSONSignUpRequest request = new JSONSignUpRequest();
             request.name = userName;
             request.login = userLogin;
-            request.password = e;
+            request.password = HashPassword(password);
             request.deviceId = deviceId;
             string jsonRequest = JsonConvert.SerializeObject(request);
 
