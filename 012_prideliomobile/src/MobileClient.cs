@@ -533,7 +533,7 @@ namespace pridelio.mobile
             finally
             {
                 if (requestStream != null)
-                    ((IDisposable)requestStream).Dispose();
+                    requestStream.Dispose();
             }
 
             lessonResponse = lessonRequest.GetResponse() as HttpWebResponse;
