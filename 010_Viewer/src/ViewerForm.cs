@@ -506,7 +506,6 @@ namespace Viewer
 					{
 						// The item's text is the file name.
 						fileName = Path.Combine(this.watcherPath, this.listViewFiles.SelectedItems[i].Text);
-						Process aProcess = new Process();
 						if(File.Exists(fileName))
 						{
 							string quote = "\"";
@@ -680,13 +679,11 @@ namespace Viewer
 					string fileName = null;
 					string sourceFilePath = null;
 					string destinationFilePath = null;
-					string[] sourceFiles = null;
 					FolderBrowserDialog dialog = new FolderBrowserDialog();
 					dialog.RootFolder = Environment.SpecialFolder.MyComputer;
 					dialog.Description = DIALOG_COPY_SELECT_FOLDER;
 					if(dialog.ShowDialog() == DialogResult.OK)
 					{
-						sourceFiles = new string[this.listViewFiles.SelectedItems.Count];
 						for(int i=0; i < this.listViewFiles.SelectedItems.Count; i++)
 						{
 							fileName = this.listViewFiles.SelectedItems[i].Text;
@@ -720,13 +717,11 @@ namespace Viewer
 					string fileName = null;
 					string sourceFilePath = null;
 					string destinationFilePath = null;
-					string[] sourceFiles = null;
 					FolderBrowserDialog dialog = new FolderBrowserDialog();
 					dialog.RootFolder = Environment.SpecialFolder.MyComputer;
 					dialog.Description = DIALOG_CUT_SELECT_FOLDER;
 					if(dialog.ShowDialog() == DialogResult.OK)
 					{
-						sourceFiles = new string[this.listViewFiles.SelectedItems.Count];
 						for(int i=0; i < this.listViewFiles.SelectedItems.Count; i++)
 						{
 							fileName = this.listViewFiles.SelectedItems[i].Text;
