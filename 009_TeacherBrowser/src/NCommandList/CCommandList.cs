@@ -90,8 +90,7 @@ namespace NCommandList
 				returnOK = -1;
 			}
 			System.GC.KeepAlive(this);
-			int FUN_RES = returnOK;
-			return FUN_RES;
+			return returnOK;
 		}
 		
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)

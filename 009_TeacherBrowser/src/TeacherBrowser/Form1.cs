@@ -755,15 +755,13 @@ namespace TeacherBrowser
 		
 		private String RequestActiveSessionName_EventHandler()
 		{
-			String retval = activeSessionName;
-			return retval;
+			return activeSessionName;
 		}
 		
 		private int RequestSessionCount_EventHandler()
 		{
 			WriteLog("RequestSessionCount_EventHandler()");
-			int retval = sessionCount;
-			return retval;
+			return sessionCount;
 		}
 		
 		public void LocalisateUITexts()
@@ -862,8 +860,7 @@ namespace TeacherBrowser
 			}
 			
 			GC.KeepAlive(this);
-			bool xretval = retval;
-			return xretval;
+			return retval;
 		}
 		
 		private void PopulateFavoriteMenuItems()
@@ -936,8 +933,7 @@ namespace TeacherBrowser
 				}				
 			}
 			GC.KeepAlive(this);
-			bool xretval = retval;
-			return xretval;
+			return retval;
 		}
 		
 		private Boolean GetSessionFollowPolicy(Object aClassroom,Object aSession)
@@ -1589,7 +1585,6 @@ namespace TeacherBrowser
 		public short CreateSession(String aSessionName,Object aClassroom,Object aSession)
 		{
 			int retval, i;
-			short xretval;
 			Object[] invokeParams = new object[3];
 			Exception e = null;
 			CSessionInformation tmpSessionInfo = null;
@@ -1635,11 +1630,9 @@ namespace TeacherBrowser
 				}
 				
 				GC.KeepAlive(this);
-				xretval=(short)retval;
-				return xretval;
+				return (short)retval;
 			}
-			xretval=(short)retval;
-			return xretval;
+			return (short)retval;
 		}
 		
 		public short DeleteSession(Object aClassroom,Object aSession)
@@ -1648,7 +1641,6 @@ namespace TeacherBrowser
 			int retval, i, j;
 			Object[] invokeParams = new object[2];
 			Exception e = null;
-			short xretval;
 			CSessionInformation delCSessionInfo = null;
 			e = null;
 			retval = -1;
@@ -1696,12 +1688,10 @@ namespace TeacherBrowser
 				}
 				
 				GC.KeepAlive(this);
-				xretval=(short)retval;
-				return xretval;
+				return (short)retval;
 			}
 			invokeParams = null;
-			xretval=(short)retval;
-			return xretval;
+			return (short)retval;
 		}
 		
 		public short GoHome(Object aClassroom, Object aSession)
@@ -1736,8 +1726,7 @@ namespace TeacherBrowser
 			}
 			
 			GC.KeepAlive(this);
-			short retval = 0;
-			return retval;
+			return 0;
 		}
 		
 		private int LoadTypedUrlsToDataTable()
@@ -1797,8 +1786,7 @@ namespace TeacherBrowser
 			}
 			
 			GC.KeepAlive(this);
-			int xretval=retval;
-			return xretval;
+			return retval;
 		}
 		
 		private int FilterComboBox(String aUrl)
@@ -1852,8 +1840,7 @@ namespace TeacherBrowser
 				WriteLog("FilterComboBox exception: " + e.ToString());
 			}
 			GC.KeepAlive(this);
-			int xretval=retval;
-			return xretval;
+			return retval;
 		}
 		
 		private short UpdateSessions()
@@ -1862,7 +1849,6 @@ namespace TeacherBrowser
 			int retval, i, j;
 			ArrayList tmpSessionNames;
 			Exception e = null;
-			short xretval;
 			Boolean activeSessionFound;
 			activeSessionFound=false;
 			retval=-1;
@@ -1985,11 +1971,9 @@ namespace TeacherBrowser
 				}
 				
 				GC.KeepAlive(this);
-				xretval=(short)retval;
-				return xretval;
+				return (short)retval;
 			}
-			xretval=(short)retval;
-			return xretval;
+			return (short)retval;
 		}
 
 		private String ParseCMCCommand(String aMessage)
@@ -2009,8 +1993,7 @@ namespace TeacherBrowser
 				}
 			}
 			GC.KeepAlive(this);
-			String retval = tempstring;
-			return retval;
+			return tempstring;
 		}
 
 		private String ParseCMCValue(String aMessage)
@@ -2032,8 +2015,7 @@ namespace TeacherBrowser
 				}
 			}
 			GC.KeepAlive(this);
-			String retval = tempstring;
-			return retval;
+			return tempstring;
 		}
 
 		private short ArrangeSessions()
@@ -2447,8 +2429,7 @@ namespace TeacherBrowser
 		{
 			String tmpStr = comboBoxAddress.Text;
 			GC.KeepAlive(this);
-			String retval = tmpStr;
-			return retval;
+			return tmpStr;
 		}
 
 		private void SetAddressComboBoxText_EventHandler(String aURL)
@@ -3406,8 +3387,7 @@ namespace TeacherBrowser
 			}
 			
 			GC.KeepAlive(this);
-			int xretval=retval;
-			return xretval;
+			return retval;
 		}
 
 		private void menuItemHelp_Click(object sender, System.EventArgs e)
@@ -3598,15 +3578,13 @@ namespace TeacherBrowser
 			String cutName = null;
 			retval = new MenuItem();
 			nameStart = aName.LastIndexOf(Path.DirectorySeparatorChar) + 1;
-			MenuItem tmpMenuItem;
 			int nameLen = aName.LastIndexOf(".") - nameStart;
 			cutName = aName.Substring(nameStart,nameLen);
 			retval.Text = cutName;
 			retval.Tag = GetUrl(aName);
 			retval.Click += new EventHandler(favoritesCustomMenu_Click);
 			GC.KeepAlive(this);
-			tmpMenuItem = retval;
-			return tmpMenuItem;
+			return retval;
 		}
 		
 		private String RemoveIllegalFileNameChars(String aFileName)
@@ -3621,8 +3599,7 @@ namespace TeacherBrowser
 			}
 
 			GC.KeepAlive(this);
-			string retval = aFileName;
-			return retval;
+			return aFileName;
 		}
 		
 		private void favoritesCustomMenu_Click(object sender, System.EventArgs e)
@@ -3751,8 +3728,7 @@ namespace TeacherBrowser
 
 		protected override Boolean IsInputKey(Keys keyData)
 		{
-			var retVal = true;
-			return retVal;
+			return true;
 		}
 	}
 }
