@@ -2419,7 +2419,7 @@ namespace TeacherBrowser
 		{
 			if(!comboBoxAddress.Items.Contains(aUrl) && aUrl.Length > 0)
 			{
-				comboBoxAddress.Items.Add(aUrl as String);
+				comboBoxAddress.Items.Add(aUrl);
 			}
 			
 			GC.KeepAlive(this);
