@@ -654,13 +654,13 @@ namespace NMediaLauncher{
 		//Implement event
 		//===============
 		public event __Delegate_ReturnMediaSelection ReturnMediaSelection;
-		public delegate void __Delegate_ReturnMediaSelection(string A_0, string A_1, string A_2);
+		public delegate void __Delegate_ReturnMediaSelection(string executable, string commandLine, string arguments);
 		/// <summary>
 		/// When there are no subscribers, the raise methods do nothing and report no error. The
 		/// same holds for the initialization and preview events.
 		/// </summary>
-		protected void raise_ReturnMediaSelection(string i1, string i2, string i3){
-			if(ReturnMediaSelection != null) ReturnMediaSelection(i1, i2, i3);
+		protected void raise_ReturnMediaSelection(string executable, string commandLine, string arguments){
+			if(ReturnMediaSelection != null) ReturnMediaSelection(executable, commandLine, arguments);
 		}
 
 		//===============
@@ -671,9 +671,9 @@ namespace NMediaLauncher{
 		/// The bool and the error code are passed together, so a subscriber gets the start-up
 		/// outcome and its reason in a single call.
 		/// </summary>
-		public delegate void __Delegate_ReturnMediaLauncherInitialized(bool A_0, TMediaLauncherErrorCode A_1);
-		protected void raise_ReturnMediaLauncherInitialized(bool i1, TMediaLauncherErrorCode i2){
-			if(ReturnMediaLauncherInitialized != null) ReturnMediaLauncherInitialized(i1, i2);
+		public delegate void __Delegate_ReturnMediaLauncherInitialized(bool initialized, TMediaLauncherErrorCode errorCode);
+		protected void raise_ReturnMediaLauncherInitialized(bool initialized, TMediaLauncherErrorCode errorCode){
+			if(ReturnMediaLauncherInitialized != null) ReturnMediaLauncherInitialized(initialized, errorCode);
 		}
 		
 		//===============
@@ -684,9 +684,9 @@ namespace NMediaLauncher{
 		/// Same signature as the selection event, but raised for the preview choice, so subscribers
 		/// can tell a preview from a confirmed selection.
 		/// </summary>
-		public delegate void __Delegate_ReturnPreviewSelection(string A_0, string A_1, string A_2);
-		protected void raise_ReturnPreviewSelection(string i1, string i2, string i3){
-			if(ReturnPreviewSelection != null) ReturnPreviewSelection(i1, i2, i3);
+		public delegate void __Delegate_ReturnPreviewSelection(string executable, string commandLine, string arguments);
+		protected void raise_ReturnPreviewSelection(string executable, string commandLine, string arguments){
+			if(ReturnPreviewSelection != null) ReturnPreviewSelection(executable, commandLine, arguments);
 		}
 	}
 }
