@@ -609,21 +609,15 @@ namespace NMediaLauncher{
 
 			// Each straight edge stops where its corner arc begins, so the lines and arcs join
 			// into one continuous outline before CloseFigure.
-			double W = Width;
-			double X = (W - 0.0) - Diameter;
-			gfxPath.AddLine(Radius, 0.0F, Convert.ToSingle(X), 0.0F);
-			float X1 = Convert.ToSingle(X);
+			float X1 = Width - Diameter;
+			gfxPath.AddLine(Radius, 0.0F, X1, 0.0F);
 			gfxPath.AddArc(X1, 0.0F, Diameter, Diameter, 270.0F, 90.0F);
 
-			double H = Height;
-			double Y = (H - 0.0) - Diameter;
-			float Y1 = Convert.ToSingle(Y);
-			float Y2 = Convert.ToSingle(W);
-			gfxPath.AddLine(Y2, Diameter - Radius, Y2, Y1);
+			float Y1 = Height - Diameter;
+			gfxPath.AddLine(Width, Diameter - Radius, Width, Y1);
 			gfxPath.AddArc(X1, Y1, Diameter, Diameter, 0.0F, 90.0F);
 
-			float Y3 = Convert.ToSingle(H);
-			gfxPath.AddLine(X1, Y3, Diameter - Radius, Y3);
+			gfxPath.AddLine(X1, Height, Diameter - Radius, Height);
 			gfxPath.AddArc(0.0F, Y1, Diameter, Diameter, 90.0F, 90.0F);
 
 			gfxPath.AddLine(0.0F, Y1, 0.0F, Diameter - Radius);
