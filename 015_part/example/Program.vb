@@ -33,7 +33,7 @@ Module Program
         Write(notifier, "WriteTrace", "TraceNotifier trace")
 
         Dim messages As New MessageLogger()
-        AddHandler messages.fr, AddressOf Heard
+        AddHandler messages.MessageLogged, AddressOf Heard
         Write(messages, "WriteMessage", "MessageLogger message")
     End Sub
 

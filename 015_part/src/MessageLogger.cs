@@ -9,7 +9,7 @@ public sealed partial class MessageLogger
         Trace.WriteLine(MessageTable.dw(1339625689) + message);
         if (notify)
         {
-            MessageLogger.LogHandler handler = fr;
+            MessageLogger.LogHandler handler = MessageLogged;
             if (handler != null)
             {
                 handler.Invoke(message);

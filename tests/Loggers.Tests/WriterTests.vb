@@ -31,7 +31,7 @@ Public Class WriterTests
     <InlineData(GetType(TraceLogger), "WriteStatus", "status", "- ")>
     <InlineData(GetType(TraceNotifier), "AddLine", "AddedLine", "601594382")>
     <InlineData(GetType(TraceNotifier), "WriteTrace", "MessageReceived", "128608542")>
-    <InlineData(GetType(MessageLogger), "WriteMessage", "fr", "1339625689")>
+    <InlineData(GetType(MessageLogger), "WriteMessage", "MessageLogged", "1339625689")>
     Public Sub TracesTheMessageAndRaisesItsEventOnlyWhenAsked(ByVal type As Type, ByVal method As String, ByVal eventName As String, ByVal prefix As String)
         Dim writer As Object = Activator.CreateInstance(type, True)
         Dim handler As EventInfo = type.GetEvent(eventName)

@@ -3,5 +3,5 @@ public sealed partial class MessageLogger
 {
     public delegate void LogHandler(string message);
 
-    public event LogHandler fr;
+    public event LogHandler MessageLogged;
 }
