@@ -16,7 +16,7 @@ Public NotInheritable Class KioskLauncher
     Private initialPauseMS As String
 
     ''' <summary>Maintains the name of the process to kill.</summary>
-    Private processToStartName As String
+    Private processToKillName As String
 
     ''' <summary>The arguments passed to the started process.</summary>
     Private browserUrlArgs As String
@@ -25,10 +25,10 @@ Public NotInheritable Class KioskLauncher
     Private messageOnScreen As String
 
     ''' <summary>Indicates whether the message is shown on screen.</summary>
-    Private hideAsSpecof As Boolean
+    Private messageAllowed As Boolean
 
     ''' <summary>Maintains the name of the process to start.</summary>
-    Private variantApplication As String
+    Private applicationToStart As String
 
     ''' <summary>Stores the currently running option.</summary>
     Private phaseToProcess As Integer
@@ -95,7 +95,7 @@ Public NotInheritable Class KioskLauncher
             If pCommandLineKeyValuePair.StartsWith(My.Resources.CommandLineProcessToStartPauseStr, StringComparison.OrdinalIgnoreCase) Then
 
                 ' The name of the process to kill comes from this key's value.
-                processToStartName = pCommandLineKeyValuePair.Replace(My.Resources.CommandLineProcessToStartPauseStr, String.Empty).Trim
+                processToKillName = pCommandLineKeyValuePair.Replace(My.Resources.CommandLineProcessToStartPauseStr, String.Empty).Trim
             End If
 
             If pCommandLineKeyValuePair.StartsWith(My.Resources.CommandLineProcessToStartTmrStr, StringComparison.OrdinalIgnoreCase) Then
@@ -125,7 +125,7 @@ Public NotInheritable Class KioskLauncher
 
             If pCommandLineKeyValuePair.StartsWith(My.Resources.CommandLineExecutableStr, StringComparison.OrdinalIgnoreCase) Then
 
-                variantApplication = pCommandLineKeyValuePair.Replace(My.Resources.CommandLineExecutableStr, String.Empty).Trim
+                applicationToStart = pCommandLineKeyValuePair.Replace(My.Resources.CommandLineExecutableStr, String.Empty).Trim
             End If
 
             If pCommandLineKeyValuePair.StartsWith(My.Resources.CommandLineHideStr, StringComparison.OrdinalIgnoreCase) Then
@@ -153,13 +153,13 @@ Public NotInheritable Class KioskLauncher
         If pCommandLineHIDE.Length = 0 Then
             ' Showing stays allowed unless the value starts with the Disabled or False resource
             ' text, so any other value keeps the message visible.
-            hideAsSpecof = True
+            messageAllowed = True
 
         ElseIf pCommandLineHIDE.StartsWith(My.Resources.Disabled, StringComparison.OrdinalIgnoreCase) Or pCommandLineHIDE.StartsWith(My.Resources.BooleanFalse, StringComparison.OrdinalIgnoreCase) Then
-            hideAsSpecof = False
+            messageAllowed = False
 
         Else
-            hideAsSpecof = True
+            messageAllowed = True
 
         End If
 
@@ -179,7 +179,7 @@ Public NotInheritable Class KioskLauncher
         StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         BackColor = Color.White
 
-        HideMessage(pCommandLineMessage)
+        ShowMessage(pCommandLineMessage)
         ' The timer starts only after its interval is set, so the first tick uses the chosen
         ' delay.
         tmrDisplay.Enabled = True
@@ -216,7 +216,7 @@ Public NotInheritable Class KioskLauncher
         If (cmdOptionsMaskValue And 2) <> 0 Then
             ' We only apply this to the use case when the process
             ' name was specified.
-            If processToStartName.Length > 0 Then
+            If processToKillName.Length > 0 Then
                 ReapServer()
 
             End If
@@ -238,7 +238,7 @@ Public NotInheritable Class KioskLauncher
              & My.Resources.ExecutableLogSuffix)
             ' This second message replaces the first one, or turns the form transparent when it is
             ' empty or hidden.
-            HideMessage(messageOnScreen)
+            ShowMessage(messageOnScreen)
             tmrExec.Enabled = True
         End If
 
@@ -267,27 +267,27 @@ Public NotInheritable Class KioskLauncher
             Case 0
                 'Phase zero: start the process.
 
-                If variantApplication.Length = 0 Then
+                If applicationToStart.Length = 0 Then
                     ExitApplication()
                 End If
 
                 ' A failed start is only logged. The phase still advances, so the helper still
                 ' waits and then exits.
                 Try
-                    Trace.WriteLine(My.Resources.phaseZeroStartExecutableLogPrefix & variantApplication & My.Resources.phaseZeroDefaultTargetsQualifier & browserUrlArgs)
+                    Trace.WriteLine(My.Resources.phaseZeroStartExecutableLogPrefix & applicationToStart & My.Resources.phaseZeroDefaultTargetsQualifier & browserUrlArgs)
 
                     ' Process.Start with a file name uses the shell by default on .NET Framework,
                     ' so the target may be a document or a URL as well as an executable.
-                    Process.Start(variantApplication, browserUrlArgs)
+                    Process.Start(applicationToStart, browserUrlArgs)
 
                 Catch ex As System.ComponentModel.Win32Exception
-                    Trace.WriteLine(My.Resources.StartExecutableFailed & variantApplication)
+                    Trace.WriteLine(My.Resources.StartExecutableFailed & applicationToStart)
                     Trace.WriteLine(My.Resources.SystemError & ex.Message)
                 Catch ex As System.ObjectDisposedException
-                    Trace.WriteLine(My.Resources.StartExecutableFailed & variantApplication)
+                    Trace.WriteLine(My.Resources.StartExecutableFailed & applicationToStart)
                     Trace.WriteLine(My.Resources.SystemError & ex.Message)
                 Catch ex As System.IO.FileNotFoundException
-                    Trace.WriteLine(My.Resources.StartExecutableFailed & variantApplication)
+                    Trace.WriteLine(My.Resources.StartExecutableFailed & applicationToStart)
                     Trace.WriteLine(My.Resources.SystemError & ex.Message)
                 End Try
 
@@ -315,10 +315,10 @@ Public NotInheritable Class KioskLauncher
 
     ''' <summary>Shows the message unless showing it is turned off.</summary>
     ''' <param name="pUserMessage">The message to display.</param>
-    Private Sub HideMessage(ByVal pUserMessage As String)
+    Private Sub ShowMessage(ByVal pUserMessage As String)
 
         'Hide the form when no message is defined or showing it is turned off.
-        If pUserMessage.Length.Equals(0) Or Not hideAsSpecof Then
+        If pUserMessage.Length.Equals(0) Or Not messageAllowed Then
             ' The form stays open and its timers keep running; only its drawing is fully
             ' transparent.
             Opacity = 0
@@ -350,7 +350,7 @@ Public NotInheritable Class KioskLauncher
         Try
             ' GetProcessesByName searches the local machine and expects the name without its
             ' extension. It returns an empty array when nothing matches.
-            Dim pRunningProcessesOnSpecifiedName() As Process = Process.GetProcessesByName(processToStartName)
+            Dim pRunningProcessesOnSpecifiedName() As Process = Process.GetProcessesByName(processToKillName)
 
             'Process it.
             If pRunningProcessesOnSpecifiedName.Length = 1 Then
@@ -359,21 +359,21 @@ Public NotInheritable Class KioskLauncher
                 ' gap before the new start.
                 pRunningProcessesOnSpecifiedName(0).Kill()
 
-                Trace.WriteLine(My.Resources.ReapSvrActiveInstanceTerminating & processToStartName)
+                Trace.WriteLine(My.Resources.ReapSvrActiveInstanceTerminating & processToKillName)
 
             Else
-                Trace.WriteLine(My.Resources.ReapSvrHostTerminateRangeExceeded1Pre & processToStartName _
+                Trace.WriteLine(My.Resources.ReapSvrHostTerminateRangeExceeded1Pre & processToKillName _
                  & My.Resources.ReapSvrHostTerminateRangeExceeded1Suffix & CType(pRunningProcessesOnSpecifiedName.Length, String))
 
             End If
 
         Catch ex As InvalidOperationException
-            Trace.WriteLine(My.Resources.ReapSvrActivateHostTerminateSlot & processToStartName)
+            Trace.WriteLine(My.Resources.ReapSvrActivateHostTerminateSlot & processToKillName)
             Trace.WriteLine(My.Resources.SystemError & ex.Message)
 
 
         Catch ex As NotSupportedException
-            Trace.WriteLine(My.Resources.ReapSvrActivateHostTerminateSlot & processToStartName)
+            Trace.WriteLine(My.Resources.ReapSvrActivateHostTerminateSlot & processToKillName)
             Trace.WriteLine(My.Resources.SystemError & ex.Message)
         End Try
 
