@@ -62,7 +62,7 @@ Public NotInheritable Class KioskLauncher
         ' Environment.CommandLine starts with the executable path and keeps any quotes. Every
         ' slash becomes a bar before the split at each space, so keys are matched in their bar
         ' form. No value can hold a space, and a slash inside a value arrives as a bar.
-        Dim pCommandLine() As String = Environment.CommandLine.ToString.Replace("/"c, "|"c).Split(" "c)
+        Dim pCommandLine() As String = Environment.CommandLine.Replace("/"c, "|"c).Split(" "c)
 
 
         Dim pCommandLineMessage As String = String.Empty
@@ -87,7 +87,7 @@ Public NotInheritable Class KioskLauncher
                 cmdOptionsMask = pCommandLineKeyValuePair.Replace(My.Resources.CommandLineOptionsStr, String.Empty).Trim
             End If
 
-            If pCommandLineKeyValuePair.StartsWith(My.Resources.CommandLineProcessToStartNameStr.ToString, StringComparison.OrdinalIgnoreCase) Then
+            If pCommandLineKeyValuePair.StartsWith(My.Resources.CommandLineProcessToStartNameStr, StringComparison.OrdinalIgnoreCase) Then
                 ' Unlike the other values, the message is not trimmed.
                 pCommandLineMessage = pCommandLineKeyValuePair.Replace(My.Resources.CommandLineProcessToStartNameStr, String.Empty)
             End If
@@ -234,7 +234,7 @@ Public NotInheritable Class KioskLauncher
         'The third bit starts the process after the given interval.
         If (cmdOptionsMaskValue And 4) <> 0 Then
             tmrExec.Interval = ParseInterval(execIntervalMS)
-            Trace.WriteLine(My.Resources.URLLogPrefix & CType(tmrExec.Interval, String) _
+            Trace.WriteLine(My.Resources.URLLogPrefix & tmrExec.Interval _
              & My.Resources.ExecutableLogSuffix)
             ' This second message replaces the first one, or turns the form transparent when it is
             ' empty or hidden.
@@ -297,7 +297,7 @@ Public NotInheritable Class KioskLauncher
                 ' waits 3000 ms.
                 tmrExec.Interval = ParseInterval(initialPauseMS)
                 Trace.WriteLine(My.Resources.phaseZeroURLStartCobwebbedLogperfix _
-                 & CType(tmrExec.Interval, String) & My.Resources.ExecutableLogSuffix)
+                 & tmrExec.Interval & My.Resources.ExecutableLogSuffix)
                 tmrExec.Enabled = True
 
             Case 1
@@ -363,7 +363,7 @@ Public NotInheritable Class KioskLauncher
 
             Else
                 Trace.WriteLine(My.Resources.ReapSvrHostTerminateRangeExceeded1Pre & processToKillName _
-                 & My.Resources.ReapSvrHostTerminateRangeExceeded1Suffix & CType(pRunningProcessesOnSpecifiedName.Length, String))
+                 & My.Resources.ReapSvrHostTerminateRangeExceeded1Suffix & pRunningProcessesOnSpecifiedName.Length)
 
             End If
 
@@ -429,17 +429,17 @@ Public NotInheritable Class KioskLauncher
             End If
 
         Catch ex As ArgumentNullException
-            Trace.WriteLine(My.Resources.ConversionInputEmpty & idText.ToString)
+            Trace.WriteLine(My.Resources.ConversionInputEmpty & idText)
             Trace.WriteLine(My.Resources.ConversionErrorDetail & ex.Message)
 
         Catch ex As FormatException
             ' Non-numeric text and values beyond Int32 end here, and both fall through to the
             ' default.
-            Trace.WriteLine(My.Resources.ConversionInputEmpty & idText.ToString)
+            Trace.WriteLine(My.Resources.ConversionInputEmpty & idText)
             Trace.WriteLine(My.Resources.ConversionErrorDetail & ex.Message)
 
         Catch ex As OverflowException
-            Trace.WriteLine(My.Resources.ConversionInputEmpty & idText.ToString)
+            Trace.WriteLine(My.Resources.ConversionInputEmpty & idText)
             Trace.WriteLine(My.Resources.ConversionErrorDetail & ex.Message)
         End Try
 
