@@ -165,10 +165,10 @@ Public Class clsSession
                 ' together, the paused test runs last and EnableStop wins.
                 Dim lTrackState As Long = 0
                 IPlayer.GetPropertyInt(TProperty.ETrackStateInfo, lTrackState, 0)
-                If (lTrackState And CInt(TTrackState.EPlaying)) <> CInt(0) Then
+                If (lTrackState And CInt(TTrackState.EPlaying)) <> 0 Then
                     PlayerState = CInt(PlayerCallbackEvent.EnablePlay)
                 End If
-                If (lTrackState And CInt(TTrackState.EPaused)) <> CInt(0) Then
+                If (lTrackState And CInt(TTrackState.EPaused)) <> 0 Then
                     PlayerState = CInt(PlayerCallbackEvent.EnableStop)
                 End If
 

@@ -861,9 +861,8 @@ Public Class clsStudentView
     End Sub
 
     Private Sub m_oModel_ConferenceChanged(ByVal conf As Conference) Handles m_oModel.ConferenceChanged
-        ' Passed as Object so SetGroupInfo can tell a conference from a clsGroup by its type.
-        Dim oDummey As Object = CType(conf, Object)
-        SetGroupInfo(oDummey)
+        ' SetGroupInfo tells a conference from a clsGroup by its type.
+        SetGroupInfo(conf)
     End Sub
 
     ''' <summary>

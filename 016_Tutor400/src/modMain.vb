@@ -1795,7 +1795,7 @@ Module modMain
     Private Function GetNumericValueOfString(testString As String, ByRef indexFirstNumber As Integer) As Integer
         ' Determines the numeric value of a classroom position string.
         ' Also returns the index of the first number in the string.
-        indexFirstNumber = testString.IndexOfAny(CStr("0123456789").ToCharArray)
+        indexFirstNumber = testString.IndexOfAny("0123456789".ToCharArray)
         ' This takes two passes. The copy first keeps only the non-digits, then each of those
         ' characters is removed from testString, leaving the digits in their order.
         Dim removeNumers As String = testString ' copy string for manipulation
