@@ -609,21 +609,15 @@ namespace NMediaLauncher{
 
 			// Each straight edge stops where its corner arc begins, so the lines and arcs join
 			// into one continuous outline before CloseFigure.
-			double W = Width;
-			double X = (W - 0.0) - Diameter;
-			gfxPath.AddLine(Radius, 0.0F, Convert.ToSingle(X), 0.0F);
-			float X1 = Convert.ToSingle(X);
+			float X1 = Width - Diameter;
+			gfxPath.AddLine(Radius, 0.0F, X1, 0.0F);
 			gfxPath.AddArc(X1, 0.0F, Diameter, Diameter, 270.0F, 90.0F);
 
-			double H = Height;
-			double Y = (H - 0.0) - Diameter;
-			float Y1 = Convert.ToSingle(Y);
-			float Y2 = Convert.ToSingle(W);
-			gfxPath.AddLine(Y2, Diameter - Radius, Y2, Y1);
+			float Y1 = Height - Diameter;
+			gfxPath.AddLine(Width, Diameter - Radius, Width, Y1);
 			gfxPath.AddArc(X1, Y1, Diameter, Diameter, 0.0F, 90.0F);
 
-			float Y3 = Convert.ToSingle(H);
-			gfxPath.AddLine(X1, Y3, Diameter - Radius, Y3);
+			gfxPath.AddLine(X1, Height, Diameter - Radius, Height);
 			gfxPath.AddArc(0.0F, Y1, Diameter, Diameter, 90.0F, 90.0F);
 
 			gfxPath.AddLine(0.0F, Y1, 0.0F, Diameter - Radius);
@@ -654,13 +648,13 @@ namespace NMediaLauncher{
 		//Implement event
 		//===============
 		public event __Delegate_ReturnMediaSelection ReturnMediaSelection;
-		public delegate void __Delegate_ReturnMediaSelection(string A_0, string A_1, string A_2);
+		public delegate void __Delegate_ReturnMediaSelection(string executable, string commandLine, string arguments);
 		/// <summary>
 		/// When there are no subscribers, the raise methods do nothing and report no error. The
 		/// same holds for the initialization and preview events.
 		/// </summary>
-		protected void raise_ReturnMediaSelection(string i1, string i2, string i3){
-			if(ReturnMediaSelection != null) ReturnMediaSelection(i1, i2, i3);
+		protected void raise_ReturnMediaSelection(string executable, string commandLine, string arguments){
+			if(ReturnMediaSelection != null) ReturnMediaSelection(executable, commandLine, arguments);
 		}
 
 		//===============
@@ -671,9 +665,9 @@ namespace NMediaLauncher{
 		/// The bool and the error code are passed together, so a subscriber gets the start-up
 		/// outcome and its reason in a single call.
 		/// </summary>
-		public delegate void __Delegate_ReturnMediaLauncherInitialized(bool A_0, TMediaLauncherErrorCode A_1);
-		protected void raise_ReturnMediaLauncherInitialized(bool i1, TMediaLauncherErrorCode i2){
-			if(ReturnMediaLauncherInitialized != null) ReturnMediaLauncherInitialized(i1, i2);
+		public delegate void __Delegate_ReturnMediaLauncherInitialized(bool initialized, TMediaLauncherErrorCode errorCode);
+		protected void raise_ReturnMediaLauncherInitialized(bool initialized, TMediaLauncherErrorCode errorCode){
+			if(ReturnMediaLauncherInitialized != null) ReturnMediaLauncherInitialized(initialized, errorCode);
 		}
 		
 		//===============
@@ -684,9 +678,9 @@ namespace NMediaLauncher{
 		/// Same signature as the selection event, but raised for the preview choice, so subscribers
 		/// can tell a preview from a confirmed selection.
 		/// </summary>
-		public delegate void __Delegate_ReturnPreviewSelection(string A_0, string A_1, string A_2);
-		protected void raise_ReturnPreviewSelection(string i1, string i2, string i3){
-			if(ReturnPreviewSelection != null) ReturnPreviewSelection(i1, i2, i3);
+		public delegate void __Delegate_ReturnPreviewSelection(string executable, string commandLine, string arguments);
+		protected void raise_ReturnPreviewSelection(string executable, string commandLine, string arguments){
+			if(ReturnPreviewSelection != null) ReturnPreviewSelection(executable, commandLine, arguments);
 		}
 	}
 }

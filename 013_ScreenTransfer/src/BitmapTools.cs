@@ -77,9 +77,9 @@ namespace ScreenTransfer
                 {
                     int dstStrideAdj = dest.Stride/4;
                     int srcStrideAdj = source.Stride/4;
-                    // This uses the clipped destination width rather than the computed width, so a
-                    // source narrower than destRect copies bytes past the source row.
-                    int numBytes = destRect.Width*4;
+                    // This uses the computed width, so the copy stays within both clipped
+                    // rectangles.
+                    int numBytes = width*4;
 
                     for (int y = 0; y < height; y++)
                     {
@@ -329,29 +329,29 @@ namespace ScreenTransfer
                 IntPtr destScan0 = dstBitmap.Scan0;
                 IntPtr originalScan0 = srcBitmap.Scan0;
                 int bytesPerPixel = BitmapTools.GetBytesPerPixel(srcBitmap.PixelFormat);
-                void* pointer = destScan0.ToPointer();
-                void* voidPtr2 = originalScan0.ToPointer();
-                byte* numPtr = (byte*) (((byte*) pointer) +
+                void* dstPointer = destScan0.ToPointer();
+                void* srcPointer = originalScan0.ToPointer();
+                byte* dstBits = (byte*) (((byte*) dstPointer) +
                                         ((dstRect.Y*dstBitmap.Stride) + (dstRect.X*bytesPerPixel)));
-                byte* numPtr2 = (byte*) (((byte*) voidPtr2) +
+                byte* srcBits = (byte*) (((byte*) srcPointer) +
                                          ((srcRect.Y*srcBitmap.Stride) + (srcRect.X*bytesPerPixel)));
                 for (int i = 0; i < srcRect.Height; i++)
                 {
-                    byte* numPtr3 = (byte*) (numPtr2 + (i*srcBitmap.Stride));
-                    byte* numPtr4 = (byte*) (numPtr + (i*dstBitmap.Stride));
+                    byte* srcPixel = (byte*) (srcBits + (i*srcBitmap.Stride));
+                    byte* dstPixel = (byte*) (dstBits + (i*dstBitmap.Stride));
                     for (int j = 0; j < srcRect.Width; j++)
                     {
-                        double num4 = ((byte*) (numPtr3 + 3))[0]/255.0;
+                        double alpha = ((byte*) (srcPixel + 3))[0]/255.0;
                         for (int k = 0; k < 3; k++)
                         {
                             // The result is truncated, not rounded, so a half-transparent blend of
                             // 255 over 0 gives 127.
-                            numPtr4[0] = (byte) ((numPtr4[0]*(1.0 - num4)) + (numPtr3[0]*num4));
-                            numPtr4++;
-                            numPtr3++;
+                            dstPixel[0] = (byte) ((dstPixel[0]*(1.0 - alpha)) + (srcPixel[0]*alpha));
+                            dstPixel++;
+                            srcPixel++;
                         }
-                        numPtr3++;
-                        numPtr4 += 1;
+                        srcPixel++;
+                        dstPixel += 1;
                     }
                 }
             }
@@ -549,14 +549,14 @@ namespace ScreenTransfer
             int maxH = h*dstStride;
 
             int srcIncrement = (srcStride)*2;
-            for (int num = 0, num3 = 0; num < maxH; num += dstStride, num3 += srcIncrement)
+            for (int dstRow = 0, srcRow = 0; dstRow < maxH; dstRow += dstStride, srcRow += srcIncrement)
             {
-                int num2 = 0;
+                int x = 0;
                 int src = 0;
-                while (num2 < w)
+                while (x < w)
                 {
-                    dstBPtr[num + num2] = srcBPtr[num3 + src];
-                    num2++;
+                    dstBPtr[dstRow + x] = srcBPtr[srcRow + src];
+                    x++;
                     src += 2;
                 }
             }
@@ -679,10 +679,10 @@ namespace ScreenTransfer
                 {
                     double sx = x*scaleX; // x position from source image
 
-                    // When sy is a whole number, dy is 0, so the whole weight falls on the lower
-                    // row c3/c4 and not on c1/c2.
-                    double dy = Math.Ceiling(sy) - sy; // height at the bottom of the pixel
-                    double dx = Math.Ceiling(sx) - sx; // width at the right of the pixel
+                    // When sy is a whole number, dy is 1, so the whole weight falls on the current
+                    // row c1/c2 and not on c3/c4.
+                    double dy = 1 - (sy - Math.Floor(sy)); // height at the bottom of the pixel
+                    double dx = 1 - (sx - Math.Floor(sx)); // width at the right of the pixel
 
                     int col = 0; // actual color to select
 

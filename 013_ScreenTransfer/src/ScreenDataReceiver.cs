@@ -875,13 +875,22 @@ namespace ScreenTransfer
             byte[] encodeData = block.Encode();
 
             // Locked on the stream so StopRecord cannot close the file in the middle of a write.
-            lock (mRecordFile)
+            FileStream recordFile = mRecordFile;
+            if (recordFile == null)
             {
+                return;
+            }
+            lock (recordFile)
+            {
+                if (!recordFile.CanWrite)
+                {
+                    return;
+                }
                 // Write into the file
-                mRecordFile.Write(encodeData, 0, encodeData.Length);
+                recordFile.Write(encodeData, 0, encodeData.Length);
                 // Flushed after every block so the recording is usable even if the process ends
                 // without StopRecord.
-                mRecordFile.Flush();
+                recordFile.Flush();
             }
         }
 
@@ -911,16 +920,16 @@ namespace ScreenTransfer
                 retLen = mRecordFile.Read(tmpBuffer, RecordBlock.HeaderLen, dataLength);
                 if(retLen != 0)
                 {
-                    int readStep = 0;
                     int timeStamp = 0;
+                    int length = 0;
                     data = new byte[dataLength];
                     // decode data and timestamp
-                    RecordBlock.Decode(tmpBuffer, 0, dataLength + RecordBlock.HeaderLen, ref readStep, ref data, ref timeStamp);
+                    RecordBlock.Decode(tmpBuffer, 0, dataLength + RecordBlock.HeaderLen, ref timeStamp, ref data, ref length);
 
                     // Wait until the block's recorded time has elapsed
-                    if (readStep > (DateTime.Now - mRecordStartTime).TotalMilliseconds)
+                    if (timeStamp > (DateTime.Now - mRecordStartTime).TotalMilliseconds)
                     {
-                        Thread.Sleep(readStep - (int)(DateTime.Now - mRecordStartTime).TotalMilliseconds);
+                        Thread.Sleep(timeStamp - (int)(DateTime.Now - mRecordStartTime).TotalMilliseconds);
                     }
                 }
             }

@@ -238,12 +238,12 @@ namespace MobileStub
                                 usrProfile = r2.data.profiles[0];
                                 this.lblUser.Text = usrProfile.name +" - "+ usrProfile.schoolName;
                                 this.mainMenu.Text = usrProfile.name;
-                                pnlTeacher.Visible = usrProfile.type == 2;
-                                pnlStudento.Visible = usrProfile.type == 1;
+                                pnlStudent.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeStudent;
+                                pnlTeacher.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeTeacher;
                                 // Type 2 shows the panel with cbClasses and type 1 the tabbed
                                 // panel. Types 0 and 3 show the "cannot be used" message. Other
                                 // values leave every panel hidden.
-                                pnlConnectionError.Visible = usrProfile.type == 0 || usrProfile.type == 3;
+                                pnlConnectionError.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeShoolAdmin || usrProfile.type == pridelio.mobile.JSONConstants.typeSysAdmin;
                                 ShowStatus("Welcome, " + usrProfile.name + " ...");
 
                                 // login success; go directly to classes
@@ -264,9 +264,9 @@ namespace MobileStub
                                     comms.userProfile = usrProfile;
                                     this.lblUser.Text = usrProfile.name + " - " + usrProfile.schoolName;
                                     this.mainMenu.Text = usrProfile.name;
-                                    pnlTeacher.Visible = usrProfile.type == 2;
-                                    pnlStudento.Visible = usrProfile.type == 1;
-                                    pnlConnectionError.Visible = usrProfile.type == 0 || usrProfile.type == 3;
+                                    pnlStudent.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeStudent;
+                                    pnlTeacher.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeTeacher;
+                                    pnlConnectionError.Visible = usrProfile.type == pridelio.mobile.JSONConstants.typeShoolAdmin || usrProfile.type == pridelio.mobile.JSONConstants.typeSysAdmin;
                                     ShowStatus("Welcome, " + usrProfile.name + " ...");
 
                                     // login success; go directly to classes
@@ -294,8 +294,8 @@ namespace MobileStub
         private void Logout()
         {
             comms.Logout();
+            pnlStudent.Visible = false;
             pnlTeacher.Visible = false;
-            pnlStudento.Visible = false;
             pnlConnectionError.Visible = false;
         }
 
@@ -308,9 +308,9 @@ namespace MobileStub
                 if (resp.data != null)
                 {
                     // active and finished  if we are a teacher, active only if we are a student
-                    if (profileType == 2) // if we are a professor
+                    if (profileType == pridelio.mobile.JSONConstants.typeStudent) // if we are a student
                     {
-                        // Profile type 2 only fills the cbClasses combo on the teacher panel.
+                        // Profile type 2 only fills the cbClasses combo on the student panel.
                         // lvClass and cbLessonsClass stay empty for this type.
                         foreach (pridelio.mobile.JSONClass c in resp.data)
                             this.cbClasses.Items.Add(new myListBoxItem(c.title, c));
@@ -364,11 +364,11 @@ namespace MobileStub
             // cbResultsLesson.
             switch (profileType)
             { 
-                case 1:
+                case pridelio.mobile.JSONConstants.typeTeacher:
                     resp = comms.ClassLessonsTeacher(classid);
                     break;
                     
-                case 2:
+                case pridelio.mobile.JSONConstants.typeStudent:
                     resp = comms.ClassLessonsStudent(classid);
                     break;
                     
@@ -378,7 +378,7 @@ namespace MobileStub
             }
             if (resp != null && resp.data != null)
             {
-                if (profileType == 2)
+                if (profileType == pridelio.mobile.JSONConstants.typeStudent)
                 {
                     // lesson list with progress per lesson
                     string date;
@@ -390,12 +390,12 @@ namespace MobileStub
                         // greater than 0 shows the sync date without the "Corrig" prefix. Any
                         // status outside 0 to 4 leaves the date null, so the column is blank.
                         date = null;
-                        if (l.status == 0) {
+                        if (l.status == pridelio.mobile.JSONConstants.statusNew) {
                             dd = (( l.dateCreated > 0 ) ? pridelio.mobile.MobileTool.ConvertJavaDate( l.dateCreated ) : DateTime.MinValue );
                             date = (l.dateCreated <= 0 ? string.Empty : dd.ToString());
                         }
 
-                        if (l.status == 1)
+                        if (l.status == pridelio.mobile.JSONConstants.statusInProgress)
                         {
                             // A review date takes precedence over the last sync date.
                             // DateTime.MinValue is only a placeholder, and the text below never
@@ -404,7 +404,7 @@ namespace MobileStub
                             date = (l.reviewDate <= 0 ? (l.lastSyncedDate <= 0 ? string.Empty : dd.ToString()) : "Corrig le " + dd.ToString());
                         }
 
-                        if (l.status == 2)
+                        if (l.status == pridelio.mobile.JSONConstants.statusCompleted)
                         {
                             dd = (( l.completedDate > 0 ) ? pridelio.mobile.MobileTool.ConvertJavaDate( l.completedDate ) : DateTime.MinValue );
                             // A completed lesson with no completion date shows "Aucune" rather
@@ -412,13 +412,13 @@ namespace MobileStub
                             date = (l.completedDate <= 0 ? "Aucune" : dd.ToString());
                         }
 
-                        if (l.status == 3)
+                        if (l.status == pridelio.mobile.JSONConstants.statusInReview)
                         {
                             dd = (( l.completedDate > 0 ) ? pridelio.mobile.MobileTool.ConvertJavaDate( l.completedDate ) : DateTime.MinValue );
                             date = (l.completedDate <= 0 ? string.Empty : "Termin le " + dd.ToString());
                         }
                         
-                        if (l.status == 4)
+                        if (l.status == pridelio.mobile.JSONConstants.statusReviewed)
                         {
                             dd = (( l.reviewDate > 0 ) ? pridelio.mobile.MobileTool.ConvertJavaDate( l.reviewDate ) : DateTime.MinValue );
                             date = (l.reviewDate <= 0 ? string.Empty : dd.ToString());
@@ -448,10 +448,10 @@ namespace MobileStub
             }
         }
 
-        private void PopulateLessonResults(int lessonID)
+        private void PopulateLessonResults(int classId)
         {
             // get students' results for the lesson
-            pridelio.mobile.JSONClassStudentsResponse resp = comms.ClassStudents(lessonID);
+            pridelio.mobile.JSONClassStudentsResponse resp = comms.ClassStudents(classId);
             if (resp != null)
             {
                 if (resp.data != null)
@@ -702,11 +702,11 @@ namespace MobileStub
 
         }
 
-        private void PopulateLessonStudents(int lid)
+        private void PopulateLessonStudents(int cid)
         {
             // PopulateLessonResults appends one row per student, so the list must be empty first.
             lbResults.Items.Clear();
-            PopulateLessonResults(lid);
+            PopulateLessonResults(cid);
         }
 
         private void btDeleteLesson_Click(object sender, EventArgs e)
@@ -718,27 +718,27 @@ namespace MobileStub
             }
 
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)lvLessons.SelectedItems[0].Tag;
-            pridelio.mobile.JSONClass c = (pridelio.mobile.JSONClass)lvClass.SelectedItems[0].Tag;
+            pridelio.mobile.JSONClass c = lvClass.SelectedIndices.Count > 0 ? (pridelio.mobile.JSONClass)lvClass.SelectedItems[0].Tag : (cbLessonsClass.SelectedItem != null ? (pridelio.mobile.JSONClass)((myListBoxItem)cbLessonsClass.SelectedItem).Tag : null);
             ShowStatus("Deleting lesson " + l.title);
             pridelio.mobile.JSONSimpleResponse r = comms.DeleteLesson(l.lessonId);
             if (r != null)
             {
                 ShowStatus(r.errorCode == 0 ? "OK" : r.errorMessage);
                 // The lessons are reloaded after any response, including an error, using the class
-                // selected in lvClass.
-                PopulateClasslLessons(c.id, usrProfile.type);
+                // selected in lvClass, or else the one committed in cbLessonsClass.
+                if (c != null)
+                    PopulateClasslLessons(c.id, usrProfile.type);
             }
         }
 
         private void tabMain_Selected(object sender, TabControlEventArgs e)
         {
-            int wid = e.TabPageIndex;
-            switch (wid)
+            switch (e.TabPageIndex)
             {
                 case 0:  // first tab
                     break;
 
-                case 1:  // second bmain
+                case 1:  // second tab
                     // first pass - update content
                     e.TabPage.Refresh();
 
@@ -755,7 +755,7 @@ namespace MobileStub
 
                     if (cbResultsLesson.SelectedItem != null)
                     {
-                        int lid = ((pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag).id;
+                        int lid = ((pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag).lessonId;
                         PopulateLessonStudentResults(lid);
                     }
 
@@ -855,6 +855,11 @@ namespace MobileStub
             // Current profile data is fetched first so that the dialog opens with the server's
             // values.
             pridelio.mobile.JSONUserProfileResponse profileResp = comms.UserProfile(usrProfile.id);
+            if (profileResp == null)
+            {
+                ShowStatus("No response from server");
+                return;
+            }
             ShowStatus("Waiting for user input");
             formProfileDetails dlgProfile = new formProfileDetails(profileResp.data, usrProfile.type);
             if (dlgProfile.ShowDialog(this) == DialogResult.OK)
@@ -1139,6 +1144,11 @@ namespace MobileStub
             pridelio.mobile.JSONStudent usr = (pridelio.mobile.JSONStudent)((List<object>)lbResults.SelectedItems[0].Tag)[0];
             // A lesson must be committed in cbResultsLesson, because its Tag supplies the lesson
             // id and password.
+            if (cbResultsLesson.SelectedItem == null)
+            {
+                ShowStatus("No lesson selected");
+                return;
+            }
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag;
 
             ShowStatus("Requesting lesson file download");
@@ -1163,6 +1173,11 @@ namespace MobileStub
             }
 
             pridelio.mobile.JSONStudent usr = (pridelio.mobile.JSONStudent)((List<object>)lbResults.SelectedItems[0].Tag)[0];
+            if (cbResultsLesson.SelectedItem == null)
+            {
+                ShowStatus("No lesson selected");
+                return;
+            }
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag;
 
             ShowStatus("Requesting upload of student files");
@@ -1194,6 +1209,11 @@ namespace MobileStub
             }
 
             pridelio.mobile.JSONStudent usr = (pridelio.mobile.JSONStudent)((List<object>)lbResults.SelectedItems[0].Tag)[0];
+            if (cbResultsLesson.SelectedItem == null)
+            {
+                ShowStatus("No lesson selected");
+                return;
+            }
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag;
 
             ShowStatus("Requesting computation of student upload complete");
@@ -1223,6 +1243,11 @@ namespace MobileStub
             }
 
             pridelio.mobile.JSONStudent usr = (pridelio.mobile.JSONStudent)((List<object>)lbResults.SelectedItems[0].Tag)[0];
+            if (cbResultsLesson.SelectedItem == null)
+            {
+                ShowStatus("No lesson selected");
+                return;
+            }
             pridelio.mobile.JSONLesson l = (pridelio.mobile.JSONLesson)((myListBoxItem)cbResultsLesson.SelectedItem).Tag;
 
             // The review flag is set for this one student and lesson. The rows are then reloaded
