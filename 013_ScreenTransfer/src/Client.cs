@@ -203,9 +203,9 @@ namespace ScreenTransfer
                 }
                 if (this.mCompleteSets != null)
                 {
-                    foreach (DecompressedUpdateSet set2 in this.mCompleteSets)
+                    foreach (DecompressedUpdateSet set in this.mCompleteSets)
                     {
-                        set2.Dispose();
+                        set.Dispose();
                     }
                     this.mCompleteSets = null;
                 }
@@ -505,12 +505,12 @@ namespace ScreenTransfer
             {
                 if (aProperties.Count != 0)
                 {
-                    string str2 = "";
+                    string propertyList = "";
                     foreach (KeyValuePair<short, string> pair in aProperties)
                     {
-                        str2 = str2 + ((Common.Properties)pair.Key).ToString() + "=" + pair.Value.ToString() + "   ";
+                        propertyList = propertyList + ((Common.Properties)pair.Key).ToString() + "=" + pair.Value.ToString() + "   ";
                     }
-                    Logging.LogInformation("Screen_Client", "Client properties: " + str2);
+                    Logging.LogInformation("Screen_Client", "Client properties: " + propertyList);
                 }
                 if (Common.ReadProperty(aProperties, 4, ref str))
                 {
@@ -711,16 +711,16 @@ namespace ScreenTransfer
                         {
                             set.Dispose();
                         }
-                        catch (Exception exception2)
+                        catch (Exception exception)
                         {
-                            Trace.WriteLine("ERROR: " + exception2.ToString());
+                            Trace.WriteLine("ERROR: " + exception.ToString());
                         }
                     }
                 }
             }
-            catch (Exception exception3)
+            catch (Exception exception)
             {
-                Trace.WriteLine(exception3.ToString());
+                Trace.WriteLine(exception.ToString());
             }
         }
 
