@@ -16,7 +16,7 @@ namespace CallaVio {
 		//for resx
 		private ResourceManager rm;		
 	
-		private string m_strtemppath;
+		private string m_strResourcePath;
 	
 		private static readonly Localizer _instance = new Localizer(null);
 		private CultureInfo m_cultinfo;
@@ -27,7 +27,7 @@ namespace CallaVio {
             
 			m_cultinfo = cult;
 			m_strlocalResource = "resources";
-			m_strtemppath = nullcult;
+			m_strResourcePath = nullcult;
 											 
 			setLocalCulture(m_cultinfo);
 						
@@ -44,7 +44,7 @@ namespace CallaVio {
         public void setResourcePath(string path)
         {
             nullcult = path;
-            m_strtemppath = path;
+            m_strResourcePath = path;
         }
 	
 		public bool setLocalCulture(CultureInfo cult)
@@ -54,7 +54,7 @@ namespace CallaVio {
 				m_cultinfo = cult;
 				// Localizer gets instantiated statically before having the Environment.CurrentDirectory local path set,
 				// so this way use Directory.GetCurrentDirectory().
-				rm = ResourceManager.CreateFileBasedResourceManager(m_strlocalResource, Path.Combine(Directory.GetCurrentDirectory(), m_strtemppath.TrimStart('\\', '/')), null);		
+				rm = ResourceManager.CreateFileBasedResourceManager(m_strlocalResource, Path.Combine(Directory.GetCurrentDirectory(), m_strResourcePath.TrimStart('\\', '/')), null);		
 				if (rm.GetString("login_title").CompareTo(string.Empty) == 0) {
 					blnRet = false;	
 				} else {
