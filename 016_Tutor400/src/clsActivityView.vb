@@ -232,13 +232,13 @@ Partial Public MustInherit Class clsActivityView
                     If Session.Activity.StudentPlayerVisibleWhenActivityStarted = BrandPridelio.TutorCommon.StudentPlayerVisibility.Shown Then
                         'UNHIDE STUDENT PLAYER WHEN STARTING AN ACTIVITY 
                         'Why? Nobody knows, let's keep it this way, it seems to work like that in AT300
-                        'issue 51	Administrator session start - change Tutor player mode to Show / Hide / Do not change in the activity
+                        'Administrator session start - change Tutor player mode to Show / Hide / Do not change in the activity
                         Session.RemoveSTMProperty("is_hidden", False)
                         Session.SetSTMProperty("is_hidden", False, True, False)
                     End If
                     If Session.Activity.StudentPlayerVisibleWhenActivityStarted = BrandPridelio.TutorCommon.StudentPlayerVisibility.Hidden Then
                         'HIDE STUDENT PLAYER WHEN STARTING AN ACTIVITY IF OPTION IS SET TO HIDDEN; PREVIOUSLY THIS FEATURE (HIDE) WAS NEVER WORKING IN THIS SOFTWARE
-                        'issue 51	Administrator session start - change Tutor player mode to Show / Hide / Do not change in the activity
+                        'Administrator session start - change Tutor player mode to Show / Hide / Do not change in the activity
                         Session.RemoveSTMProperty("is_hidden", False)
                         Session.SetSTMProperty("is_hidden", True, True, False)
                     End If

@@ -416,7 +416,7 @@ Public Class clsVideoPairingActivityView
 
                     End If
 
-                    ' SCR-1119 (#482) do not restart audio/mic on resume from pause
+                    ' do not restart audio/mic on resume from pause
                     If Not IsPauseState Then
                         ' Webcams start only on a fresh start. IsPauseState is True only when
                         ' resuming from Paused, so continuing does not restart audio or video.

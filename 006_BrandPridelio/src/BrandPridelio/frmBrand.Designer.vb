@@ -44,7 +44,7 @@ Partial Class frmBrand
     Private WithEvents _picSpeaker As System.Windows.Forms.PictureBox
     Private WithEvents _ilstMute As System.Windows.Forms.ImageList
     Private WithEvents _ilstButton30_20 As System.Windows.Forms.ImageList
-    Private WithEvents _ilstStudSessionIcons As System.Windows.Forms.ImageList 'cw-157674: add stereo spk mode button
+    Private WithEvents _ilstStudSessionIcons As System.Windows.Forms.ImageList 'add stereo spk mode button
     Private WithEvents _ilstTwinBtnRight As System.Windows.Forms.ImageList
     Private WithEvents _ilstTwinBtnLeft_F As System.Windows.Forms.ImageList
     Private WithEvents _ilstTwinBtnLeft_D As System.Windows.Forms.ImageList

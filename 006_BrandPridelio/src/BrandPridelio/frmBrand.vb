@@ -61,7 +61,7 @@ Public Class frmBrand
 
     End Function
 
-    'cw-157674: add stereo spk mode button
+    'add stereo spk mode button
     Public Function GetStudSessionPicture(ByVal connType As TutorCommon.StudentConnectionType, ByVal iIndex As Integer) As Image Implements BrandCommon.GetStudSessionPicture
         If iIndex >= 0 And iIndex < Me.ilstStudSessionIcons.Images.Count Then
             ' Connection type 0 picks the standard list and N810 picks its own list. Any other
@@ -637,7 +637,7 @@ Public Class frmBrand
         End Set
     End Property
 
-    'cw521: add stereo spk mode button (Powerlight is using stand by image)
+    'add stereo spk mode button (Powerlight is using stand by image)
     Property ilstButton150_20_STS() As ImageList Implements BrandCommon.ilstButton150_20_STS
         Get
             Return Me._ilistButton_STS_150_20
@@ -773,7 +773,7 @@ Public Class frmBrand
         End Set
     End Property
 
-    'cw-157674: add stereo spk mode button
+    'add stereo spk mode button
     Property ilstStudSessionIconsN810() As ImageList Implements BrandCommon.ilstStudSessionIconsN810
         Get
             Return Me._ilstStudSessionIconsN810
