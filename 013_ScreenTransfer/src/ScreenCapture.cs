@@ -212,41 +212,12 @@ namespace ScreenTransfer
         public void Dispose()
         {
             FreeCombinedData();
+            FreeCaptureBuffers();
 
-            if (captureGraphics1 != null)
-            {
-                captureGraphics1.Dispose();
-            }
-            if (captureGraphics2 != null)
-            {
-                captureGraphics2.Dispose();
-            }
-            if (captureTmpBuffer1 != null)
-            {
-                captureTmpBuffer1.Dispose();
-            }
-            if (captureTmpBuffer2 != null)
-            {
-                captureTmpBuffer2.Dispose();
-            }
-            if (buffer1 != null)
-            {
-                buffer1.Dispose();
-            }
-            if (buffer2 != null)
-            {
-                buffer2.Dispose();
-            }
             if (captureBuffer != null)
             {
                 captureBuffer.Dispose();
             }
-            captureGraphics1 = null;
-            captureGraphics2 = null;
-            captureTmpBuffer1 = null;
-            captureTmpBuffer2 = null;
-            buffer1 = null;
-            buffer2 = null;
             captureBuffer = null;
             GC.SuppressFinalize(this);
         }
@@ -282,6 +253,18 @@ namespace ScreenTransfer
         /// Resets the capturing subsystem.
         /// </summary>
         public void ResetCapture()
+        {
+            FreeCaptureBuffers();
+
+            // Buffers stay null after a reset. The next CaptureScreenChanges sees
+            // captureTmpBuffer1 == null and rebuilds everything at the current sizes.
+            InitCapture();
+        }
+
+        /// <summary>
+        /// Frees the capture graphics and buffers.
+        /// </summary>
+        private void FreeCaptureBuffers()
         {
             if (captureGraphics1 != null)
             {
@@ -319,10 +302,6 @@ namespace ScreenTransfer
             captureTmpBuffer1 = null;
             buffer1 = null;
             buffer2 = null;
-
-            // Buffers stay null after a reset. The next CaptureScreenChanges sees
-            // captureTmpBuffer1 == null and rebuilds everything at the current sizes.
-            InitCapture();
         }
 
         /// <summary>
