@@ -168,6 +168,7 @@ Public Class OwnerDrawMenu
     ByVal CheckIcon As Icon)
         Static TopPos As Integer
         Static LeftPos As Integer
+        Static PrevIsSeperator As Boolean
         ' Set Ownerdraw to true.  We don't want to handle
         ' the paint event of the parent menu.
         If Not MenuItem Is Nothing Then
@@ -179,16 +180,17 @@ Public Class OwnerDrawMenu
                 TopPos = 0
             Else
                 ' CInt is needed because IIf returns Object, and IIf evaluates both branches.
-                TopPos += CInt(IIf(IsSeperator, SEPITEMHEIGHT, NORMALITEMHEIGHT))
+                TopPos += CInt(IIf(PrevIsSeperator, SEPITEMHEIGHT, NORMALITEMHEIGHT))
                 LeftPos = 2
             End If
+            PrevIsSeperator = IsSeperator
 
             'assume rectangle to draw icon in...(16x16)
             Dim IconRect As Rectangle
             If IsSeperator Then
                 ' Positions persist across calls on this instance, so items must be added in
                 ' menu order, with MenuItemNumber 0 starting each menu again. The step added
-                ' is chosen by the item being added: 12 if it is a separator, otherwise 20.
+                ' is chosen by the previous item added: 12 if it was a separator, otherwise 20.
                 IconRect = New Rectangle(LeftPos, TopPos, ICONSIZE16, ICONSIZE16)
             Else
                 ' Non-separator icons sit 2 pixels lower, which centres the 16-pixel icon in a
@@ -255,7 +257,9 @@ Public Class OwnerDrawMenu
 
         If LI.IsSeperator Then
             'draw line
-            g.DrawLine(New Pen(LI.TextColor, 1), pt.X, pt.Y + 11, pt.X + LI.Width + EXTRAWIDTH, pt.Y + 11)
+            Using p As New Pen(LI.TextColor, 1)
+                g.DrawLine(p, pt.X, pt.Y + 11, pt.X + LI.Width + EXTRAWIDTH, pt.Y + 11)
+            End Using
             bIsSeperatorDone = True
         End If
         If Not bIsSeperatorDone Then
@@ -263,21 +267,29 @@ Public Class OwnerDrawMenu
             ' CheckIcon was given, a checked item shows no icon at all.
             If (e.State And DrawItemState.Checked) = DrawItemState.Checked Then
                 If Not LI.CheckIcon Is Nothing Then
-                    g.DrawIcon(New Icon(LI.CheckIcon, ICONSIZE16, ICONSIZE16), LI.IconRectangle)
+                    Using ic As New Icon(LI.CheckIcon, ICONSIZE16, ICONSIZE16)
+                        g.DrawIcon(ic, LI.IconRectangle)
+                    End Using
                 End If
             Else
                 If Not LI.Icon Is Nothing Then
-                    g.DrawIcon(New Icon(LI.Icon, ICONSIZE16, ICONSIZE16), LI.IconRectangle)
+                    Using ic As New Icon(LI.Icon, ICONSIZE16, ICONSIZE16)
+                        g.DrawIcon(ic, LI.IconRectangle)
+                    End Using
                 End If
             End If
             If LI.MenuItem.Enabled Then
                 ' Every "&" is stripped, including a doubled "&&", so mnemonic markers are not
                 ' shown as text.
-                g.DrawString(s:=Replace(LI.MenuItem.Text, "&", ""), font:=LI.Font, _
-                brush:=New SolidBrush(LI.TextColor), point:=pt)
+                Using br As New SolidBrush(LI.TextColor)
+                    g.DrawString(s:=Replace(LI.MenuItem.Text, "&", ""), font:=LI.Font, _
+                    brush:=br, point:=pt)
+                End Using
             Else
-                g.DrawString(s:=Replace(LI.MenuItem.Text, "&", ""), font:=LI.Font, _
-                brush:=New SolidBrush(SystemColors.GrayText), point:=pt)
+                Using br As New SolidBrush(SystemColors.GrayText)
+                    g.DrawString(s:=Replace(LI.MenuItem.Text, "&", ""), font:=LI.Font, _
+                    brush:=br, point:=pt)
+                End Using
             End If
         End If
     End Sub
@@ -306,6 +318,12 @@ Public Class OwnerDrawMenu
         'store in record for easy use later
         LI.Height = e.ItemHeight
         LI.Width = e.ItemWidth
+        For i As Integer = 0 To MenuItems.Count - 1
+            If CType(MenuItems(i), LocalMenuItem).MenuItem Is LI.MenuItem Then
+                MenuItems(i) = LI
+                Exit For
+            End If
+        Next
     End Sub
     ''' <summary>
     ''' drawitem event handler
