@@ -78,6 +78,9 @@ Partial Public Class frmSessionFiles
             ' A folder that vanished meanwhile counts as removed.
             Return True
 
+        Catch err As DirectoryNotFoundException
+            Return True
+
         Catch err As Exception
             APPMODEL.OwnExceptionHandling = True
             LogException(err)
@@ -164,12 +167,12 @@ Partial Public Class frmSessionFiles
                     ' Copy-and-launch to all sessions skips sessions with no accepted users. A
                     ' plain launch goes to every session.
                     If s.Controller.GetAcceptedUsersCount() > 0 Then
-                        bLaunchComplete = LaunchFileToSession(s, fi, bCopyAndLaunch, bCanceled)
+                        bLaunchComplete = LaunchFileToSession(s, fi, bCopyAndLaunch, bCanceled) AndAlso bLaunchComplete
                     Else
                         APPLOG.WriteLine("CopyLaunch to ses DISCARDED  ID: " & s.ID.ToString() & "  No students to receive file")
                     End If
                 Else
-                    bLaunchComplete = LaunchFileToSession(s, fi, bCopyAndLaunch, bCanceled)
+                    bLaunchComplete = LaunchFileToSession(s, fi, bCopyAndLaunch, bCanceled) AndAlso bLaunchComplete
                 End If
 
                 ' Only a cancel stops the all-sessions loop. A plain failure moves on to the next
@@ -179,9 +182,8 @@ Partial Public Class frmSessionFiles
                 End If
             Next
 
-            ' The result is the outcome of the last session tried. If session A fails and B
-            ' succeeds, this returns True. With no sessions, or with every session skipped, it
-            ' stays True.
+            ' The result is False if any session tried failed. With no sessions, or with every
+            ' session skipped, it stays True.
             Return bLaunchComplete
 
         Else
@@ -475,7 +477,7 @@ Partial Public Class frmSessionFiles
     ''' file. Any dialog result other than Cancel is treated as a selection.
     ''' </summary>
     Private Function SelectFiles(ByRef lstFiles As List(Of FileInfo), ByRef sSelectedPath As String, ByVal sCaption As String) As Boolean
-        Dim dlg As New OpenFileDialog
+        Using dlg As New OpenFileDialog
         ' Shortcut files are returned as themselves, not as their targets.
         dlg.DereferenceLinks = False
         dlg.InitialDirectory = APPMODEL.TutorPreference.MediaFileFolder
@@ -496,6 +498,7 @@ Partial Public Class frmSessionFiles
             End If
         Next i
         Return True
+        End Using
     End Function
 
     Private Function CopyAndLaunchFilesFrom(ByVal sTargetSesID As String) As Boolean
@@ -505,6 +508,7 @@ Partial Public Class frmSessionFiles
         Dim s As clsSession
         Dim sSelectedPath As String = ""
         Dim bCanceled As Boolean
+        Dim bSessionFailed As Boolean
 
         Dim sDlgCaption As String = ""
         Dim bCopyAndLaunch As Boolean
@@ -542,6 +546,7 @@ Partial Public Class frmSessionFiles
                                 LOCAL.Text("SESFILES_DLG_SELECTFROM_SERVER", "Please select files from shared network server.") & ControlChars.NewLine & ControlChars.NewLine & _
                                 LOCAL.Text("SESFILES_DLG_FOLDER", "Folder: ") & " " & sSelectedPath, _
                                         BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
+                Return False
             End If
 
             ' Unlike LaunchFile, this all-sessions path does not skip sessions that have no
@@ -562,10 +567,12 @@ Partial Public Class frmSessionFiles
                         ' Exit For leaves only the inner file loop, so the next session is still
                         ' tried, even after the teacher cancelled for the previous one.
                         If Not bLaunchComplete Then
+                            bSessionFailed = True
                             Exit For
                         End If
                     Next
                 Next
+                If bSessionFailed Then bLaunchComplete = False
             Else
                 ' If the selected ID is not a session key, nothing is launched. bLaunchComplete
                 ' stays False and the status reads "failed".
@@ -587,7 +594,7 @@ Partial Public Class frmSessionFiles
                 End If
             End If
 
-            ' The status reflects only the last file attempted.
+            ' The status reflects the last file attempted, or a session that failed before.
             If Not bLaunchComplete Then
                 If bCanceled Then
                     WriteStatus(LOCAL.Text("SESFILES_LAUNCH_FILE_CANCELED", "Launching files canceled"), False)
@@ -599,6 +606,7 @@ Partial Public Class frmSessionFiles
             WriteStatus(LOCAL.Text("SESFILES_LAUNCH_FILE_CANCELED", "Launching files canceled"), False)
         End If
 
+        Return bLaunchComplete
     End Function
 
     Private Function ShareExists(ByVal sPath As String, ByRef sShareName As String) As Boolean
