@@ -288,7 +288,7 @@ Public Class clsAPTestActivityView
                     .ButtonText = LOCAL.Text("ACT_AP_BTN_RECID_START", "Start recording ID")
                     .ButtonIconIndex = 79
                 End With
-                btnTestAudio.Enabled = True
+                btnTestAudio.Enabled = bIsConnected
                 btnTestAudio.ButtonIconIndex = 78
                 btnPlayId.Enabled = False
                 btnPlayId.ButtonIconIndex = 79
@@ -318,6 +318,7 @@ Public Class clsAPTestActivityView
                 SendIDRequestToUsers(m_bAskFromAll)
 
                 With btnStudID
+                    .Enabled = bIsConnected
                     .ButtonState = CmdButton.CmdButton.ButtonStateType.Active
                     .ButtonText = LOCAL.Text("ACT_AP_BTN_IDREQ_END", "End ID requesting")
                     .ButtonToolTip = LOCAL.Text("ACT_AP_TTIP_CLOSEID", "Closes ID dialogs from students")
@@ -332,7 +333,7 @@ Public Class clsAPTestActivityView
                 lblExam.Enabled = False
 
             Case TestState.AskingIDDone '(btnStudID idle )
-                btnStudID.Enabled = False
+                btnStudID.Enabled = bIsConnected
                 If btnStudID.Enabled Then
                     btnStudID.ButtonIconIndex = 37
                 Else
@@ -553,6 +554,7 @@ Public Class clsAPTestActivityView
         End If
         'save Flag
         m_bAskFromAll = oDlg.AskFromAll
+        oDlg.Dispose()
         oDlg = Nothing
         Return bRet
     End Function
@@ -590,7 +592,8 @@ Public Class clsAPTestActivityView
     ''' Moves on only once every ID is valid and unique. Otherwise the current state is kept.
     ''' </summary>
     Friend Overrides Sub StudentIDChanged()
-        If IsIDsReady() Then
+        If m_CurrentState <> TestState.ExamStarted AndAlso m_CurrentState <> TestState.ExamPaused _
+                AndAlso IsIDsReady() Then
             btnStudID.ButtonState = CmdButton.CmdButton.ButtonStateType.NonActive
             ChangeTestState(TestState.AskingIDDone)
         End If
