@@ -190,6 +190,10 @@ Public Class clsActivityTimer
         End Get
         Set(ByVal value As Boolean)
             ' The Forms timer keeps ticking while paused. Ticks just report frozen values.
+            ' On resume the countdown end moves later by the time spent paused.
+            If Not value AndAlso elapsedTime.Paused AndAlso bCountDown Then
+                dateTimerEnds = dateTimerEnds + (Date.Now - elapsedTime.Now)
+            End If
             elapsedTime.Paused = value
         End Set
     End Property
