@@ -347,7 +347,7 @@ Partial Public MustInherit Class clsActivityView
                     If Not sLine Is Nothing Then
                         ' sExtensions must already exist. Keys and values are stored trimmed,
                         ' while the filter uses each line as read.
-                        If sExtensions.ContainsKey(sLine) = False Then
+                        If sExtensions.ContainsKey(sLine.Trim) = False Then
                             sExtensions.Add(sLine.Trim, sLine.Trim)
                         End If
                         sFilter &= "*" & sLine & ";"
