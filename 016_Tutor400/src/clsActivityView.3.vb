@@ -359,6 +359,7 @@ Partial Public MustInherit Class clsActivityView
                 Session.SelectedVideoStream(MySTM.STREAM_GUINAME) = sStreamName
                 btnPreviewVideoStream.Enabled = True
                 m_bVideoStreamSelected = True
+                oDialogResult = DialogResult.OK
                 Return True
             Else
                 lastText = lblSelectedMedia.Text
@@ -411,6 +412,7 @@ Partial Public MustInherit Class clsActivityView
                 APPVIEW.SendToBack()
                 APPVIEW.BringToFront()
                 APPVIEW.Refresh()
+                frmSelect.Dispose()
             End If
             ' On cancel with bKeepExisting this returns the earlier selection state, not False;
             ' only the label is restored.
