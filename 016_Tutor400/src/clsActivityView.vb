@@ -161,14 +161,14 @@ Partial Public MustInherit Class clsActivityView
     End Function
 
     ''' <summary>
-    ''' Only the first other session in Active state is consulted, and its ReserveMixer decides the
-    ''' result even if a later active session also reserves the mixer. Paused and stopped sessions
+    ''' Every other session in Active state is consulted, and the result is True if any of them
+    ''' reserves the mixer. Paused and stopped sessions
     ''' never count.
     ''' </summary>
     Private Function IsOngoingActivitiesUsingMixer() As Boolean
         For Each ses As clsSession In APPMODEL.Sessions.Values
-            If Not ses.Equals(Session) AndAlso ses.State = SessionStates.Active Then
-                Return ses.AudioSource.ReserveMixer
+            If Not ses.Equals(Session) AndAlso ses.State = SessionStates.Active AndAlso ses.AudioSource.ReserveMixer Then
+                Return True
             End If
         Next
 
