@@ -2352,6 +2352,7 @@ Public Class clsAppController
                 StartCorridorWatcher()
             End If
 
+            fOpenClassfile.Dispose()
             fOpenClassfile = Nothing
             APPVIEW.BringToFront()
 
@@ -2506,6 +2507,9 @@ Public Class clsAppController
             End If
             CloseWaitMessage()
 
+            If fSaveClassfile IsNot Nothing Then
+                fSaveClassfile.Dispose()
+            End If
             fSaveClassfile = New frmSaveClassfile
 
             With fSaveClassfile
@@ -2665,7 +2669,14 @@ Public Class clsAppController
             Dim oSes As clsSession
 
             Model.ActiveSession.Controller.UpdateStudentLocationArea()
-            Model.StudentsLocationArea = Model.ActiveSession.StudentsLocationArea
+            Dim oArea As New clsRectangleArea
+            With oArea
+                .Left = Model.ActiveSession.StudentsLocationArea.Left
+                .Top = Model.ActiveSession.StudentsLocationArea.Top
+                .Right = Model.ActiveSession.StudentsLocationArea.Right
+                .Bottom = Model.ActiveSession.StudentsLocationArea.Bottom
+            End With
+            Model.StudentsLocationArea = oArea
 
             For Each oSes In Model.Sessions.Values
                 If oSes.ID <> Model.ActiveSession.ID Then
@@ -3630,6 +3641,7 @@ Public Class clsAppController
 
             If APPMODEL.ExcludedStudents.Count = 0 Then
                 tmrCorridorWatcher.Enabled = False
+                z = 0
                 CloseWaitMessage()
                 APPLOG.WriteLine("Changing class file done ")
                 APPLOG.WriteLine("----------------------")
