@@ -146,7 +146,7 @@ Public Class clsAppSettings
                     Case Else
                         sConnection = "LAN"
                 End Select
-                Return RegLOCALMACHINE.GetConnectionSettings(sConnection, "Audio").GetProperty("VAD_Enabled")
+                m_bVADEnabled = RegLOCALMACHINE.GetConnectionSettings(sConnection, "Audio").GetProperty("VAD_Enabled")
             End If
             Return m_bVADEnabled
         End Get
@@ -340,6 +340,7 @@ Public Class clsAppSettings
         Get
             Dim sRetval As String = ""
             If ReadAppSetting(PN_LASTTUTOR, sRetval) Then
+                m_sLastTutor = sRetval
                 Return sRetval
             Else
                 Return ""
@@ -1051,8 +1052,9 @@ Public Class clsAppSettings
         Dim iFlags As Integer = m_iInternetBlocking + m_iBlockBrowsers
         Dim iSource As Integer = m_iStreamTutorMediaFile + m_iStreamTutorCD
 
+        Dim oXmlWriter As Xml.XmlTextWriter = Nothing
         Try
-            Dim oXmlWriter As New Xml.XmlTextWriter(m_sAppSettingFilename, System.Text.Encoding.Unicode)
+            oXmlWriter = New Xml.XmlTextWriter(m_sAppSettingFilename, System.Text.Encoding.Unicode)
             With oXmlWriter
                 .WriteStartDocument(True)
                 With oXmlWriter
@@ -1146,6 +1148,8 @@ Public Class clsAppSettings
             sErrMsg = LOCAL.Text("CTF_DLG_APPDIR_ERR_7", "Current user does not have writing privileges to the application settings file.")
             APPMODEL.OwnExceptionHandling = True
             LogException(oEx)
+        Finally
+            If Not bRetval AndAlso oXmlWriter IsNot Nothing Then oXmlWriter.Close()
         End Try
         SetFullFileAccessToEveryone(m_sAppSettingFilename)
 
