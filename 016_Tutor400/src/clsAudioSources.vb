@@ -209,7 +209,7 @@
     ''' </history>
     ''' -----------------------------------------------------------------------------
     Public Overloads Function Equals(ByVal oObject As Object) As Boolean
-        Return oObject.Equals(Me)
+        Return MyBase.Equals(oObject)
     End Function
 
     Public Sub New()
