@@ -74,6 +74,7 @@ Friend Class clsClassFileHandler
         ' Encoding.Unicode writes UTF-16. WriteStartDocument(True) adds standalone="yes" to the
         ' declaration.
         oWr = New System.Xml.XmlTextWriter(sFileName, System.Text.Encoding.Unicode)
+        Try
         oWr.WriteStartDocument(True)
 
         ' Werte wiederholter Elemente werden jeweils eingerückt
@@ -126,7 +127,9 @@ Friend Class clsClassFileHandler
         Next
         oWr.WriteEndElement()
         oWr.WriteEndDocument()
-        oWr.Close()
+        Finally
+            oWr.Close()
+        End Try
         oWr = Nothing
     End Sub
 
@@ -356,7 +359,9 @@ Friend Class clsClassFileHandler
                         End If
                     Else
                         APPLOG.WriteLine("Session not found for student -> Student was NOT populated.")
-                        APPLOG.WriteLine(" StudentID = " & iSessionID.ToString)
+                        If oDt.Columns.Contains(PN_ID) Then
+                            APPLOG.WriteLine(" StudentID = " & oDt.Rows(i)(PN_ID).ToString)
+                        End If
                         APPLOG.WriteLine(" SessionID = " & iSessionID.ToString)
                     End If
                 Next
