@@ -66,7 +66,9 @@ Public Class ComboBoxEx
             e.DrawFocusRectangle()
         Else
             ' Text is just painted with the existing parameters.
-            e.Graphics.FillRectangle(New SolidBrush(c), e.Bounds)
+            Using bgBrush As New SolidBrush(c)
+                e.Graphics.FillRectangle(bgBrush, e.Bounds)
+            End Using
         End If
 
         ' Don't do anything if the index is invalid.
@@ -84,6 +86,7 @@ Public Class ComboBoxEx
 
         ' Draw the text.
         e.Graphics.DrawString(strText, e.Font, objBrush, e.Bounds.Left + 2, e.Bounds.Top + 6)
+        objBrush.Dispose()
     End Sub
 End Class
 
