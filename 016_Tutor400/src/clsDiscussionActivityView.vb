@@ -829,10 +829,10 @@ Private lblGroupSize As New Label
                     If sesStuds.Count = 0 Then Exit For
 
                     If bRandom Then
-                        ' Rnd is in [0, 1). After CInt rounding, the index falls in
-                        ' 0..Count-1. Example with 4 left: 3 * 0.9 = 2.7 rounds to 3, the last
-                        ' index.
-                        iRandom = CInt((sesStuds.Count - 1) * Rnd())
+                        ' Rnd is in [0, 1). Flooring Count * Rnd gives each index in
+                        ' 0..Count-1 the same chance. Example with 4 left: 4 * 0.9 = 3.6 floors
+                        ' to 3, the last index.
+                        iRandom = CInt(Int(sesStuds.Count * CDbl(Rnd())))
                         myUser = New clsUser
                         myUser = sesStuds.Values.Item(iRandom)
                         myGroup.users.Add(myUser.ID.ToString(CultureInfo.InvariantCulture), myUser)
@@ -1043,8 +1043,8 @@ Private lblGroupSize As New Label
 
     ''' <summary>
     ''' Clamps the text to the accepted-user count and sets the trackbar Maximum. Example: 5
-    ''' students and "8" gives "5"; 2 students always gives "2". Each Text assignment fires
-    ''' TextChanged, which also raises anything below 2 to 2. Val of non-numeric text is 0.
+    ''' students and "8" gives "5"; 2 students always gives "2". Anything below 2 is raised to
+    ''' 2, and each Text assignment fires TextChanged. Val of non-numeric text is 0.
     ''' </summary>
     Private Sub ValidateGroupSize()
         ' Set right values to group size
@@ -1060,7 +1060,7 @@ Private lblGroupSize As New Label
             If iGroupSize > iSesStudCount Then
                 Me.txtGroupSize.Text = iSesStudCount.ToString()
             Else
-                Me.txtGroupSize.Text = iGroupSize.ToString()
+                Me.txtGroupSize.Text = Math.Max(iGroupSize, 2).ToString()
             End If
         End If
     End Sub
@@ -1317,6 +1317,12 @@ Private lblGroupSize As New Label
         UpdateGroupSizeInfo(tbGroupSize.Value)
     End Sub
     Private Sub txtGroupSize_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtGroupSize.TextChanged
+        Dim iValue As Integer = CInt(Val(txtGroupSize.Text.Trim))
+        ' While the tutor is still typing, a partial entry below 2 is left as it is.
+        If iValue < 2 AndAlso txtGroupSize.Focused Then Return
+        UpdateGroupSizeInfo(iValue)
+    End Sub
+    Private Sub txtGroupSize_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtGroupSize.Leave
         UpdateGroupSizeInfo(CInt(Val(txtGroupSize.Text.Trim)))
     End Sub
 
