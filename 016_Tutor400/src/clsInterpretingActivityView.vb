@@ -109,7 +109,11 @@ Public Class clsInterpretingActivityView
         End If
         btnReplay.ButtonText = LOCAL.Text("ACT_BTN_REPLAY", "Replay")
         btnEndActivity.ButtonText = LOCAL.Text("ACT_BTN_END", "End")
-        btnPauseRecording.ButtonText = LOCAL.Text("ACT_AP_BTN_REC_PAUSE", "Pause recording")
+        If btnPauseRecording.ButtonState = CmdButton.CmdButton.ButtonStateType.ButtonState2 Then
+            btnPauseRecording.ButtonText = LOCAL.Text("ACT_AP_BTN_REC_CONT", "Resume recording")
+        Else
+            btnPauseRecording.ButtonText = LOCAL.Text("ACT_AP_BTN_REC_PAUSE", "Pause recording")
+        End If
     End Sub
 
     Friend Overrides Sub ConnectionChanged(bConnected As Boolean)
