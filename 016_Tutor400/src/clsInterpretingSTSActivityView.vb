@@ -218,8 +218,9 @@ Inherits clsActivityView
     End Sub
     Public Sub APPMODEL_STSSessionChanged(ByVal a_pSession As STM.Objects.ISession, ByVal a_StateOperation As STM.Enums.StateOperation) Handles m_oAppModel.STSSessionChanged
         If Session IsNot Nothing Then
-            ' Any session whose ID ends with this label is taken as the delegate session.
-            If a_pSession.SessionId.EndsWith(Session.Label) Then
+            ' Only the session whose ID equals the delegate session ID derived from this label is
+            ' taken as the delegate session.
+            If a_pSession.SessionId = "STSDelegates_" & Session.Label Then
                 If a_StateOperation = StateOperation.Remove Then
                     Session.RemoveSTMProperty("STS/Session", True)
                     sesDelegates = Nothing
