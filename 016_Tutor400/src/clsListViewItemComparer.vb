@@ -71,9 +71,9 @@ Public Class clsListViewItemComparer
                        Return Int32.MaxValue
                    ElseIf P1.IsPlaylistRoot And P2.IsContentLibrary Then
                        Return Int32.MinValue
-                   ElseIf P1.IsContentLibrary Or P1.IsPlaylistRoot Then
+                   ElseIf (P1.IsContentLibrary Or P1.IsPlaylistRoot) And Not (P2.IsContentLibrary Or P2.IsPlaylistRoot) Then
                        Return Int32.MinValue
-                   ElseIf P2.IsContentLibrary Or P2.IsPlaylistRoot Then
+                   ElseIf (P2.IsContentLibrary Or P2.IsPlaylistRoot) And Not (P1.IsContentLibrary Or P1.IsPlaylistRoot) Then
                        Return Int32.MaxValue
                    End If
                End If
