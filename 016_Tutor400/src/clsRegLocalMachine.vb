@@ -622,6 +622,7 @@ Public Class clsRegLocalMachine
                     If apppathRegKey IsNot Nothing Then
                         ' Passing Nothing as the name reads the key's unnamed default value.
                         Dim defaultValue As Object = apppathRegKey.GetValue(Nothing, Nothing)
+                        apppathRegKey.Close()
                         ' If a matching key has no default value, sFilePath is left as Nothing and
                         ' the search goes on. A False result can therefore come with sFilePath
                         ' changed to Nothing.
@@ -879,6 +880,7 @@ Public Class clsRegLocalMachine
                 ' The value is stored as a string. A Nothing sValue raises ArgumentNullException,
                 ' which is caught and logged.
                 regKey.SetValue(sValueName, sValue)
+                Return True
             End If
 
         Catch ex As ArgumentNullException
@@ -899,7 +901,7 @@ Public Class clsRegLocalMachine
                 regKey.Close()
             End If
         End Try
-        Return True
+        Return False
     End Function
 
 End Class
