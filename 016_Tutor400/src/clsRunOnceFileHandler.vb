@@ -30,8 +30,20 @@ Public Class clsRunOnceFileHandler
             Else
                 m_sSoundsetVal = ""
             End If
-            ' Every assignment rewrites the whole file.
-            WriteAllValues()
+            ' Setting True rewrites the whole file; setting False removes it, since only its presence is read.
+            If value Then
+                WriteAllValues()
+            ElseIf File.Exists(m_sRunOnceFileFullname) Then
+                Try
+                    File.Delete(m_sRunOnceFileFullname)
+                Catch ex As UnauthorizedAccessException
+                    modMain.APPMODEL.OwnExceptionHandling = True
+                    modMain.LogException(ex)
+                Catch ex As IOException
+                    modMain.APPMODEL.OwnExceptionHandling = True
+                    modMain.LogException(ex)
+                End Try
+            End If
         End Set
     End Property
 
