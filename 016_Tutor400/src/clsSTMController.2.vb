@@ -202,6 +202,10 @@ Partial Public Class clsSTMController
                 m_iMixer = Nothing
                 APPLOG.WriteLine("<- m_iPlayer = Nothing")
                 m_iPlayer = Nothing
+                APPLOG.WriteLine("<- m_iStreamer = Nothing")
+                m_iStreamer = Nothing
+                APPLOG.WriteLine("<- m_iMarker = Nothing")
+                m_iMarker = Nothing
                 APPLOG.WriteLine("<- m_iLicense = Nothing")
                 m_iFileOp = Nothing
 
