@@ -503,7 +503,7 @@ Public Class clsAppController
 
                             If sNameType = StudentNameSelectionType.Ldap Then
                                 'Add LDAP
-                                If oStud.LDAPName Is Nothing Or oStud.LDAPName Is "" Then
+                                If String.IsNullOrEmpty(oStud.LDAPName) Then
                                     oStud.Name = oStud.STMUser.Info.UserName
                                 Else
                                     oStud.Name = oStud.LDAPName

@@ -290,8 +290,10 @@ Partial Public Class clsSTMController
                         oUser.ConnectionType = BrandPridelio.TutorCommon.StudentConnectionType.SERVER
                     End If
 
-                    oUser.ComputerName = user.Info.ComputerName
-                    oUser.LoginName = user.Info.UserName
+                    If oUser.STMUser.Info IsNot Nothing Then
+                        oUser.ComputerName = user.Info.ComputerName
+                        oUser.LoginName = user.Info.UserName
+                    End If
 
                     CheckVersions(oUser)
 
@@ -357,7 +359,7 @@ Partial Public Class clsSTMController
                 Return oStud.STMUser.Info.UserName
             Case BrandPridelio.TutorCommon.StudentNameSelectionType.LDAP
                 ' An LDAP name is used only when one is held. Otherwise the login name is shown.
-                If oStud.LDAPName IsNot Nothing And oStud.LDAPName IsNot "" Then
+                If Not String.IsNullOrEmpty(oStud.LDAPName) Then
                     Return oStud.LDAPName
                 Else
                     Return oStud.STMUser.Info.UserName
@@ -720,7 +722,7 @@ Partial Public Class clsSTMController
             Dim arrAppList As String() = sList.Split(ch)
             For i As Integer = 0 To arrAppList.Length - 1
                 sList = arrAppList(i).Trim
-                If (sList.Length > 0) Then oList.Add(sList, sList)
+                If (sList.Length > 0) AndAlso Not oList.ContainsKey(sList) Then oList.Add(sList, sList)
             Next
         End If
         Return oList
