@@ -201,12 +201,12 @@ Partial Public Class clsSTMController
                     If fi.Exists Then
                         Try
                             Dim sInfoName As String = ReplaceIllegalCharacters(oStud.UniqueName, "$")
-                            ' This copy plus delete renames the file after the student. fi.Name
-                            ' already holds the extension, so a.wav becomes "a.wav (name).wav".
+                            ' This copy plus delete renames the file after the student. The
+                            ' extension is kept once, so a.wav becomes "a (name).wav".
                             ' Overwrite is True, so collecting again from the same student
                             ' replaces the earlier copy.
                             fi.CopyTo(fi.DirectoryName & Path.DirectorySeparatorChar & _
-                                      fi.Name & " (" & sInfoName & ")" & _
+                                      Path.GetFileNameWithoutExtension(fi.Name) & " (" & sInfoName & ")" & _
                                       fi.Extension, True)
                             ' This is reached only when CopyTo succeeded. If the copy throws, the
                             ' received file stays under its own name.
@@ -458,7 +458,7 @@ Partial Public Class clsSTMController
         Dim i As Collections.IDictionaryEnumerator = APPMODEL.Groups.GetEnumerator
         Dim grp As clsGroup
         While i.MoveNext
-            grp = i.Current
+            grp = CType(i.Value, clsGroup)
             If grp.GroupType = grpType Then
                 FindGroups.Add(grp)
             End If
