@@ -151,6 +151,7 @@ Partial Public Class clsSTMController
             End If
         End If
 
+        Return bVerOK
     End Function
     ''' <summary>
     ''' Compares this client's STM interface version with the server version in
@@ -339,6 +340,9 @@ Partial Public Class clsSTMController
                 m_STM.Interface.Events.UnhookProperty(PN_TEMPFILES_CLEARED, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
                 m_STM.Interface.Events.UnhookProperty(PN_LOGFILES_STATE, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
                 m_STM.Interface.Events.UnhookProperty("Activities/TEM/UserID", New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
+
+                m_STM.Interface.Events.UnhookProperty(STM.Names.STM._PhoneSystem, New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
+                m_STM.Interface.Events.UnhookProperty("Phone/Session", New STM.Events.STMUserPropertyChanged(AddressOf UserProperty_changed))
             Catch ex As Exception
             End Try
         End If
