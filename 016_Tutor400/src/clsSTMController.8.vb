@@ -330,12 +330,12 @@ Partial Public Class clsSTMController
         End Try
 
         If mouse Then
-            ' The driver lock follows only the mouse flag, not the keyboard flag. bOK is
-            ' assigned again here, so the value returned is the result of this driver step,
-            ' not of the SetState for screen, keyboard, mouse and voice insert above.
-            bOK = MySTM.Statemanager.CommonOperations.SetState(Classroom, oDest, driverLockOpb)
+            ' The driver lock follows only the mouse flag, not the keyboard flag. The value
+            ' returned is True only if both this driver step and the SetState for screen,
+            ' keyboard, mouse and voice insert above succeeded.
+            bOK = MySTM.Statemanager.CommonOperations.SetState(Classroom, oDest, driverLockOpb) And bOK
         Else
-            bOK = MySTM.Statemanager.CommonOperations.RemoveState(Classroom, oDest, driverLockOpb)
+            bOK = MySTM.Statemanager.CommonOperations.RemoveState(Classroom, oDest, driverLockOpb) And bOK
         End If
 
         Return bOK
@@ -432,6 +432,7 @@ Partial Public Class clsSTMController
         Else
             m_STM.MarkerOperations.EndMarker(Classroom, oSource.STMUser, oDest.STMSession)
         End If
+        Return True
     End Function
 
     Private Sub Marker_eventMarkerClosed() Handles m_iMarker.eventMarkerClosed
