@@ -393,6 +393,8 @@ Public Class clsSesTabsView
                 lbl.Font = New Font("Microsoft Sans Serif", 8, FontStyle.Bold)
                 lbl.Visible = True
             Else
+                lbl.ForeColor = Color.LightGray
+                lbl.Font = New Font("Microsoft Sans Serif", 8, FontStyle.Regular)
                 If oSes.State = GUICommon.Enums.SessionStates.Started Then
                     lbl.Visible = True
                 Else
