@@ -202,7 +202,7 @@ Public Class clsSession
             Case 41
                 CurrentAnnotations = New clsAnnotation
                 If GetAnnotations() Then
-                    IVisualPlayer.SetPropertyBool(VisualPlayer.VisualPlayerProperty.pHasVideoCutpointEnabled, CurrentAnnotations.SubtitleExists)
+                    IVisualPlayer.SetPropertyBool(VisualPlayer.VisualPlayerProperty.pHasVideoCutpointEnabled, CurrentAnnotations.VideoExists)
                     IVisualPlayer.SetPropertyBool(VisualPlayer.VisualPlayerProperty.pHasImageCutpointEnabled, CurrentAnnotations.ImageExists)
                     IVisualPlayer.SetPropertyBool(VisualPlayer.VisualPlayerProperty.pHasTextCutpointEnabled, CurrentAnnotations.TextExists)
                     IVisualPlayer.SetPropertyBool(VisualPlayer.VisualPlayerProperty.pHtml, CurrentAnnotations.HtmlExists)
@@ -1149,7 +1149,7 @@ Public Class clsSession
             Dim a() As String = apps.Split(separator)
             For i As Integer = 0 To a.Length - 1
                 apps = a(i).Trim()
-                If apps.Length > 0 Then
+                If apps.Length > 0 AndAlso Not tmp.ContainsKey(apps) Then
                     tmp.Add(apps, apps)
                 End If
             Next i
@@ -1236,8 +1236,8 @@ Public Class clsSession
         Private Sub Dispose(ByVal disposing As Boolean)
             If disposing Then
                 ' Dispose of managed objects.
-                [Delegate].Remove(m_Player.EventCallback, New NCommon.eventcallbackdelegate(AddressOf Player_eventPlayerEventCallback))
-                [Delegate].Remove(m_Player.AnnotationCallback, New NCommon.annotationcallbackdelegate(AddressOf Player_eventPlayerAnnotationCallback))
+                m_Player.EventCallback = CType([Delegate].Remove(m_Player.EventCallback, New NCommon.eventcallbackdelegate(AddressOf Player_eventPlayerEventCallback)), NCommon.eventcallbackdelegate)
+                m_Player.AnnotationCallback = CType([Delegate].Remove(m_Player.AnnotationCallback, New NCommon.annotationcallbackdelegate(AddressOf Player_eventPlayerAnnotationCallback)), NCommon.annotationcallbackdelegate)
             End If
 
             ' Release unmanaged resources.
