@@ -9,6 +9,7 @@ Public Class clsSessionController
 
     Private WithEvents m_oModel As clsSession
     Private m_ActView As clsActivityView
+    Private Shared m_oMicCursor As Cursor
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Dispose(True)
@@ -605,7 +606,8 @@ Public Class clsSessionController
             ' The cursor is loaded from an embedded resource named Mic3.ico in this type's
             ' namespace. It is replaced only in compatible selection mode; in other modes the
             ' panel copies whatever the application cursor currently is.
-            AppView.Cursor = New Cursor(Me.GetType(), "Mic3.ico")
+            If m_oMicCursor Is Nothing Then m_oMicCursor = New Cursor(Me.GetType(), "Mic3.ico")
+            AppView.Cursor = m_oMicCursor
         End If
         AppView.pnlClassroom.Cursor = AppView.Cursor
 
