@@ -458,6 +458,8 @@ Public Class clsSessionView
                     Next
                 End If
             End With
+        Else
+            oCloseDialog.Dispose()
         End If
     End Sub
 
