@@ -320,6 +320,7 @@ Public Class clsStudentView
             picStud.Dispose()
             picRecorder.Dispose()
             If Not picFailure Is Nothing Then picFailure.Dispose()
+            If Not picChairman Is Nothing Then picChairman.Dispose()
             If Not fClone Is Nothing Then fClone.Dispose()
 
             'Remove controls
@@ -329,6 +330,7 @@ Public Class clsStudentView
                 .Remove(lblPos)
                 lblPos.Dispose()
                 .Remove(lblName)
+                lblName.Dispose()
                 .Remove(lblPairName)
                 lblPairName.Dispose()
                 .Remove(lblPairPos)
@@ -403,7 +405,7 @@ Public Class clsStudentView
         If pos = 0 Then lblPairPos.Text = "" Else lblPairPos.Text = pos.ToString
         With lblPairPos
             .ForeColor = lblName.ForeColor
-            ttip.SetToolTip(lblPairName, LOCAL.Text("STUD_TTIP_STSROLE", "Student Conference role"))
+            ttip.SetToolTip(lblPairPos, LOCAL.Text("STUD_TTIP_STSROLE", "Student Conference role"))
             .BringToFront()
             .Refresh()
         End With
@@ -1039,7 +1041,7 @@ Public Class clsStudentView
     ''' </summary>
     Public Sub Student_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs)
         'Change the mouse cursor back to normal if the Ctrl release action was not handled in the mainwindow
-        If (e.KeyCode And Keys.ControlKey) = Keys.ControlKey Then
+        If e.KeyCode = Keys.ControlKey Then
             Select Case Model.Session.StudentSelectionState
                 Case StudSelectionState.Multiselect
                     'if Student is not interpreter, and interpreter we set another cursor.
@@ -1141,7 +1143,7 @@ Public Class clsStudentView
                         Model.Location = pLocation
                         APPMODEL.SaveClassfile = True
                     End If
-                ElseIf fClone IsNot Nothing Then
+                ElseIf m_bDragStarted AndAlso fClone IsNot Nothing Then
                     'Move the label to different location in session. (Drag & drop process)
                     'Calculate the new location
                     pTempLocation.X = m_pMoveOffset.X + (Control.MousePosition.X - m_pMoveOffset.X) - m_pStudOffset.X
@@ -1341,7 +1343,7 @@ Public Class clsStudentView
                     For Each oUsr In oTempList.Values
                         If Not oUsr.Conference Is Nothing Then
                             If oUsr.Conference.Equals(Model.Conference) Then
-                                oSelectedUsers.Add(oUsr.ID.ToString, oUsr)
+                                oSelectedUsers(oUsr.ID.ToString) = oUsr
                             End If
                         End If
                     Next
@@ -1516,6 +1518,7 @@ Public Class clsStudentView
             m_bHandlingInput = True
             Me.ShowPositionEditbox(False)
             m_bHandlingInput = False
+            lblName.Left = lblPos.Left + lblPos.Width
         End If
     End Sub
 
@@ -1585,7 +1588,7 @@ Public Class clsStudentView
     Private Sub mWakeOnLan_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mWakeOnLan.Click
         ' A False result is shown with the unknown-MAC text.
         If clsSTMController.WakeOnLan(Model) Then
-            APPVIEW.AppStatusWrite(LOCAL.Text("APP_STATUS_SWITCH_ON_SENT", "Switch on command sent to student - " + Model.Name), True)
+            APPVIEW.AppStatusWrite(LOCAL.Text("APP_STATUS_SWITCH_ON_SENT", "Switch on command sent to student") + " - " + Model.Name, True)
         Else
             APPVIEW.AppStatusWrite(LOCAL.Text("APP_STATUS_SWITCH_ON_FAILED", "Switch on command sending failed. MAC address is unknown for student") + " - " + Model.Name)
         End If
