@@ -764,6 +764,7 @@ Public Class clsTEM4ActivityView
 
         m_bAskFromAll = dlgDialog.AskFromAll
 
+        dlgDialog.Dispose()
         dlgDialog = Nothing
 
         Return bStatus

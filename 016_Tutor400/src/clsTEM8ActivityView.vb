@@ -702,6 +702,7 @@ Public Class clsTEM8ActivityView
         End If
         ' Taken from the dialog even when it was cancelled.
         Me.m_bAskFromAll = oDlg.AskFromAll
+        oDlg.Dispose()
         oDlg = Nothing
 
         Return bOK
