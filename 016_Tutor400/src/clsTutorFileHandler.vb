@@ -53,7 +53,7 @@ Class clsTutorFileHandler
         Try
             ' The file is created or overwritten and written as UTF-16. WriteStartDocument(True)
             ' marks the document standalone.
-            Dim xmlTrw As New System.Xml.XmlTextWriter(sFileName, System.Text.Encoding.Unicode)
+            Using xmlTrw As New System.Xml.XmlTextWriter(sFileName, System.Text.Encoding.Unicode)
             xmlTrw.WriteStartDocument(True)
             With xmlTrw
                 .Formatting = System.Xml.Formatting.Indented
@@ -107,6 +107,7 @@ Class clsTutorFileHandler
                 .WriteEndDocument()
                 .Close()
             End With
+            End Using
             ' This point is only reached when the whole document was written. Clearing oException
             ' makes the Return below report success.
             ExcType = BrandPridelio.TutorCommon.FileExceptionType.None
@@ -162,7 +163,8 @@ Class clsTutorFileHandler
                 ' absent.
                 If XMLdtt.Columns.Contains(PN_LASTCLASS) Then oTut.LastClass = XMLdtt.Rows(0).Item(PN_LASTCLASS).ToString
                 If XMLdtt.Columns.Contains(PN_CULTURE) Then oTut.Culture = XMLdtt.Rows(0).Item(PN_CULTURE).ToString
-                ' CInt converts the attribute text. Text that is not a whole number throws.
+                ' CInt converts the attribute text. Text that is not a whole number throws, and the
+                ' file is reported as corrupted.
                 If XMLdtt.Columns.Contains(PN_AUTOSCANINTERVAL) Then oTut.AutoScanInterval = CInt(XMLdtt.Rows(0).Item(PN_AUTOSCANINTERVAL))
                 If XMLdtt.Columns.Contains(PN_AUTOSCANORDER) Then oTut.AutoScanOrder = CInt(XMLdtt.Rows(0).Item(PN_AUTOSCANORDER))
                 If XMLdtt.Columns.Contains(PN_REMOTESTRETCHMODE) Then oTut.RemoteStretchMode = CInt(XMLdtt.Rows(0).Item(PN_REMOTESTRETCHMODE))
@@ -323,6 +325,12 @@ Class clsTutorFileHandler
             APPMODEL.OwnExceptionHandling = True
             LogException(ex)
             retException = BrandPridelio.TutorCommon.FileExceptionType.UnAuthorizedAccess
+            Return False
+        Catch exCast As InvalidCastException
+            APPLOG.WriteLine(Error_, "Reading Tutor configuration file failed: " & sFileName)
+            APPMODEL.OwnExceptionHandling = True
+            LogException(exCast)
+            retException = BrandPridelio.TutorCommon.FileExceptionType.Corrupted
             Return False
         End Try
 
