@@ -89,7 +89,7 @@ Public Class ctrlTimerView
         ' as -1 or 60 and is carried. Example: 0:05:00 minus one second gives -1, then 0:04:59; at
         ' 0:00:00 it stays at 0.
         If numSeconds.Value = -1 Then     'we're decrementing yet the 'seconds' LEDs are at <0
-            If numMinutes.Value <> 0 Then  'are the 'minutes' LEDs at >0?
+            If numMinutes.Value <> 0 Or numHours.Value <> 0 Then  'are the 'minutes' or 'hours' LEDs at >0?
                 numSeconds.Value = 59
                 numMinutes.Value -= 1
             Else
