@@ -120,9 +120,13 @@ Public Class frmAddTutor
 			lblTutorDir.Text = m_sClassDirRoot & Path.DirectorySeparatorChar & sFile
 		End If
 
-		' Save reads the file name back from this label, so it must be refreshed on every key.
+		' Save reads the file name back from this label, so it must be refreshed on every change.
 		lblTutorFileFullname.Text = sFile & "." & BRAND.EXTENSION_TUTORFILE
 
+	End Sub
+
+	Private Sub txtTutorName_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtTutorName.TextChanged
+		txtTutorName_KeyUp(sender, Nothing)
 	End Sub
 
 	Private Sub btnClassFileBrowse_ButtonMouseClick(ByVal sender As Object) Handles btnClassFileBrowse.ButtonMouseClick
@@ -199,8 +203,8 @@ Public Class frmAddTutor
 				End If
 			End If
 
-			' The class folder is created before the file is written; an IOException from
-			' Create lands in the Catch below.
+			' The class folder is created before the file is written; an IOException or an
+			' access-denied error from Create lands in the Catch below.
 			oTutorDir = New DirectoryInfo(lblTutorDir.Text)
 			If Not oTutorDir.Exists Then oTutorDir.Create()
 
@@ -221,7 +225,7 @@ Public Class frmAddTutor
 								LOCAL.Text("CTF_DLG_TUTORFILE_CREATE_FAILED_2", "Adding Tutor canceled"), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
 			End If
 
-		Catch eIO As IO.IOException
+		Catch eIO As Exception When TypeOf eIO Is IO.IOException OrElse TypeOf eIO Is UnauthorizedAccessException
 
 			APPLOG.WriteLine(Logger.MessageLevel.Error, "Creating tutor class directory failed. Directory: " & lblTutorDir.Text)
 			LogException(eIO)
@@ -231,7 +235,7 @@ Public Class frmAddTutor
 		End Try
 
 		' Every other path ends here, so the dialog closes after a successful write, a failed
-		' write or an IOException alike. Closing, not disposing, lets Mono give the windows behind
+		' write or a caught directory error alike. Closing, not disposing, lets Mono give the windows behind
 		' the dialog back to the user.
 		Me.Close()
 
