@@ -46,10 +46,8 @@ Partial Public Class frmAppView
                     Dim sorList01 As New SortedList(Of String, clsUser)
                     sorList01 = oSession.Controller.GetNotAcceptedUsers()
                     For Each oUser As clsUser In sorList01.Values
-                        ' SortedList.Add throws on a key already present, so a user ID that is not
-                        ' accepted in more than one session raises here; the Catch below then ends
-                        ' the report with only the lines written so far.
-                        sortUsrMissing.Add(oUser.ID.ToString, oUser)
+                        ' A user ID that is not accepted in more than one session is listed once.
+                        If Not sortUsrMissing.ContainsKey(oUser.ID.ToString) Then sortUsrMissing.Add(oUser.ID.ToString, oUser)
                     Next
 
                     Dim intAcceptedCount As Integer = oSession.Controller.GetAcceptedUsersCount
@@ -92,6 +90,7 @@ Partial Public Class frmAppView
                 stwrOutputFile.Dispose()
                 stwrOutputFile = Nothing
             Catch ex As Exception
+                MessageBox.Show(ex.Message, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
                 If stwrOutputFile IsNot Nothing Then
                     stwrOutputFile.Close()
                     stwrOutputFile.Dispose()
@@ -185,6 +184,7 @@ Partial Public Class frmAppView
             If fiTest.Exists Then
                 APPLOG.WriteLine("Executing Sound Hardware Test Wizard: " + strFile + " " + BRAND.DEFAULT_AUDIOWIZ_ARG_TEST)
                 Dim prcProgram As Process = Diagnostics.Process.Start(strFile, BRAND.DEFAULT_AUDIOWIZ_ARG_TEST)
+                If prcProgram IsNot Nothing Then prcProgram.Dispose()
             Else
                 APPLOG.WriteLine(Logger.MessageLevel.Warning, "Executing Sound Hardware Test Wizard failed. Wizard not found.")
                 MessageBox.Show(LOCAL.Text("SOUNDWIZ_DLG_EXEC_FAILED_1", "Executing Sound Hardware Test Wizard failed.") + LOCAL.Text("SOUNDWIZ_DLG_EXEC_FAILED_2", "Wizard application not found.") + vbNewLine + vbNewLine + LOCAL.Text("SOUNDWIZ_DLG_EXEC_FAILED_3", "Application:") + " " + strFile, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
@@ -263,6 +263,7 @@ Partial Public Class frmAppView
 
         Try
             Dim prcExe As Process = Diagnostics.Process.Start(strFile)
+            If prcExe IsNot Nothing Then prcExe.Dispose()
             ' Logged only if Start returns without throwing.
             APPLOG.WriteLine("Exam wizard opened.  File: " + strFile)
 
@@ -344,6 +345,7 @@ Partial Public Class frmAppView
         Try
             APPLOG.WriteLine("Executing: " + BRAND.DEFAULT_UPDATE_EXE)
             Dim prcCheck As Process = Diagnostics.Process.Start(BRAND.DEFAULT_UPDATE_EXE)
+            If prcCheck IsNot Nothing Then prcCheck.Dispose()
 
         Catch ExecuteEx As Win32Exception
             APPMODEL.OwnExceptionHandling = True
@@ -357,6 +359,7 @@ Partial Public Class frmAppView
 
         Try
             Dim prcExe As Process = Diagnostics.Process.Start(strFile)
+            If prcExe IsNot Nothing Then prcExe.Dispose()
             APPLOG.WriteLine("Help file opened.  File: " + strFile)
 
         Catch ExecuteEx As Win32Exception
@@ -369,8 +372,8 @@ Partial Public Class frmAppView
     Private Sub mnuContactSupport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuContactSupport.Click
         Dim errorMsg As String = ""
         If Not clsAppController.LaunchWWWSite(BRAND.DEFAULT_WEBSUPPORT, errorMsg) Then
-            MessageBox.Show(LOCAL.Text("TEXT_SANAKOSUPPORT_NOTFOUND ", "Internet home page for Pridelio Support could not be opened.") + vbNewLine + vbNewLine + errorMsg, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
-            AppStatusWrite(LOCAL.Text("TEXT_SANAKOSUPPORT_NOTFOUND ", "Internet home page for Pridelio Support could not be opened."))
+            MessageBox.Show(LOCAL.Text("TEXT_SANAKOSUPPORT_NOTFOUND", "Internet home page for Pridelio Support could not be opened.") + vbNewLine + vbNewLine + errorMsg, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
+            AppStatusWrite(LOCAL.Text("TEXT_SANAKOSUPPORT_NOTFOUND", "Internet home page for Pridelio Support could not be opened."))
         Else
             AppStatusWrite(LOCAL.Text("TEXT_WEBSITE_OPENED", "Web site opened"), True)
         End If
@@ -397,8 +400,8 @@ Partial Public Class frmAppView
             mnuDisableAudio.Checked = (APPMODEL.AudioMode = AudioModeType.InputOnly)
             mnuStreamCD.Checked = APPMODEL.StreamCD
             picLogo.ContextMenu = cmnuHiddenItems
-            cmnuHiddenItems.Show(picLogo, e.Location, LeftRightAlignment.Right)
             mnuDisableAudio.Enabled = Not APPMODEL.ApplicationMode.Equals(BRAND.APPMODE_SKINNY)
+            cmnuHiddenItems.Show(picLogo, e.Location, LeftRightAlignment.Right)
         End If
     End Sub
 
