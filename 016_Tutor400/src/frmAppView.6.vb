@@ -127,10 +127,14 @@ Partial Public Class frmAppView
 
         ' Rebuilt on every paint so the rounded region follows resizes. The radius of 10 must
         ' match the border path below.
+        Dim oldRegion As Region = pnlClassroomBG.Region
         pnlClassroomBG.Region = CreateRoundedRegion(pnlClassroomBG.Size, 10)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
 
         With e.Graphics
-            .DrawPath(New Pen(Brushes.Gray, 3), CreateRoundedGraphicsPath(pnlClassroomBG.Size, 10))
+            Using borderPen As New Pen(Brushes.Gray, 3), borderPath As System.Drawing.Drawing2D.GraphicsPath = CreateRoundedGraphicsPath(pnlClassroomBG.Size, 10)
+                .DrawPath(borderPen, borderPath)
+            End Using
         End With
     End Sub
 
@@ -194,7 +198,7 @@ Partial Public Class frmAppView
                     End If
 
                 Case Interop.WIN.WM_QUERYENDSESSION
-                    APPLOG.WriteLine("-> WM_QUERYENDSESSION        m.LParam: " & m.LParam.ToInt32.ToString)
+                    APPLOG.WriteLine("-> WM_QUERYENDSESSION        m.LParam: " & m.LParam.ToInt64.ToString)
                     ' Result becomes nonzero, which tells Windows this window does not block
                     ' ending the session.
                     m_bVistaSystemShutdown = True
@@ -326,9 +330,11 @@ Partial Public Class frmAppView
         If MySTM.CorridorStudents.Count = 0 Then
             ' Corridor is empty
             lnkCorridor.ForeColor = Color.Black
+            lnkCorridor.LinkColor = Color.Black
         Else
             ' Corridor is populated
             lnkCorridor.ForeColor = BRAND.THISBRAND_LINECOLOR
+            lnkCorridor.LinkColor = BRAND.THISBRAND_LINECOLOR
 
         End If
     End Sub
