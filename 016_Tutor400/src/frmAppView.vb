@@ -87,7 +87,7 @@ Partial Public Class frmAppView : Inherits System.Windows.Forms.Form
     ''' state.
     ''' </summary>
     <DllImport("kernel32.dll", EntryPoint:="IsWow64Process", SetLastError:=True)>
-    Private Shared Function IsWow64Process(ByRef hProcess As IntPtr, ByRef wow64Process As Boolean) As Boolean
+    Private Shared Function IsWow64Process(ByVal hProcess As IntPtr, ByRef wow64Process As Boolean) As Boolean
     End Function
 
     Friend WithEvents mnuStudSettings As MenuItem
