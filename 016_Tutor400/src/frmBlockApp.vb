@@ -361,12 +361,14 @@ Public Class frmBlockApp
         ' Add denied apps to list and mark them as blocked
         For index = 0 To deniedList.Count - 1
             AddItemToList(Me.lstDeniedApps, CStr(deniedList.GetByIndex(index)), "")
+            m_bUpdatingAppList = True
             AddCheckMarkToApp(Me.lstDeniedApps, CStr(deniedList.GetByIndex(index)))
         Next
 
         ' Add allowed apps to list and mark them as blocked
         For index = 0 To allowedList.Count - 1
             AddItemToList(Me.lstAllowedApps, CStr(allowedList.GetByIndex(index)), "")
+            m_bUpdatingAppList = True
             AddCheckMarkToApp(Me.lstAllowedApps, CStr(allowedList.GetByIndex(index)))
         Next
 
@@ -880,6 +882,9 @@ Public Class frmBlockApp
 
         Catch ex As IOException
             sErrorString = ex.Message
+
+        Catch ex As UnauthorizedAccessException
+            sErrorString = ex.Message
         End Try
 
         ' Saving failed, log and notify the operator
@@ -965,6 +970,8 @@ Public Class frmBlockApp
             sErrorString = exmvalue.Message
         Catch exmvalue As IOException
             sErrorString = exmvalue.Message
+        Catch exmvalue As UnauthorizedAccessException
+            sErrorString = exmvalue.Message
         End Try
 
         APPLOG.WriteLine("Opening BlockApp file failed. File: " + s_sFileName + "  EXCEPTION: " + sErrorString)
@@ -1047,9 +1054,6 @@ Public Class frmBlockApp
                     Exit Sub
                 End If
 
-                ' State is 'Application deny', make other state 'Normal'
-                btnAllow.ButtonState = ButtonStateType.BtnState_Normal
-
                 nMode = RROBJ_WKS_APP_MODE_DENY
 
                 ' If a checked app is currently launched to students, the click is undone and
@@ -1058,6 +1062,9 @@ Public Class frmBlockApp
                     btnDeny.ButtonState = ButtonStateType.BtnState_Normal
                     Exit Sub
                 End If
+
+                ' State is 'Application deny', make other state 'Normal'
+                btnAllow.ButtonState = ButtonStateType.BtnState_Normal
 
             End If
         End If
