@@ -141,7 +141,7 @@ Public Class frmHomeWorkView
             For iFileCount = 0 To sFilesSelected.Length - 1
                 Dim fi As New FileInfo(sFilesSelected(iFileCount))
                 'this cannot handle folders....
-                If fi.Exists Then
+                If fi.Exists OrElse IO.Directory.Exists(fi.FullName) Then
                     If (IO.File.GetAttributes(fi.FullName) And FileAttributes.Directory).Equals(FileAttributes.Directory) Then
                         WriteStatus(LOCAL.Text("SESFILES_FOLDERCOPY_DISCARDED", "Copying folder is not supported!"), True, True)
                         ' A folder anywhere in the list ends the whole loop. Files before it have
@@ -191,13 +191,17 @@ Public Class frmHomeWorkView
                     memStream.Close()
 
                     Dim pFileGroupDescriptor As IntPtr = Marshal.AllocHGlobal(FileGroupDescriptorData.Length)
-                    'Explorer return FileGroupDescriptor data with a 4bytes header, 
-                    'need to skip it when copy to FileGroupDescriptor structure
-                    Marshal.Copy(FileGroupDescriptorData, 4, pFileGroupDescriptor, FileGroupDescriptorData.Length - 4)
                     Dim oFileGroupDescriptor As Object = New Object
-                    ' Only the first descriptor after the header is read, so one link is handled
-                    ' per drop.
-                    oFileGroupDescriptor = Marshal.PtrToStructure(pFileGroupDescriptor, GetType(NativeMethods.FILEDESCRIPTORA))
+                    Try
+                        'Explorer return FileGroupDescriptor data with a 4bytes header, 
+                        'need to skip it when copy to FileGroupDescriptor structure
+                        Marshal.Copy(FileGroupDescriptorData, 4, pFileGroupDescriptor, FileGroupDescriptorData.Length - 4)
+                        ' Only the first descriptor after the header is read, so one link is handled
+                        ' per drop.
+                        oFileGroupDescriptor = Marshal.PtrToStructure(pFileGroupDescriptor, GetType(NativeMethods.FILEDESCRIPTORA))
+                    Finally
+                        Marshal.FreeHGlobal(pFileGroupDescriptor)
+                    End Try
 
                     Dim fgdescr As NativeMethods.FILEDESCRIPTORA = If(oFileGroupDescriptor Is Nothing, New NativeMethods.FILEDESCRIPTORA(), CType(oFileGroupDescriptor, NativeMethods.FILEDESCRIPTORA))
                     Dim sFileName As String = fgdescr.cFileName
@@ -803,7 +807,7 @@ Public Class frmHomeWorkView
             txtCollectionPath.Text = sFullPath
             ' Selects the generated subfolder name so typing replaces it. With the root "D:\Work"
             ' (7 characters) the selection starts at 8, just after the separator.
-            txtCollectionPath.Select(sFolder.Length + 1, sFullPath.Length - sFolder.Length - 1)
+            txtCollectionPath.Select(m_sRootPath.Length, sFullPath.Length - m_sRootPath.Length)
         Else
             txtCollectionPath.Text = ""
         End If
