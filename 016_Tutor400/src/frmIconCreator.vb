@@ -210,7 +210,7 @@ Public Class frmIconCreator
         ' checked first.
         Dim oUsers As SortedList = New SortedList
         Dim oUser As clsUser = Nothing
-        oUsers.Add(Me.txtName.Text.ToUpperInvariant, oUser)
+        oUsers.Add(Me.txtName.Text.Trim.ToUpperInvariant, oUser)
 
         For Each oUser In APPMODEL.UsersList.Values
 
@@ -219,9 +219,9 @@ Public Class frmIconCreator
             If oUsers.ContainsKey(oUser.Name.ToUpperInvariant) = True Then
 
                 ' The key matched an earlier user with the same name rather than the typed name.
-                ' That user is skipped, so only the first user with each name is checked in the
-                ' later identifier checks.
-                If oUser.Name.ToUpperInvariant.Equals(Me.txtName.Text.ToUpperInvariant) = False Then
+                ' That user is skipped here; the later identifier checks read every user in the
+                ' layout.
+                If oUser.Name.ToUpperInvariant.Equals(Me.txtName.Text.Trim.ToUpperInvariant) = False Then
                     Continue For
                 End If
 
@@ -239,13 +239,12 @@ Public Class frmIconCreator
 
         Next
 
-        ' Drops the seed entry, whose value is Nothing, so the later loops read ComputerName,
-        ' LoginName and MACAddress only from real users.
-        oUsers.Remove(Me.txtName.Text.ToUpperInvariant)
+        ' Drops the seed entry, whose value is Nothing.
+        oUsers.Remove(Me.txtName.Text.Trim.ToUpperInvariant)
 
         If Me.txtPCName.Text.Trim.Length > 0 Then
 
-            For Each oUser In oUsers.Values
+            For Each oUser In APPMODEL.UsersList.Values
 
                 If Me.txtPCName.Text.Trim.ToUpperInvariant.Equals(oUser.ComputerName.ToUpperInvariant) = True Then
                     If ShowDuplicateMsg(LOCAL.Text("ICO_DLG_COMPNAME_EXISTS", "Given Computer name already exists.")) Then
@@ -261,7 +260,7 @@ Public Class frmIconCreator
 
         If Me.txtLoginName.Text.Trim.Length > 0 Then
 
-            For Each oUser In oUsers.Values
+            For Each oUser In APPMODEL.UsersList.Values
 
                 If Me.txtLoginName.Text.Trim.ToUpperInvariant.Equals(oUser.LoginName.ToUpperInvariant) = True Then
                     If ShowDuplicateMsg(LOCAL.Text("ICO_DLG_USERNAME_EXISTS", "Given User name (login name) already exists.")) Then
@@ -277,7 +276,7 @@ Public Class frmIconCreator
 
         If Me.txtMAC.Text.Trim.Length > 0 Then
 
-            For Each oUser In oUsers.Values
+            For Each oUser In APPMODEL.UsersList.Values
 
                 If Me.txtMAC.Text.Trim.ToUpperInvariant.Equals(oUser.MACAddress.ToUpperInvariant) = True Then
                     If ShowDuplicateMsg(LOCAL.Text("ICO_DLG_MAC_EXISTS", "Given Computer MAC address already exists.")) Then
