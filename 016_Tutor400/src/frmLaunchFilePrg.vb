@@ -229,7 +229,7 @@ Public Class frmLaunchFilePrg
     Private Sub frmLaunchFilePrg_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case e.KeyCode
             Case Keys.Escape
-                MyBase.Dispose()
+                Me.Close()
         End Select
     End Sub
 
@@ -775,6 +775,8 @@ Public Class frmLaunchFilePrg
             Else
                 e.Effect = DragDropEffects.None
             End If
+        ElseIf m_sDragSource Is Me.lstPrograms Then
+            e.Effect = DragDropEffects.Copy
         End If
     End Sub
 
@@ -934,11 +936,12 @@ Public Class frmLaunchFilePrg
             Next
             Dim dobj As New DataObject
             dobj.SetData(DataFormats.FileDrop, True, sDragFiles)
-            ' Cleared only by a drop on ListView1 that takes the internal branch, or by any drop
-            ' on txtInput.
+            ' Cleared by a drop on ListView1 that takes the internal branch, by any drop on
+            ' txtInput, or when the drag ends.
             m_sDragSource = lv
             ' DoDragDrop returns only when the drag ends.
             lv.DoDragDrop(dobj, DragDropEffects.Copy)
+            m_sDragSource = Nothing
         Catch ex As Exception
             APPLOG.WriteLine(Logger.MessageLevel.Exception, "frmLaunchFilePrg/lstPrograms_ItemDrag exception")
             LogException(ex)
