@@ -74,7 +74,7 @@ Public Class frmOpenClassFile
         End With
         With lblFileName
             ' The file name label stops 50 pixels short of the Remove button's left edge.
-            .Size = New Size((btnRemove.Left - 50), 22)
+            .Size = New Size((btnRemove.Left - 50 - .Left), 22)
             .Top = lblFileNameCaption.Top
             .BackColor = Color.FromKnownColor(KnownColor.ControlLight)
         End With
@@ -211,11 +211,10 @@ Public Class frmOpenClassFile
         Dim lvi As New ListViewItem
         Dim lifi As FileInfo
         lvi = lstClasses.SelectedItems(0)
-        ' Fixed entries carry an enum value as Tag and saved files carry their file name, so this
-        ' test works only while EmptyClass and TemplateClass are greater than UserClass. Val of a
-        ' file name returns its leading number, for example 0 for "Algebra.cls" and 12 for
-        ' "12b.cls".
-        If Val(lvi.Tag) > ClassFileType.UserClass Then    'EmptyClass or TemplateClass selected -> disable remove button
+        ' Fixed entries carry an enum value (an Integer) as Tag and saved files carry their file
+        ' name, so only an Integer Tag greater than UserClass marks EmptyClass or TemplateClass,
+        ' whatever number a file name begins with.
+        If TypeOf lvi.Tag Is Integer AndAlso Val(lvi.Tag) > ClassFileType.UserClass Then    'EmptyClass or TemplateClass selected -> disable remove button
             If Val(lvi.Tag) = ClassFileType.EmptyClass Then
                 lblFileName.Text = ""
             End If
@@ -251,20 +250,15 @@ Public Class frmOpenClassFile
             Exit Sub
         End If
 
-        Me.Visible = False
-
-        APPVIEW.Refresh()
-        APPVIEW.BringToFront()
-
         Dim lSelectedClassFileInfo As FileInfo = Nothing  ' will hold the info for selected class file
         Dim lSelectedClassFileItem As ListViewItem = New ListViewItem
         Dim lHandler As New clsClassFileHandler
 
         'set SelectedClassFileType based on selected list item (Empty, Template, or user class file)
         lSelectedClassFileItem = lstClasses.SelectedItems(0)
-        ' Same Tag rule as in lstClasses_SelectedIndexChanged: only the two fixed entries may have
-        ' a Val greater than UserClass.
-        If Val(lSelectedClassFileItem.Tag) > ClassFileType.UserClass Then    'EmptyClass or TemplateClass selected
+        ' Same Tag rule as in lstClasses_SelectedIndexChanged: only the two fixed entries have an
+        ' Integer Tag greater than UserClass.
+        If TypeOf lSelectedClassFileItem.Tag Is Integer AndAlso Val(lSelectedClassFileItem.Tag) > ClassFileType.UserClass Then    'EmptyClass or TemplateClass selected
             If Val(lSelectedClassFileItem.Tag) = ClassFileType.EmptyClass Then
                 SelectedClassFileType = ClassFileType.EmptyClass
             End If
@@ -299,12 +293,17 @@ Public Class frmOpenClassFile
                 APPVIEW.AppStatusWrite(LOCAL.Text("CTF_STATUS_READING_FAILED", "Reading class file failed"))
                 MessageBox.Show(LOCAL.Text("CTF_DLG_CLASSFILE_ERR_1" _
                    , "Reading class file failed. Select another class file to continue!") _
-                   & vbNewLine & vbNewLine & LOCAL.Text("CLASS_FILE", "File: ") & " " & APPMODEL.ClassFileName, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                   & vbNewLine & vbNewLine & LOCAL.Text("CLASS_FILE", "File: ") & " " & lSelectedClassFileInfo.FullName, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Sub
             End If
             'new class file has been selected
             SelectedClassFile = lSelectedClassFileInfo.FullName
         End If
+
+        Me.Visible = False
+
+        APPVIEW.Refresh()
+        APPVIEW.BringToFront()
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
@@ -345,10 +344,10 @@ Public Class frmOpenClassFile
 
                 ifiPropFile.Delete()
                 APPLOG.WriteLine("Class file removed           " & lFileName)
+                APPVIEW.AppStatusWrite(LOCAL.Text("CTF_STATUS_CLASSFILE_REMOVED", "Class file removed"), True)
             Else
                 APPLOG.WriteLine("Removing class file failed. File not found.")
             End If
-            APPVIEW.AppStatusWrite(LOCAL.Text("CTF_STATUS_CLASSFILE_REMOVED", "Class file removed"), True)
 
 
         Catch ex As Exception
