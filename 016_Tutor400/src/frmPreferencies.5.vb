@@ -112,7 +112,6 @@ Partial Public Class frmPreferencies
             pnlTutor.Location = New System.Drawing.Point(GAP_X, btnTutor.Top + btnTutor.Height - 1)
         End If
 
-        pnlTutor.Location = New System.Drawing.Point(GAP_X, btnTutor.Top + btnTutor.Height - 1)
         pnlTutor.BackColor = BRAND.APPBG_COLOR
         pnlTutor.Width = 540
 
