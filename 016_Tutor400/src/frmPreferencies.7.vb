@@ -258,6 +258,7 @@ Partial Public Class frmPreferencies
         ' with.
         m_sOrgClassDir = sDirectory
         APPLOG.WriteLine("Tutor class dir changed      " & sDirectory)
+        Return True
       End If
     End If
   End Function
