@@ -137,6 +137,7 @@ Partial Public Class frmPreferencies
             lnkStudUpdPathEdit.Text = sNewpath
             lnkStudUpdPathEdit.Tag = sNewpath
             APPLOG.WriteLine("StudentInstallPath changed:   " & sNewpath)
+            Return True
         End If
 
     End Function
