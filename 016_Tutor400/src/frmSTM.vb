@@ -223,7 +223,7 @@ Public Class frmSTM
     Private Sub btnExpand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExpand.Click
         tView.SuspendLayout()
         tView.ExpandAll()
-        tView.Nodes.Item(0).EnsureVisible()
+        If tView.Nodes.Count > 0 Then tView.Nodes.Item(0).EnsureVisible()
         tView.ResumeLayout()
     End Sub
 
@@ -253,13 +253,13 @@ Public Class frmSTM
             sRelativeNodePath = sRelativeNodePath.TrimStart("\"c, ControlChars.NullChar)
 
             Dim iTempIndex As Integer
-            ' Node text has the form "name = value", so the value starts two characters after the
-            ' last "=" and the path ends one before it. For "Activities\APExam\UserID = 42", "="
-            ' sits at 25, giving value "42" and path "Activities\APExam\UserID".
-            iTempIndex = sRelativeNodePath.LastIndexOf("=")
+            ' Node text has the form "name = value", so the value starts three characters after the
+            ' first " = " and the path ends just before it. For "Activities\APExam\UserID = 42", " = "
+            ' sits at 24, giving value "42" and path "Activities\APExam\UserID".
+            iTempIndex = sRelativeNodePath.IndexOf(" = ")
             If iTempIndex >= 0 Then
-                sValue = sRelativeNodePath.Remove(0, iTempIndex + 2)
-                sPath = sRelativeNodePath.Remove(iTempIndex - 1, sRelativeNodePath.Length - iTempIndex + 1)
+                sValue = sRelativeNodePath.Remove(0, iTempIndex + 3)
+                sPath = sRelativeNodePath.Remove(iTempIndex)
             Else
                 If sRelativeNodePath.Length > 0 Then
                     sPath = sRelativeNodePath
@@ -301,7 +301,7 @@ Public Class frmSTM
 
             ' A move that would push the panel past the form edges is ignored, so the panel stops
             ' rather than clipping.
-            If (_TopLeft.X >= 0) And (_TopLeft.X <= (Me.Width - gbProperty.Width)) And (_TopLeft.Y >= 0) And (_TopLeft.Y <= (Me.Height - gbProperty.Height)) Then
+            If (_TopLeft.X >= 0) And (_TopLeft.X <= (Me.ClientSize.Width - gbProperty.Width)) And (_TopLeft.Y >= 0) And (_TopLeft.Y <= (Me.ClientSize.Height - gbProperty.Height)) Then
                 gbProperty.Location = _TopLeft
             End If
         End If
