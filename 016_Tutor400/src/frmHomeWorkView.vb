@@ -282,7 +282,7 @@ Public Class frmHomeWorkView
     Private Function ConfirmFileRemove(ByVal sInfoText As String) As Boolean
         ' Both No and Cancel count as declining.
         If MessageBox.Show(sInfoText, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption) <> DialogResult.Yes Then
-            WriteStatus(LOCAL.Text("SESFILES_CLOSING_CANCELED", "Removing files canceled"), False, True)
+            WriteStatus(LOCAL.Text("SESFILES_REMOVING_CANCELED", "Removing files canceled"), False, True)
             Return False
         Else
             Return True

@@ -369,7 +369,7 @@ Partial Public Class frmSessionFiles
 
         ' Only Yes confirms the delete. No and Cancel both count as canceled.
         If MessageBox.Show(sInfoText, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption) <> System.Windows.Forms.DialogResult.Yes Then
-            WriteStatus(LOCAL.Text("SESFILES_CLOSING_CANCELED", "Removing files canceled"), False)
+            WriteStatus(LOCAL.Text("SESFILES_REMOVING_CANCELED", "Removing files canceled"), False)
             Return False
         Else
             Return True
