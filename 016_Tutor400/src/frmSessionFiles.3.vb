@@ -281,6 +281,7 @@ Partial Public Class frmSessionFiles
           ' recreated on each call. Nothing is copied here.
           If sTargetListviewID = "ONLINE" Then
             files.Add(fileInfo)
+            bOK = True
             Continue For
           End If
           bOK = CopyFile(fileInfo, sTargetPath, sTargetListviewID, bCanceled)
@@ -327,23 +328,22 @@ Partial Public Class frmSessionFiles
       AddFileToCopyList(m_colCopyFiles, m_oFileCopyInfo)
 
       ' Create a thread to do the actual copy operation 
-      ' if the thread doesn't exist or has already been started.
+      ' if the thread doesn't exist or has already ended.
       If threadCopyFile Is Nothing Then
         threadCopyFile = New Thread(AddressOf StartCopying)
         threadCopyFile.Name = "Tutor_GUI_sessionfiles_copy_thread" ' for debugging purposes
         threadCopyFile.Priority = ThreadPriority.AboveNormal
       End If
-      ' A Thread can be started only once. Whenever the current one has left the Unstarted state,
-      ' a new one is built, so every call starts a thread. Threads already running keep polling
-      ' the same queue until m_bClosing, and the lock in GetNextFileToCopy hands each item to only
-      ' one of them.
-      If (threadCopyFile.ThreadState And System.Threading.ThreadState.Unstarted) = 0 Then
+      ' A Thread can be started only once. A new one is built only when the current one has
+      ' ended, so a single thread keeps polling the queue until m_bClosing, and the lock in
+      ' GetNextFileToCopy hands each item to it.
+      If Not threadCopyFile.IsAlive AndAlso (threadCopyFile.ThreadState And System.Threading.ThreadState.Unstarted) = 0 Then
         threadCopyFile = New Thread(AddressOf StartCopying)
         threadCopyFile.Name = "Tutor_GUI_sessionfiles_copy_thread" ' for debugging purposes
         threadCopyFile.Priority = ThreadPriority.AboveNormal
       End If
 
-      threadCopyFile.Start()
+      If Not threadCopyFile.IsAlive Then threadCopyFile.Start()
     Catch ex As Exception
       APPMODEL.OwnExceptionHandling = True
       LogException(ex)
@@ -371,7 +371,7 @@ Partial Public Class frmSessionFiles
           ' if the application is shutting down and there is no file in the copy queue, we can leave this loop
           If APPMODEL.ApplicationShuttingDown Then
             ' The thread ends only after the queue is drained during shutdown. Setting m_bClosing
-            ' here also makes the watcher handlers and any other copy threads stop.
+            ' here also makes the watcher handlers stop.
             m_bClosing = True
           End If
 
@@ -395,7 +395,12 @@ Partial Public Class frmSessionFiles
         APPLOG.WriteLine("Copying file                 " & oCopyFileInfo.CopyFrom & " -> " & oCopyFileInfo.CopyTo)
         ' Every call path shown passes OverWrite as True, which the overwrite-confirmed case
         ' relies on.
-        File.Copy(oCopyFileInfo.CopyFrom, oCopyFileInfo.CopyTo, oCopyFileInfo.OverWrite)
+        Try
+          File.Copy(oCopyFileInfo.CopyFrom, oCopyFileInfo.CopyTo, oCopyFileInfo.OverWrite)
+        Catch
+          RemoveFileFromCopyingList(oCopyFileInfo)
+          Throw
+        End Try
 
         ' filewatcher will update the list though..., and not synchronously
         ' so we have backup here
@@ -421,7 +426,7 @@ Partial Public Class frmSessionFiles
           MessageBox.Show(LOCAL.Text("SESFILES_COPYING_FAILED", "Copying file failed") & vbCrLf & vbCrLf & ex.Message, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1,
                           LOCAL.MessageBoxOption)
           ShowWaitInfo(False, "")
-          threadCopyFile.Abort()
+          If threadCopyFile IsNot Thread.CurrentThread Then threadCopyFile.Abort()
         End If
         threadCopyFile = Nothing
       End If
