@@ -73,9 +73,10 @@ Partial Public Class frmSessionFiles
         If m_bClosing Then Return
 
         If Me.InvokeRequired Then
-            Dim args(0) As Object
+            Dim args(1) As Object
             args(0) = sFilelistID
-            Me.BeginInvoke(New UpdateFilelist_Delegate(AddressOf UpdateFilelist), args)
+            args(1) = sSelectItem
+            Me.BeginInvoke(New Action(Of String, String)(AddressOf UpdateFilelist), args)
             Exit Sub
         End If
 
@@ -501,10 +502,11 @@ Partial Public Class frmSessionFiles
         If m_bClosing Then Return
 
         If Me.InvokeRequired Then
-            Dim args(1) As Object
+            Dim args(2) As Object
             args(0) = sText
             args(1) = bHilight
-            Me.BeginInvoke(New WriteStatus_Delegate(AddressOf WriteStatus), args)
+            args(2) = bClearAutomaticly
+            Me.BeginInvoke(New Action(Of String, Boolean, Boolean)(AddressOf WriteStatus), args)
             Exit Sub
         End If
 
