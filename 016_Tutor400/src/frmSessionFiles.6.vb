@@ -190,6 +190,7 @@ Partial Public Class frmSessionFiles
 
         ' Brings the window back to the front after a file is launched or closed.
         Activate()
+        Return True
     End Function
 
     ''' <summary>
@@ -259,12 +260,12 @@ Partial Public Class frmSessionFiles
         Dim sFolderLabel As String = sFolder
 
         If sFolderLabel.EndsWith(IO.Path.DirectorySeparatorChar) Then
-            sFolderLabel = sFolder.Remove(0, sFolder.Length - 2)
+            sFolderLabel = sFolder.Remove(sFolder.Length - 1)
         End If
 
         ' The last character of the folder path is taken as the session label, e.g. \\srv\Ses\B
         ' gives B.
-        sFolderLabel = sFolder.Remove(0, sFolder.Length - 1)
+        sFolderLabel = sFolderLabel.Remove(0, sFolderLabel.Length - 1)
 
         For Each curSes In Model.Sessions.Values
             ' The comparison ignores case. Only the first matching session is refreshed.
@@ -285,6 +286,7 @@ Partial Public Class frmSessionFiles
         res = ofbd.ShowDialog()
         sFolder = ofbd.SelectedPath
 
+        ofbd.Dispose()
         ofbd = Nothing
 
         ' Only Cancel returns False. sFolder is still set to the dialog's SelectedPath in that
@@ -624,7 +626,7 @@ Partial Public Class frmSessionFiles
     Private Sub ListView_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs)
         Dim oLst As New ListView
 
-        oLst = DirectCast(m_colFileLists(m_sSelectedSesFilelistID), ListView)
+        oLst = DirectCast(sender, ListView)
         ' The current list ID is read back from the list's Tag.
         m_sSelectedSesFilelistID = CStr(oLst.Tag())
 
