@@ -372,18 +372,21 @@ Partial Public Class frmSessionFiles
         If SelectFolder(sTargetDir) Then
 
             Dim sFileListID As String
+            Dim sSourceDir As String
 
             ' A menu opened on the tutor list acts on it; otherwise it acts on the session list
             ' selected last.
             If m_sSelectedMouseUpFilelistID.Equals(TUTOR_ID.ToString) Then
                 sFileListID = TUTOR_ID.ToString
+                sSourceDir = m_oCurrentTutorDirectory.FullName
             Else
                 sFileListID = m_sSelectedSesFilelistID
+                sSourceDir = CStr(m_colDefaultFolders.Item(sFileListID))
             End If
 
-            ' The target is compared with the list's default folder by exact string match. For the
-            ' tutor list this is the default tutor folder, not the folder being browsed.
-            If CStr(m_colDefaultFolders.Item(sFileListID)).Equals(sTargetDir) Then
+            ' The target is compared with the list's source folder by exact string match. For the
+            ' tutor list this is the folder being browsed.
+            If sSourceDir.Equals(sTargetDir) Then
                 WriteStatus(LOCAL.Text("SESFILES_FILECOPY_DISCARDED_LONG", "Copying discarded. Cannot copy file onto itself!"), True)
                 Exit Sub
             Else
@@ -444,6 +447,10 @@ Partial Public Class frmSessionFiles
 
             For nFileCounter = 0 To sFiles.Length - 1
                 oFile = New IO.FileInfo(sFiles(nFileCounter))
+                If Not oFile.Exists AndAlso Not IO.Directory.Exists(oFile.FullName) Then
+                    WriteStatus(LOCAL.Text("SESFILES_COPYING_FAILED", "Copying file failed"), True)
+                    Continue For
+                End If
                 ' Folders on the clipboard are reported and skipped; the remaining paths are still
                 ' processed.
                 If (IO.File.GetAttributes(oFile.FullName) And IO.FileAttributes.Directory).Equals(IO.FileAttributes.Directory) Then
@@ -662,6 +669,7 @@ Partial Public Class frmSessionFiles
                     Copy(byFileDescriptor, 4, pFileDescriptor, byFileDescriptor.Length - 4)
                     Dim oObject As New Object()
                     oObject = PtrToStructure(pFileDescriptor, GetType(NativeMethods.FILEDESCRIPTORA))
+                    FreeHGlobal(pFileDescriptor)
                     Dim oFd As NativeMethods.FILEDESCRIPTORA = DirectCast(oObject, NativeMethods.FILEDESCRIPTORA)
                     Dim sFname As String = oFd.cFileName
                     Dim sExt As String = ""
