@@ -425,6 +425,7 @@ Public Class frmStudMessage
         ' Shift+Enter adds a carriage return within the same Message.
         If e.KeyCode = Keys.Enter AndAlso (e.Modifiers And Keys.Shift) <> Keys.Shift Then
             ' Enter without Shift sends, and Shift+Enter adds a new line.
+            e.SuppressKeyPress = True
             btnSend_ButtonMouseClick(btnSend)
         End If
     End Sub
