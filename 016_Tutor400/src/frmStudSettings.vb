@@ -29,6 +29,7 @@ Public Class frmStudSettings
     Private m_bFormLoaded As Boolean
 
     Private m_bCompressing As Boolean
+    Private m_iCompressCount As Integer
     Private m_sLogfileCollectShareName As String = ""
     Private m_sLogfileCollectFolder As String = ""
 
@@ -782,11 +783,13 @@ Public Class frmStudSettings
         Dim sException As String = ""
 
         ' Set before the asynchronous zip starts so that tmrDelay_Tick waits for it.
-        ' ZippingComplete clears it again.
+        ' ZippingComplete clears it again when the last running zip has finished.
+        Threading.Interlocked.Increment(m_iCompressCount)
         m_bCompressing = True
 
         If Not CompressDirectoryFiles(oSourceDir, sTargetFileFullName, sException) Then
 
+            If Threading.Interlocked.Decrement(m_iCompressCount) <= 0 Then m_bCompressing = False
             ShowCompressExceptionmessage(sException)
 
         End If
@@ -803,10 +806,12 @@ Public Class frmStudSettings
         Dim oSourceDir As New DirectoryInfo(Environment.GetEnvironmentVariable("SystemRoot") & "\temp\Pridelio log files")
         Dim sException As String = ""
 
+        Threading.Interlocked.Increment(m_iCompressCount)
         m_bCompressing = True
 
         If Not CompressDirectoryFiles(oSourceDir, sTargetFileFullName, sException) Then
 
+            If Threading.Interlocked.Decrement(m_iCompressCount) <= 0 Then m_bCompressing = False
             ShowCompressExceptionmessage(sException)
 
         End If
@@ -888,7 +893,7 @@ Public Class frmStudSettings
     ''' </summary>
     Private Sub ZippingComplete(ByVal err As NCommon.TError, ByVal filename As String)
 
-        m_bCompressing = False
+        If Threading.Interlocked.Decrement(m_iCompressCount) <= 0 Then m_bCompressing = False
 
         If Not err.Equals(NCommon.TError.enNone) Then
 
@@ -1212,7 +1217,7 @@ Public Class frmStudSettings
             Case StudSetting.LogFiles
 
                 ' Polls every two seconds and opens the collection folder only once every checked
-                ' row reports SendingComplete and no local compression is still running. A row
+                ' row reports SendingComplete or Exception and no local compression is still running. A row
                 ' with no state yet also keeps the timer going.
                 For Each oItem As ListViewItem In lstLogfilesStuds.CheckedItems
 
@@ -1224,7 +1229,7 @@ Public Class frmStudSettings
 
                         Exit Sub
 
-                    ElseIf CInt(oState) <> LogCollectState.SendingComplete Then
+                    ElseIf CInt(oState) <> LogCollectState.SendingComplete AndAlso CInt(oState) <> LogCollectState.Exception Then
 
                         '*** Delay more if not completed ***
                         tmrDelay.Enabled = True
@@ -1235,7 +1240,7 @@ Public Class frmStudSettings
 
                 Next
 
-                If m_bCompressing Then
+                If m_bCompressing OrElse m_iCompressCount > 0 Then
 
                     tmrDelay.Enabled = True
 
@@ -1364,7 +1369,7 @@ Public Class frmStudSettings
                 oMsg.Type = MessageType.LogFilesCollect
                 oMsg.Data = oHash
 
-                oItem.SubItems(2).Text = LOCAL.Text("STUDSET_STATE_REMOVING", "Requiring logs...")
+                oItem.SubItems(2).Text = LOCAL.Text("STUDSET_STATE_REQUIRINGLOGS", "Requiring logs...")
 
                 Dim oStud As clsUser = DirectCast(oItem.Tag, clsUser)
 
