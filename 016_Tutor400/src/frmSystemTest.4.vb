@@ -23,7 +23,7 @@ Partial Public Class frmSystemTest
         Dim oStud As clsUser
 
         TestSession = APPMODEL.ActiveSession
-        lblActivity.Text = TestSession.Activity.Name
+        If TestSession.Activity IsNot Nothing Then lblActivity.Text = TestSession.Activity.Name
         lblSession.Text = "Session " & TestSession.Label
 
         ' A missing activity, audio source or source file counts as a problem. Each of these
@@ -156,6 +156,7 @@ Partial Public Class frmSystemTest
             tmrResponseTest.Enabled = False
             tmrStudAudioTest.Enabled = False
             tmrThumbnailTest.Enabled = False
+            tmrMonitorViewTest.Enabled = False
         End If
     End Sub
 
@@ -305,6 +306,17 @@ Partial Public Class frmSystemTest
         Else
             chkAudiotestStart.Text = "Start"
             chkAudiotestStart.BackColor = Color.Transparent
+            Select Case AudioTestState
+                Case AudioTestStates.AllCall_ON
+                    MySTM.AllCall(False)
+                Case AudioTestStates.SessionCall_ON
+                    MySTM.SessionCall(TestSession, False)
+                Case AudioTestStates.StudentTest
+                    If tmrStudAudioTest.Enabled AndAlso m_oCurStud IsNot Nothing Then
+                        If StudAudioTestState = StudAudioTestStates.Monitor_ON Then MySTM.Monitor(m_oCurStud, False)
+                        If StudAudioTestState = StudAudioTestStates.Discuss_ON Then MySTM.Intercom(m_oCurStud, False)
+                    End If
+            End Select
             tmrAudiotest.Enabled = False
             tmrStudAudioTest.Enabled = False
             Dim oTS As New TimeSpan(Now.Ticks - l_lAudioTestStart)
@@ -533,7 +545,7 @@ Partial Public Class frmSystemTest
                 ' The stored maximum is in ticks. For example, 15,000,000 ticks prints as
                 ' 00:00:01.5000000.
                 oTS = New TimeSpan(oStud.Systest_ThumbResponseMAX)
-                sThumb = oTS.ToString
+                sThumb = IIf(oStud.Systest_ThumbResponseMAX = Long.MinValue, "no response", oTS.ToString)
                 APPLOG.WriteLine(oStud.ID.ToString & "  " & oStud.Name & "  Thumbnail response time  MAX: " & sThumb)
                 txtThumbNail.Text = oStud.Name & "       Response time MAX: " & sThumb & vbNewLine & txtThumbNail.Text
             Next
