@@ -283,6 +283,7 @@ Partial Public Class frmSystemTest
 
             ' Cleared on every start, so students dropped in an earlier run are tried again.
             MonitorViewTestStudents.Clear()
+            m_bGroupAudio = False
 
             Dim oStud As clsUser
             For Each oStud In sStuds.Values
@@ -293,8 +294,8 @@ Partial Public Class frmSystemTest
                 ' duplicate ID makes Add throw.
                 MonitorViewTestStudents.Add(oStud.ID.ToString, oStud)
                 If oStud.Group IsNot Nothing Then
-                    ' Group mode is chosen as soon as one student has a group; this line never
-                    ' sets it back to False.
+                    ' Group mode is chosen as soon as one student has a group; it stays on for
+                    ' this run and is cleared at the next start.
                     m_bGroupAudio = True
                 End If
             Next
@@ -309,7 +310,7 @@ Partial Public Class frmSystemTest
             m_iMonitorViewTestLoop = 0
             MonitorViewTestLoop()
             tmrMonitorViewTest.Interval = Val(txtMonitorViewInterval.Text) * 1000
-            tmrMonitorViewTest.Enabled = True
+            tmrMonitorViewTest.Enabled = chkMonitorViewTestStart.Checked
             ' The talk-back timer runs at half the monitoring interval, so with 10000 ms
             ' monitoring each intercom starts 5000 ms after monitoring of that student began.
             tmrMonitorViewDiscuss.Interval = tmrMonitorViewTest.Interval / 2
@@ -352,7 +353,7 @@ Partial Public Class frmSystemTest
             m_iMonitorViewTestLoop += 1
             lblMonitorViewTestCounter.Text = "Current loop:  " + m_iMonitorViewTestLoop.ToString
             APPLOG.WriteLine()
-            If m_bGroupAudio Then
+            If m_bGroupAudio AndAlso m_oMonitorViewStud.Group IsNot Nothing Then
                 lblMonitorViewTestStatus.Text = "Monitoring group: " + m_oMonitorViewStud.Group.ID.ToString
                 APPLOG.WriteLine("- SystemTest - MonitorView test - Starting monitoring group: " + m_oMonitorViewStud.Group.ID.ToString + "  Test LOOP: " + m_iMonitorViewTestLoop.ToString)
             Else
@@ -446,7 +447,7 @@ Partial Public Class frmSystemTest
         ' so talk-back opens only for one still listed and accepted.
         If MonitorViewTestStudents.ContainsKey(m_oMonitorViewStud.ID.ToString) Then
             If m_oMonitorViewStud.Accepted Then
-                If m_bGroupAudio Then
+                If m_bGroupAudio AndAlso m_oMonitorViewStud.Group IsNot Nothing Then
                     lblMonitorViewTestStatus.Text = "Discussing with group: " + m_oMonitorViewStud.Group.ID.ToString
                     APPLOG.WriteLine("- SystemTest - MonitorView test - Starting intercom with group: " + m_oMonitorViewStud.Group.ID.ToString + "  Test LOOP: " + m_iMonitorViewTestLoop.ToString)
                     ' Group talk-back goes through the group's own session.
