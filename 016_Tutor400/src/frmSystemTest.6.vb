@@ -68,8 +68,10 @@ Partial Public Class frmSystemTest
             ' interval.
             UtilTestLoop()
             ' The box holds seconds and the timer takes milliseconds, so "5" gives 5000.
-            tmrWebTest.Interval = Val(txtWebInterval.Text) * 1000
-            tmrWebTest.Enabled = True
+            If CInt(Val(txtWebInterval.Text) * 1000) > 0 Then
+                tmrWebTest.Interval = Val(txtWebInterval.Text) * 1000
+                tmrWebTest.Enabled = True
+            End If
 
         Else
             chkUtil.Text = "Start"
@@ -264,6 +266,9 @@ Partial Public Class frmSystemTest
         sDiffPerc = (sDiff / sStart) * 100
         lblThreadsDiff.Text = sDiff.ToString
         lblThreadsPercent.Text = Math.Round(sDiffPerc, 1) & " %"
+
+        oPC.Dispose()
+        oProc.Dispose()
 
         tmrMemory.Enabled = True
 
