@@ -259,7 +259,7 @@ Public Class frmTEMView
                 lblInfoText.Text = LOCAL.Text("TEM_INTERPRET_INFO", "Play the test file and record the student interpretations according to the TEM8 procedure. Click OK button when ready.")
                 lblPlayerPlay.Text = LOCAL.Text("TEM_PLAY_FILE", "Play the test file")
                 btnPlayerPlay.Text = LOCAL.Text("TEM_BTN_PLAY", "PLAY")
-                lblPlayerRecord.Text = LOCAL.Text("TEM_REC_RESPONSE", "Record participant's interpretation")
+                lblPlayerRecord.Text = LOCAL.Text("TEM_REC_INTERPRETATION", "Record participant's interpretation")
                 btnPlayerRecord.Text = LOCAL.Text("TEM_BTN_RECORD", "RECORD")
 
             Case TEMActivity.TestState.MAKE_COMMENT
@@ -634,7 +634,7 @@ Public Class frmTEMView
 
                 Case TEMActivity.TestState.INTERPRET_E2C, TEMActivity.TestState.INTERPRET_C2E
                     RaiseEvent PlayerCommandChanged(PlayerCommand.PausePlay)
-                    lblPlayerPlayStatus.Text = LOCAL.Text("TEM_STATUS_PLAYING_FILE", "Playing paused")
+                    lblPlayerPlayStatus.Text = LOCAL.Text("TEM_STATUS_PLAYING_PAUSED", "Playing paused")
                     btnPlayerPlay.Text = LOCAL.Text("TEM_BTN_CONTINUE", "CONTINUE")
                     btnPlayerPlay.Image = ilstIcons.Images(IconIndex.PLAYER_PLAY)
                     btnPlayerRecord.Enabled = True
