@@ -198,7 +198,7 @@ Public Class frmTutorLogin
 
       ' The empty and template entries carry the integer value of their ClassFileType as Tag, and
       ' both are greater than File. Real class entries carry their file name as Tag.
-      If Val(oClass.Tag) > ClassFileType.File Then
+      If TypeOf oClass.Tag Is Integer AndAlso Val(oClass.Tag) > ClassFileType.File Then
          'Empty class selected
          If Val(oClass.Tag) = ClassFileType.NewClassFromTemplate Then
             APPMODEL.ClassFileType = ClassFileType.OnlyEmptyClass
@@ -464,7 +464,7 @@ Public Class frmTutorLogin
          lblClassName.Text = ""
          oClass = lstClasses.SelectedItems(0)
 
-         If Val(oClass.Tag) > ClassFileType.File Then
+         If TypeOf oClass.Tag Is Integer AndAlso Val(oClass.Tag) > ClassFileType.File Then
             If Val(oClass.Tag) = ClassFileType.NewClassFromTemplate Then
                lblClassName.Text = ""
             End If
@@ -612,7 +612,7 @@ Public Class frmTutorLogin
                                                     ClassFileKeys.General.ClassName, _
                                                     sClassName) Then
 
-                  If sClassName Is Nothing Then
+                  If String.IsNullOrEmpty(sClassName) Then
                      oItemClass.Text = oInfoData.Name.Remove(oInfoData.Name.Length - oInfoData.Extension.Length, oInfoData.Extension.Length)
                   Else
                      oItemClass.Text = sClassName
