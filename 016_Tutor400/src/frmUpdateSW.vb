@@ -354,7 +354,7 @@ Public Class frmUpdateSW
     Private Sub lnkRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnkRemove.Click
         Dim lstItm As New Windows.Forms.ListViewItem
         For Each lstItm In lstStudents.Items
-            If lstItm.SubItems(3).Text.Equals(m_sUpdated) = True Then
+            If lstItm.SubItems(4).Text.Equals(m_sUpdated) = True Then
                 lstItm.Remove()
             End If
         Next
@@ -376,8 +376,8 @@ Public Class frmUpdateSW
 
         Timer1.Enabled = False
         For Each lstItem In lstStudents.Items
-            If lstItem.SubItems(3).Text.Equals(m_sLoading) = True Then
-                lstItem.SubItems.Remove(lstItem.SubItems(3))
+            If lstItem.SubItems(4).Text.Equals(m_sLoading) = True Then
+                lstItem.SubItems.Remove(lstItem.SubItems(4))
                 lstSub = New Windows.Forms.ListViewItem.ListViewSubItem
                 lstSub.Text = m_sLoad_timeout
                 lstItem.SubItems.Add(lstSub)
