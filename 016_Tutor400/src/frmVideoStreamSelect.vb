@@ -22,6 +22,7 @@ Public Class frmVideoStreamSelect
     ''' Index 0 is the live source and 1 the stored-file source.
     ''' </summary>
     Private m_iCurIndex As Integer = 0
+    Private m_bRefreshed As Boolean
     Public Sub New()
         MyBase.New()
 
@@ -169,7 +170,7 @@ Public Class frmVideoStreamSelect
     End Sub
     ''' <summary>
     ''' Refills the source combo and the stream list from the current server, selects the target's
-    ''' current source, and removes the wait message.
+    ''' current source (after Refresh, the source the user had chosen), and removes the wait message.
     ''' </summary>
     Public Sub ServerInfoChanged()
         Dim cur As Hashtable
@@ -188,9 +189,11 @@ Public Class frmVideoStreamSelect
         ' name.
         If Target.GetType Is APPMODEL.ActiveSession.GetType Then cur = APPMODEL.ActiveSession.SelectedVideoStream
         If Target.GetType Is APPMODEL.GetType Then cur = APPMODEL.SelectedVideoStream
-        ' Is compares references, so the stored type must be the very File object to count as a
-        ' file. Any other value, or none, is handled as live.
-        If cur(Streamer.Properties.StreamType) Is Streamer.HttpTexts.Properties.File Then
+        ' The stored type is compared by value with File. Any other value, or none, is handled as
+        ' live.
+        If m_bRefreshed Then
+            ' Once refreshed, every server report keeps the source the user had chosen.
+        ElseIf Object.Equals(cur(Streamer.Properties.StreamType), Streamer.HttpTexts.Properties.File) Then
             m_iCurIndex = 1
         Else
             m_iCurIndex = 0
@@ -409,6 +412,7 @@ Public Class frmVideoStreamSelect
     Private Sub btnRefresh_ButtonMouseClick(ByVal sender As Object) Handles btnRefresh.ButtonMouseClick
         ShowWaitMessage(True)
         m_iCurIndex = cboSource.SelectedIndex
+        m_bRefreshed = True
         MySTM.GetStreamServers()
     End Sub
 
