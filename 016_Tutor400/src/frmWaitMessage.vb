@@ -9,7 +9,9 @@ Public Class frmWaitMessage
     ''' </summary>
     Private Sub frmWaitMessage_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         'Draws thin line border around the form
-        e.Graphics.DrawRectangle(New Pen(BRAND.THISBRAND_LINECOLOR, 1), New Rectangle(New Point(0, 0), Me.Size - New Size(1, 1)))
+        Using borderPen As New Pen(BRAND.THISBRAND_LINECOLOR, 1)
+            e.Graphics.DrawRectangle(borderPen, New Rectangle(New Point(0, 0), Me.Size - New Size(1, 1)))
+        End Using
     End Sub
 
    
