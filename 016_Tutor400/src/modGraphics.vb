@@ -99,7 +99,9 @@ Module modGraphics
     ''' 
     Function CreateRoundedRegion(ByVal rect As Rectangle, ByVal radius As Integer) As Region
         ' Same radius rules as the path: zero gives square corners and a negative radius throws.
-        Return New Region(CreateRoundedGraphicsPath(rect, radius))
+        Using path As GraphicsPath = CreateRoundedGraphicsPath(rect, radius)
+            Return New Region(path)
+        End Using
     End Function
 
     ''' <summary>
