@@ -746,8 +746,8 @@ Module modMain
         ''' For more accurate results,
         ''' use version with paramater
         '''</summary>
-        Dim oDefaultFont As New Drawing.Font("Microsoft Sans Serif", 8.25F, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point, CType(0, Byte))
-        ' A new default font is built on every call.
+        Static oDefaultFont As New Drawing.Font("Microsoft Sans Serif", 8.25F, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point, CType(0, Byte))
+        ' The default font is built once and reused on every call.
         Return GetTextLength(sText, oDefaultFont)
 
     End Function
@@ -1431,8 +1431,8 @@ Module modMain
                     MessageBoxDefaultButton.Button1,
                     LOCAL.MessageBoxOption) = DialogResult.No Then
                         APPLOG.WriteLine("No writing privileges to the Tutor configuration folder -> Exiting...")
-                        ' False is returned only when the user declines. Other write failures show
-                        ' a message and still return True.
+                        ' False is returned only when the user declines or a save is bypassed. Other
+                        ' write failures show a message and still return True.
                         Return False
                     Else
                         APPLOG.WriteLine("No writing privileges to the Tutor configuration folder -> Continuing...")
@@ -1503,6 +1503,7 @@ Module modMain
                     If Not objFileTypeKey Is Nothing Then
 
                         sFileType = CStr(objFileTypeKey.GetValue(Nothing))
+                        objFileTypeKey.Close()
                         If Not sFileType Is Nothing Then
                             '''<summary>
                             ''' .throw has no type description, so it was added.
@@ -1959,7 +1960,7 @@ Module modMain
     End Sub
 
     Private Sub PostMessageToPlayerApplication(ByVal studHndl As IntPtr, ByVal msg As Message)
-        If PostMessage(studHndl, msg.Msg, msg.WParam.ToInt32, msg.LParam) <> 0 Then
+        If PostMessage(studHndl, msg.Msg, msg.WParam.ToInt32, msg.LParam) = 0 Then
             APPLOG.WriteLine("Sending" & msg.Msg & "to student instance failed!")
         End If
     End Sub
