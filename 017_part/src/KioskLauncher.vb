@@ -147,6 +147,7 @@ Public NotInheritable Class KioskLauncher
         If Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) < 0 Or Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) > Integer.MaxValue Then
             Trace.WriteLine(My.Resources.LogCommandLineOptionsEmpty)
             Application.Exit()
+            Exit Sub
         End If
 
         'Decide whether the message may be shown.
@@ -373,6 +374,9 @@ Public NotInheritable Class KioskLauncher
 
 
         Catch ex As NotSupportedException
+            Trace.WriteLine(My.Resources.ReapSvrActivateHostTerminateSlot & processToKillName)
+            Trace.WriteLine(My.Resources.SystemError & ex.Message)
+        Catch ex As System.ComponentModel.Win32Exception
             Trace.WriteLine(My.Resources.ReapSvrActivateHostTerminateSlot & processToKillName)
             Trace.WriteLine(My.Resources.SystemError & ex.Message)
         End Try

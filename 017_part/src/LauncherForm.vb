@@ -89,7 +89,7 @@ Partial Public NotInheritable Class LauncherForm
 
         ' The whole command line, including the program path, is split wherever a slash occurs, so
         ' element 0 holds the path and any text before the first switch.
-        argsApp = Environment.CommandLine.ToString.Replace("/"c, "|"c).Split("|"c)
+        argsApp = Environment.CommandLine.ToString.Replace("/", "|/").Split("|"c)
 
         TextToShow = String.Empty
         TimeText = String.Empty
@@ -171,14 +171,15 @@ Partial Public NotInheritable Class LauncherForm
             Integer.Parse(MessageFormParam, NumberStyles.Integer, CultureInfo.InvariantCulture) > Integer.MaxValue Then
             Trace.WriteLine("Main - Length parameters 0")
             Application.Exit()
+            Exit Sub
         End If
 
         ' An empty or unrecognised rule leaves the user text shown.
         If RuleText.Length.Equals(0) Then
             userTextIsShowed = True
         Else
-            If RuleText.StartsWith(SHOW_PRESENTATION_FORM_ALWAYS, StringComparison.OrdinalIgnoreCase) _
-            Or RuleText.StartsWith(SHOW_PRESENTATION_FORM_NEVER, StringComparison.OrdinalIgnoreCase) Then
+            If Not RuleText.StartsWith(SHOW_PRESENTATION_FORM_ALWAYS, StringComparison.OrdinalIgnoreCase) _
+            And RuleText.StartsWith(SHOW_PRESENTATION_FORM_NEVER, StringComparison.OrdinalIgnoreCase) Then
                 userTextIsShowed = False
             Else
                 userTextIsShowed = True
@@ -265,6 +266,9 @@ Partial Public NotInheritable Class LauncherForm
             Trace.WriteLine("Kill process." & ProcessToKill)
             Trace.WriteLine("Exception: " & ex.Message)
         Catch ex As NotSupportedException
+            Trace.WriteLine("Kill process." & ProcessToKill)
+            Trace.WriteLine("Exception: " & ex.Message)
+        Catch ex As Win32Exception
             Trace.WriteLine("Kill process." & ProcessToKill)
             Trace.WriteLine("Exception: " & ex.Message)
         End Try
