@@ -122,6 +122,22 @@ Public Class ScreensTests
         Assert.Empty(States(Model.Sessions("1").STMSession, STM.Names.Workstation.Handouts._Path))
     End Sub
 
+    ''' <summary>A header click sorts the list clicked; a folder change notice refreshes its session's list.</summary>
+    <Fact>
+    Public Sub SessionFilesHeaderClickAndFolderNoticeReachTheirOwnList()
+        Dim fFiles As frmSessionFiles = OpenSessionFiles("lesson.txt")
+        Dim lstB As ListView = FileList(fFiles, "1")
+        Reach.Call(fFiles, "ListView_GotFocus", Ctl(Of ListView)(fFiles, "lstTutorFiles"), EventArgs.Empty)
+        Reach.Call(lstB, "OnColumnClick", New ColumnClickEventArgs(0))
+        Assert.NotNull(lstB.ListViewItemSorter)
+
+        ' The folder named with a closing separator.
+        Dim sFolderB As String = Path.Combine(m_sDir, "files", "B")
+        File.WriteAllText(Path.Combine(sFolderB, "new.txt"), "x")
+        fFiles.FilesChanged(sFolderB & Path.DirectorySeparatorChar)
+        Assert.Contains("new.txt", lstB.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+    End Sub
+
 #End Region
 
 #Region " Block applications "
@@ -216,6 +232,20 @@ Public Class ScreensTests
         Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnClose"))
         Assert.Equal({"gedit.exe"}, Model.TutorPreference.ProgramShortcuts.Values.Cast(Of String))
         Assert.Contains("gedit.exe", File.ReadAllText(Path.Combine(Model.TutorConfPath, BRAND_File())))
+    End Sub
+
+    <Fact>
+    Public Sub ProgramLaunchEscapeClosesAndKeepsTheShortcuts()
+        OpenProgramLaunch()
+        Dim fPrg As frmLaunchFilePrg = CType(Reach.Get(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
+        Ctl(Of TextBox)(fPrg, "txtInput").Text = "xterm"
+        Reach.Call(fPrg, "lnkAddShortcut_Click", fPrg, EventArgs.Empty)
+        Reach.Call(fPrg, "OnKeyDown", New KeyEventArgs(Keys.Escape))
+        ScreensClassroom.Events.Deliver()
+        Assert.Contains("xterm.exe", Model.TutorPreference.ProgramShortcuts.Values.Cast(Of String))
+        ' Closed as the controller sees it, so the window opens again.
+        Assert.Null(Reach.Get(Model.Controller, "fFilePrg"))
+        Model.TutorPreference.ProgramShortcuts.Remove(CStr(Model.TutorPreference.ProgramShortcuts.Count - 1))
     End Sub
 
 #End Region
