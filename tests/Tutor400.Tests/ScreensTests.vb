@@ -138,6 +138,19 @@ Public Class ScreensTests
         Assert.Contains("new.txt", lstB.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
     End Sub
 
+    <Fact>
+    Public Sub SessionFilesPasteOfAFileDeletedMeanwhileIsReported()
+        Dim fFiles As frmSessionFiles = OpenSessionFiles()
+        Dim sGone As String = Path.Combine(m_sDir, "gone.txt")
+        File.WriteAllText(sGone, "x")
+        Clipboard.SetDataObject(New DataObject(DataFormats.FileDrop, New String() {sGone}))
+        File.Delete(sGone)
+        ' Pasted on a session's list, as a right click there leaves it.
+        Reach.Set(fFiles, "m_sSelectedMouseUpFilelistID", "1")
+        Ctl(Of MenuItem)(fFiles, "mnuPasteClipboard").PerformClick()
+        Assert.Equal("Copying file failed", Ctl(Of Label)(fFiles, "lblStatus").Text)
+    End Sub
+
 #End Region
 
 #Region " Block applications "
