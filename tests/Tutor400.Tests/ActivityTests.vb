@@ -232,6 +232,40 @@ Public Class ActivityTests
     End Sub
 
     ''' <summary>
+    ''' A start that finds two IDs alike reopens the ID round, which the tutor can close again; an
+    ''' ID changed while the exam runs leaves the exam's pause alone.
+    ''' </summary>
+    <Fact>
+    Public Sub APExamReopensTheIDRoundAtAStartWithTwoIDsAlikeAndKeepsTheExamAtAChangedID()
+        Choose(clsActivity.ACT_APTEST)
+        Click(View, "btnTestAudio")
+        Click(View, "btnTestAudio")
+        Click(View, "btnStudID")
+        For i As Integer = 0 To Students.Count - 1
+            StudentSets(Students(i), "Activities/APExam/UserID", "2024000" & i)
+        Next
+        Click(View, "btnRecordID")
+        Click(View, "btnRecordID")
+        StudentSets(Students(0), "Activities/APExam/UserID", "20240001")
+        OnDialog(Of frmStudIDCloseDialog)(Sub(f) Click(f, "btnApply"))
+        Click(View, "btnStartActivity")
+        Assert.Equal("AskingID", Reach.Get(View, "m_CurrentState").ToString)
+        Assert.True(CType(Reach.Get(View, "btnStudID"), Control).Enabled)
+
+        For i As Integer = 0 To 1
+            StudentSets(Students(i), "Activities/APExam/UserID", "2024000" & i)
+        Next
+        Assert.Equal("AskingIDDone", Reach.Get(View, "m_CurrentState").ToString)
+        Click(View, "btnRecordID")
+        Click(View, "btnRecordID")
+        Click(View, "btnStartActivity")
+        Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
+        StudentSets(Students(1), "Activities/APExam/UserID", "20240009")
+        Click(View, "btnStartActivity")
+        Assert.Equal(GUICommon.Enums.SessionStates.Paused, State)
+    End Sub
+
+    ''' <summary>
     ''' The TEM tests take the students' IDs of 14 characters and the institute's data; their
     ''' result database is Jet's, which Mono lacks, so the test parts stay closed.
     ''' </summary>

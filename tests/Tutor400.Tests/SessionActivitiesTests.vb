@@ -270,6 +270,33 @@ Public Class SessionActivitiesTests
         End Using
     End Sub
 
+    ''' <summary>The activity timer's countdown stands still while the timer is paused.</summary>
+    <Fact>
+    Public Sub TheCountdownGoesOnAfterAPauseFromWhereItStood()
+        Dim oTimer As New clsActivityTimer(New ctrlTimerView) With {.EndTimerAfter = TimeSpan.FromMinutes(10)}
+        oTimer.Enabled = True
+        oTimer.CountDown = True
+        oTimer.Paused = True
+        Thread.Sleep(1500)
+        oTimer.Paused = False
+        Assert.InRange(oTimer.CountdownTimerValue, TimeSpan.FromSeconds(599), TimeSpan.FromMinutes(10))
+        oTimer.Enabled = False
+    End Sub
+
+    ''' <summary>An extension listed twice in the media extensions file is offered once.</summary>
+    <Fact>
+    Public Sub AnExtensionListedTwiceIsOfferedOnce()
+        Dim sFile As String = IO.Path.GetTempFileName()
+        Dim lstExtensions As New Collections.SortedList
+        Try
+            IO.File.WriteAllLines(sFile, {".mp3", " .mp3", ".wav"})
+            Assert.NotNull(clsActivityView.GetSupportedFilesFilter(sFile, lstExtensions))
+        Finally
+            IO.File.Delete(sFile)
+        End Try
+        Assert.Equal({".mp3", ".wav"}, lstExtensions.Keys.Cast(Of String))
+    End Sub
+
     Private Sub ClickStudent(ByVal iID As Integer)
         Reach.Get(Student(iID), "View").Student_MouseDown(Nothing, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
         SessionActivitiesClassroom.Events.Deliver()
