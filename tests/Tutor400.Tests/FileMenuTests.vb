@@ -165,6 +165,31 @@ Public Class FileMenuTests
         Assert.False(TutorState.Model.View.IsDisposed)
     End Sub
 
+    ''' <summary>
+    ''' After a class change whose excluded students all came to the corridor, the next change
+    ''' waits the corridor watcher's full five ticks for its own before giving them up.
+    ''' </summary>
+    <Fact>
+    Public Sub NextClassChangeWaitsTheWatchersFullTimeForItsExcludedStudents()
+        Dim oExcluded As SortedList = TutorState.Model.ExcludedStudents
+        Reach.Call(TutorState.Model.Controller, "StartCorridorWatcher")
+        oExcluded.Add("CLASSROOM:1", 1)
+        For i As Integer = 1 To 3
+            WatcherTick()
+        Next
+        oExcluded.Clear()
+        WatcherTick()
+
+        Reach.Call(TutorState.Model.Controller, "StartCorridorWatcher")
+        oExcluded.Add("CLASSROOM:2", 2)
+        For i As Integer = 1 To 4
+            WatcherTick()
+        Next
+        Assert.Equal(1, oExcluded.Count)
+        oExcluded.Clear()
+        WatcherTick()
+    End Sub
+
 #Region " Helpers "
 
     ''' <summary>Writes the current class under a class name, as Save as does.</summary>
@@ -195,6 +220,10 @@ Public Class FileMenuTests
     Private Shared Function ClassItem(ByVal fOpen As frmOpenClassFile, ByVal sClass As String) As ListViewItem
         Return CType(Reach.Get(fOpen, "lstClasses"), ListView).Items.Cast(Of ListViewItem).Single(Function(i) i.Text = sClass)
     End Function
+
+    Private Shared Sub WatcherTick()
+        Reach.Call(TutorState.Model.Controller, "tmrCorridorWatcher_Tick", Nothing, EventArgs.Empty)
+    End Sub
 
     ''' <summary>Acts on a window of type T as soon as it shows, from inside its modal loop.</summary>
     Private Sub WhenShown(Of T As Form)(ByVal aAct As Action(Of T))

@@ -102,6 +102,15 @@ Public Class PreferencesTests
         Assert.Equal(StudentIdentificationSelectionType.UserName, CType(Reach.Get(oSettings, "StudentIdentificationSelection"), StudentIdentificationSelectionType))
     End Sub
 
+    ''' <summary>The tutor that the login window took from the settings stays the last tutor when an option is saved.</summary>
+    <Fact>
+    Public Sub LastTutorStaysWhenAnOptionIsSaved()
+        ReadSettings().LastTutor = "Ann"
+        Assert.Equal("Ann", Settings.LastTutor)
+        Click("chkLoginRequest")
+        Assert.Equal("Ann", ReadSettings().LastTutor)
+    End Sub
+
     <Fact>
     Public Sub ActivityShownAndTutoringWindowModeAreSavedInTheViewFlags()
         Click("chkTutoring")

@@ -79,6 +79,20 @@ Public Class StartTests
         End With
     End Sub
 
+    ''' <summary>A tutor file whose scan interval is empty is read with that setting falling back.</summary>
+    <Fact>
+    Public Sub TutorFileWithAnEmptyScanIntervalIsReadWithItFallingBack()
+        Dim sFile As String = Path.Combine(m_sDir, "Bo.TCF")
+        TutorState.Model.AnonymousTutor = False
+        TutorState.Model.TutorPreference = New clsTutorPreferencies With {.Name = "Bo", .ClassDirectory = m_sDir, .AutoScanInterval = 30}
+        Assert.True(TutorState.Run("WriteTutorConfigFile", sFile))
+        File.WriteAllText(sFile, File.ReadAllText(sFile).Replace("AutoscanInterval=""30""", "AutoscanInterval="""""), Text.Encoding.Unicode)
+
+        TutorState.Model.TutorPreference = New clsTutorPreferencies
+        TutorState.Run("ReadTutorConfigFile", sFile)
+        Assert.Equal({"Bo", "10"}, {TutorState.Model.TutorPreference.Name, TutorState.Model.TutorPreference.AutoScanInterval.ToString})
+    End Sub
+
     <Fact>
     Public Sub ClassSavedThenOpenedIsTheSameClass()
         Dim sFile As String = Path.Combine(m_sDir, "3B.ccf")
@@ -93,6 +107,23 @@ Public Class StartTests
         Dim oStud As clsUser = TutorState.Model.UsersList("7")
         Assert.Equal({"Cy Dunn", "1", "CLASSROOM", "7", "cdunn"}, {oStud.Name, oStud.SessionID, oStud.WSDomain, oStud.WSNumber, oStud.LoginName})
         Assert.Equal(New Point(60, 120), oStud.Location)
+    End Sub
+
+    ''' <summary>A save that failed on a student whose computer is not known yet leaves the file free for the next save.</summary>
+    <Fact>
+    Public Sub ClassSavedAgainAfterAFailedSaveOpensWithItsStudents()
+        Dim sFile As String = Path.Combine(m_sDir, "3C.ccf")
+        Dim mWrite As MethodInfo = GetType(clsAppModel).Assembly.GetType("Tutor400.clsClassFileHandler").GetMethod("Write")
+        OpenClass(Nothing)
+        TutorState.Model.ClassName = "3C"
+        Dim oStud As New clsUser With {.ID = 8, .Name = "Di Eng", .WSDomain = "CLASSROOM", .WSNumber = "8", .ComputerName = Nothing}
+        TutorState.Model.Sessions("1").Controller.StudentAdd(oStud)
+        Assert.Throws(Of TargetInvocationException)(Sub() mWrite.Invoke(Nothing, {sFile, TutorState.Model}))
+
+        oStud.ComputerName = "PC08"
+        mWrite.Invoke(Nothing, {sFile, TutorState.Model})
+        OpenClass(sFile)
+        Assert.Equal("Di Eng", TutorState.Model.UsersList("8").Name)
     End Sub
 
     <Fact>
