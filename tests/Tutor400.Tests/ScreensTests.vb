@@ -217,6 +217,35 @@ Public Class ScreensTests
         End Try
     End Sub
 
+    ''' <summary>A Deny refused for a launched program leaves the Allow mode on, in the window as on the students.</summary>
+    <Fact>
+    Public Sub RefusedDenyLeavesTheAllowModeOn()
+        OpenProgramLaunch()
+        Dim fPrg As frmLaunchFilePrg = CType(Reach.Get(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
+        Ctl(Of TextBox)(fPrg, "txtInput").Text = "calc"
+        Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
+
+        APPVIEW_Click("mnuBlockAppView")
+        Dim fBlock As frmBlockApp = Model.Controller.BlockAppView
+        Dim lstDenied As ListView = Ctl(Of ListView)(fBlock, "lstDeniedApps")
+        Drop(fBlock, "AppsList_DragDrop", lstDenied, New DataObject(DataFormats.Text, "calc.exe"))
+        Dim oCalc As ListViewItem = lstDenied.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "calc.exe")
+        Dim btnAllow As CmdButton.CmdButton = Ctl(Of CmdButton.CmdButton)(fBlock, "btnAllow")
+        Dim sMode As String = STM.Names.Workstation.Programs._Path & STM.Names._Separator & CMCCommon.CMCCommonDefs.RROBJ_WKSCTRL_PROP_APP_MAN_MODE
+        Try
+            Press(btnAllow)
+            oCalc.Checked = True
+            Answer(DialogResult.OK)
+            Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
+            Assert.Equal(CmdButton.CmdButton.ButtonStateType.Down, btnAllow.ButtonState)
+            Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_ALLOW, CInt(Students.First.GetSTMProperty(sMode)))
+        Finally
+            oCalc.Checked = False
+            If btnAllow.ButtonState = CmdButton.CmdButton.ButtonStateType.Down Then Press(btnAllow)
+            Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnCloseAll"))
+        End Try
+    End Sub
+
 #End Region
 
 #Region " Program launch "
