@@ -202,6 +202,59 @@ Public Class MainWindowToolsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Collecting logs ends, with the wait message closed, when the student reports an exception and
+    ''' the server's log folder is missing.
+    ''' </summary>
+    <Fact>
+    Public Sub CollectingLogsEndsOnAStudentsExceptionAndAMissingServerLogFolder()
+        Using New ClassroomBehindLicence
+            AcceptAll()
+            Click("mnuStudSettings_Click")
+            Dim fSettings As frmStudSettings = Model.View.fStudSettings
+            CType(Reach.Get(fSettings, "tabSettings"), TabControl).SelectedIndex = 2
+            Dim oList As ListView = CType(Reach.Get(fSettings, "lstLogfilesStuds"), ListView)
+            oList.Items(0).Checked = True
+            CType(Reach.Get(fSettings, "chkCollectTutorLog"), CheckBox).Checked = False
+            CType(Reach.Get(fSettings, "chkCollectServer"), CheckBox).Checked = True
+            Dim lstTexts As New List(Of String)
+            OnMessage(lstTexts)
+            Reach.Call(fSettings, "btnCollectLogs_Click", Nothing, EventArgs.Empty)
+            Assert.Equal({"Compressing Tutor system log files failed" & vbCrLf & vbCrLf}, lstTexts)
+
+            Dim oBag As New STM.Objects.PropertyBag
+            oBag.SetProperty("LogfilesCollect/State", 3)
+            ClassroomState.MySTM.Statemanager.CommonOperations.SetState(ClassroomState.MySTM.Classroom, CType(oList.Items(0).Tag, clsUser).STMUser, oBag)
+            Dim tmrDelay As Timer = CType(Reach.Get(fSettings, "tmrDelay"), Timer)
+            ClassroomBehindLicence.Pump(Function() Not tmrDelay.Enabled, 5000)
+            Assert.False(tmrDelay.Enabled)
+            Assert.Empty(Application.OpenForms.OfType(Of frmWaitMessage))
+            fSettings.Close()
+        End Using
+    End Sub
+
+    ''' <summary>A state picked in the STM status window fills the panel, also when its value holds an equals sign.</summary>
+    <Fact>
+    Public Sub STMStatusFillsThePanelWithThePickedState()
+        Using New ClassroomBehindLicence
+            ClassroomState.MySTM.SetClassroomProperty("Lesson/Link", "page?id=7")
+            Click("mnuSTMStatus_Click")
+            Dim fSTM As Form = CType(Reach.Get(Model.View, "m_fSTM"), Form)
+            CType(Reach.Get(fSTM, "chkChangeProperty"), CheckBox).Checked = True
+            Dim oNodes As New Stack(Of TreeNode)(CType(Reach.Get(fSTM, "tView"), TreeView).Nodes.Cast(Of TreeNode))
+            Dim oNode As TreeNode = oNodes.Pop()
+            Do Until oNode.Text = "Link = page?id=7"
+                For Each oChild As TreeNode In oNode.Nodes
+                    oNodes.Push(oChild)
+                Next
+                oNode = oNodes.Pop()
+            Loop
+            Reach.Call(fSTM, "tView_AfterSelect", Nothing, New TreeViewEventArgs(oNode))
+            Assert.Equal({"Lesson/Link", "page?id=7"}, {CType(Reach.Get(fSTM, "txtPropName"), Control).Text, CType(Reach.Get(fSTM, "txtValue"), Control).Text})
+            Click("mnuSTMStatus_Click")
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AskStudentNamesSendsTheQuestionToTheClass()
         Using New ClassroomBehindLicence
