@@ -134,6 +134,23 @@ Public Class ClassroomControlsTests
         Next
     End Sub
 
+    ''' <summary>With the window kept open, Enter sends the message and leaves the box empty for the next one.</summary>
+    <Fact>
+    Public Sub EnterSendsTheMessageAndLeavesTheBoxEmpty()
+        Press(Bar("btnAllMessages"))
+        Dim fMessage As frmStudMessage = OpenForm(Of frmStudMessage)()
+        CType(Reach.Get(fMessage, "chkCloseWin"), CheckBox).Checked = False
+        Dim txtMessage As RichTextBox = CType(Reach.Get(fMessage, "txtMessage"), RichTextBox)
+        txtMessage.Text = "Break"
+        ' The key as it comes: WM_KEYDOWN, then WM_CHAR.
+        For Each iMsg As Integer In {&H100, &H102}
+            Reach.Call(txtMessage, "WndProc", System.Windows.Forms.Message.Create(txtMessage.Handle, iMsg, New IntPtr(Keys.Enter), IntPtr.Zero))
+        Next
+        Events.Deliver()
+        Assert.Equal("Break", StateOf(m_oStudents(0).STMUser, "Message/Tutor/Text"))
+        Assert.Equal("", txtMessage.Text)
+    End Sub
+
     <Fact>
     Public Sub ShutdownIsRecordedOnTheStudentsOnceConfirmed()
         Press(Bar("btnSessionPCControls"))
