@@ -73,6 +73,26 @@ Public Class FileMenuTests
         Assert.Equal(New Point(60, 120), oStud.Location)
     End Sub
 
+    ''' <summary>A class that fails its check leaves the dialog open; one whose file name begins with a long number opens.</summary>
+    <Fact>
+    Public Sub ClassThatFailsKeepsTheDialogOpenAndANumberedOneOpens()
+        WriteClass("3A", "20240105093000.ccf")
+        ' Listed by its class name, but without sessions it fails the check.
+        File.WriteAllText(Path.Combine(m_sDir, "6D.ccf"), "<Class><Classroom ClassName=""6D"" /></Class>")
+        Dim bOpenAfterFailure As Boolean
+        WhenShown(Of frmOpenClassFile)(Sub(f)
+                                           ClassItem(f, "6D").Selected = True
+                                           Answer("OK")
+                                           Press(f, "btnOK")
+                                           bOpenAfterFailure = f.Visible
+                                           ClassItem(f, "3A").Selected = True
+                                           Press(f, "btnOK")
+                                       End Sub)
+        Reach.Call(TutorState.Model.Controller, "ShowOpenClassWindow")
+        Assert.True(bOpenAfterFailure)
+        Assert.Equal(Path.Combine(m_sDir, "20240105093000.ccf"), TutorState.Model.ClassFileName)
+    End Sub
+
     ''' <summary>The empty class has no file: its students go, and Save asks for a name.</summary>
     <Fact>
     Public Sub EmptyClassOpenedHasNoFileSoSaveAsksForAName()
