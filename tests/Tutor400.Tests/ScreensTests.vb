@@ -357,6 +357,38 @@ Public Class ScreensTests
         End Try
     End Sub
 
+    ''' <summary>A saved file stream opens on the file source; the source chosen then stays through Refresh.</summary>
+    <Fact>
+    Public Sub VideoStreamSelectOpensOnTheSavedFileAndKeepsTheChosenSourceOnRefresh()
+        Dim oSettings As clsAppSettings = CType(Reach.Global("APPSETTINGS"), clsAppSettings)
+        Dim sSettingsFile As String = CStr(Reach.Get(oSettings, "m_sAppSettingFilename"))
+        Reach.Set(oSettings, "m_sAppSettingFilename", Path.Combine(m_sDir, "Tutor.Settings"))
+        Try
+            oSettings.AddStreamer("127.0.0.1", "", "", False)
+            oSettings.AddStreamer("127.0.0.9", "", "", True)
+            ' The stream type as read from the server: File's text, in a string of its own.
+            Model.ActiveSession.SelectedVideoStream = New Hashtable From {{Streamer.Properties.StreamType, New String(Streamer.HttpTexts.Properties.File.ToCharArray())}}
+            Dim fSelect As New frmVideoStreamSelect With {.Target = Model.ActiveSession}
+            Model.VideoStreamSelectView = fSelect
+            Dim lstIndexes As New List(Of Integer)
+            Answer(DialogResult.Cancel, Sub(f)
+                                            Dim cboSource As ComboBox = Ctl(Of ComboBox)(f, "cboSource")
+                                            WaitFor(Function() Not Ctl(Of Label)(f, "lblWait").Visible)
+                                            lstIndexes.Add(cboSource.SelectedIndex)
+                                            cboSource.SelectedIndex = 0
+                                            Press(Ctl(Of CmdButton.CmdButton)(f, "btnRefresh"))
+                                            WaitFor(Function() Not Ctl(Of Label)(f, "lblWait").Visible)
+                                            lstIndexes.Add(cboSource.SelectedIndex)
+                                        End Sub)
+            fSelect.ShowDialog()
+            Assert.Equal({1, 0}, lstIndexes)
+        Finally
+            Model.VideoStreamSelectView = Nothing
+            Model.ActiveSession.SelectedVideoStream = New Hashtable
+            Reach.Set(oSettings, "m_sAppSettingFilename", sSettingsFile)
+        End Try
+    End Sub
+
 #End Region
 
 #Region " Helpers "
