@@ -176,6 +176,31 @@ Public Class MainWindowToolsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A name already in the layout is warned of, with spaces round it too; so is the computer of
+    ''' each student who shares a name with another.
+    ''' </summary>
+    <Fact>
+    Public Sub AddStudentIconsWarnsOfANameOrComputerAlreadyInTheLayout()
+        Using New ClassroomBehindLicence
+            Click("mnuIconAdd_Click")
+            Dim fIcons As Form = CType(Reach.Get(Model.View, "m_fIconAdd"), Form)
+            Dim lstShown As New List(Of String)
+            Dim pAdd As Action(Of String, String) = Sub(sName, sPC)
+                                                        CType(Reach.Get(fIcons, "txtName"), Control).Text = sName
+                                                        CType(Reach.Get(fIcons, "txtPCName"), Control).Text = sPC
+                                                        OnMessage(lstShown)
+                                                        Reach.Call(fIcons, "btnAdd_ButtonMouseClick", New Object() {Nothing})
+                                                        ForgetWindows()
+                                                    End Sub
+            pAdd("Ann Lee", "PC-21")
+            pAdd("Ann Lee ", "PC-22")
+            pAdd("Bo Park", Model.UsersList.Values.Last(Function(u) u.Name = "Ann Lee").ComputerName)
+            Assert.Equal({"Given Student name already exists in the layout.", "Given Computer name already exists."},
+                         lstShown.Select(Function(s) s.Split({" " & vbNewLine}, StringSplitOptions.None)(0)))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CheckStudentSoftwareListsTheStudentsWithTheirVersions()
         Using New ClassroomBehindLicence
@@ -309,6 +334,17 @@ Public Class MainWindowToolsTests
             Assert.Contains("ClassRoom " & ClassroomState.MySTM.Classroom.Name, oNames)
             Click("mnuSTMStatus_Click")
             Assert.Null(Reach.Get(Model.View, "m_fSTM"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CorridorLinkStopsFlashingInItsOwnColour()
+        Using New ClassroomBehindLicence
+            Dim oLink As LinkLabel = CType(Reach.Get(Model.View, "lnkCorridor"), LinkLabel)
+            Model.View.FlashCorridorLink(True)
+            Assert.Equal(Color.Red, oLink.LinkColor)
+            Click("lnkCorridor_LinkClicked")
+            Assert.Equal(oLink.ForeColor, oLink.LinkColor)
         End Using
     End Sub
 

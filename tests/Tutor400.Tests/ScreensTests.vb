@@ -320,6 +320,23 @@ Public Class ScreensTests
         Assert.Null(Students.First.GetSTMProperty("Homework"))
     End Sub
 
+    ''' <summary>A folder dropped is refused as a folder; the return folder's generated name is selected whole.</summary>
+    <Fact>
+    Public Sub HomeworkRefusesAFolderAndSelectsTheNameOfTheReturnFolder()
+        Model.StudentFilesCollectionPath = m_sDir & Path.DirectorySeparatorChar
+        Try
+            Model.HomeWorkTarget = ClassroomState.MySTM.Classroom
+            Dim fHw As frmHomeWorkView = Model.Controller.HomeWorkView
+            Dim txtPath As TextBox = Ctl(Of TextBox)(fHw, "txtCollectionPath")
+            Assert.Equal(txtPath.Text.Substring(m_sDir.Length + 1), txtPath.SelectedText)
+
+            Drop(fHw, "lstFiles_DragDrop", Ctl(Of ListView)(fHw, "lstFiles"), New DataObject(DataFormats.FileDrop, New String() {m_sDir}))
+            Assert.Equal("Copying folder is not supported!", Ctl(Of Label)(fHw, "lblStatus").Text)
+        Finally
+            Model.StudentFilesCollectionPath = ""
+        End Try
+    End Sub
+
 #End Region
 
 #Region " Video stream "
