@@ -337,6 +337,43 @@ Public Class MainWindowToolsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Stopped, the system test's audio test ends the call it was in and the thumbnail test reports
+    ''' a student who never answered as such; the utilities test starts with no interval, and the
+    ''' monitor view test whose only student has left ends and stays ended.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemTestsStartAndStopCleanly()
+        Using New ClassroomBehindLicence
+            AcceptAll()
+            ' Only the first student is still in the class when the window opens.
+            For iWs As Integer = 2 To 4
+                Model.Controller.ChangeStudentAcceptStatus(Student(iWs), False)
+            Next
+            Click("mnuSystemTest_Click")
+            Dim fTest As Form = Model.View.SystemTestWindow
+            Dim Check As Func(Of String, CheckBox) = Function(sName) CType(Reach.Get(fTest, sName), CheckBox)
+            Check("chkAudiotestStart").Checked = True
+            Assert.True(Model.ActiveSession.is_session_call())
+            Check("chkAudiotestStart").Checked = False
+            Assert.False(Model.Sessions.Values.Any(Function(s) s.is_session_call()))
+
+            Check("chkThumbnail").Checked = True
+            Check("chkThumbnail").Checked = False
+            Assert.Contains("Response time MAX: no response", CType(Reach.Get(fTest, "txtThumbNail"), Control).Text)
+
+            CType(Reach.Get(fTest, "txtWebInterval"), TextBox).Text = ""
+            Check("chkUtil").Checked = True
+            Check("chkUtil").Checked = False
+
+            Model.Controller.ChangeStudentAcceptStatus(Student(1), False)
+            Check("chkMonitorViewTestStart").Checked = True
+            Assert.False(Check("chkMonitorViewTestStart").Checked)
+            Assert.False(CType(Reach.Get(fTest, "tmrMonitorViewTest"), Timer).Enabled)
+            fTest.Close()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CorridorLinkStopsFlashingInItsOwnColour()
         Using New ClassroomBehindLicence
