@@ -24,8 +24,8 @@ Public Class clsVideoPairingActivityView
     Private WithEvents m_StartButtonTimer As New System.Windows.Forms.Timer
     Private pnlActivityOptions As New Panel, pnlOptionControls As Panel
     Private WithEvents chkRecordDiscussion As New CheckBox
-    Private WithEvents chkFreeRecording As New CheckBox      ' ES-832
-    Private WithEvents chkRecordScreen As New CheckBox       ' ES-832
+    Private WithEvents chkFreeRecording As New CheckBox
+    Private WithEvents chkRecordScreen As New CheckBox
     Private WithEvents lnkActivityOptions As New Label
     Private WithEvents threadStartActivity As Thread = Nothing
 
@@ -268,12 +268,12 @@ Public Class clsVideoPairingActivityView
             lnkActivityOptions.Dispose()
             pnlActivityOptions.Dispose()
 
-            ' SCR-1056 (CD 378)Remove recording flag from all users, even if they're disconnected:
+            ' Remove recording flag from all users, even if they're disconnected:
             If Session IsNot Nothing Then
                 ' Every accepted user is cleared, connected or not, so no screen recording
                 ' property stays on a user after the view goes.
                 For Each usr As clsUser In Session.Users.Values
-                    ' SCR 1318 Remove STM property even is client is disconnected
+                    ' Remove STM property even is client is disconnected
                     If usr.Accepted Then
                         If usr.GetSTMProperty("RecordScreen") IsNot Nothing Then
                             usr.RemoveSTMProperty("RecordScreen", True)
@@ -310,9 +310,9 @@ Public Class clsVideoPairingActivityView
         btnSelect.ButtonToolTip = LOCAL.Text("ACT_DISC_TTIP_FREE_1", "Grouping method free selection") & vbCrLf & _
                                   LOCAL.Text("ACT_DISC_TTIP_FREE_2", "Students will be selected to groups by Tutor")
 
-        ' ES-832 Activity Options texts 
-        chkRecordDiscussion.Text = LOCAL.Text("ACT_DISC_RECDISCUSSION", "Record discussions")      ' ES-832
-        chkFreeRecording.Text = LOCAL.Text("ACT_FREEMODE", "Free mode student recording")    ' ES-832
+        ' Activity Options texts
+        chkRecordDiscussion.Text = LOCAL.Text("ACT_DISC_RECDISCUSSION", "Record discussions")
+        chkFreeRecording.Text = LOCAL.Text("ACT_FREEMODE", "Free mode student recording")
         chkRecordScreen.Text = LOCAL.Text("ACT_RECORD_SCREEN", "Record screen")
         lnkActivityOptions.Text = LOCAL.Text("ACT_RTABLE_LNK_ACTOPTIONS", "Activity options")
 
@@ -373,13 +373,13 @@ Public Class clsVideoPairingActivityView
 
                     ' Record all students
 
-                    ' ES-832 See if we're in free recording mode
+                    ' See if we're in free recording mode
                     If chkFreeRecording.Checked Then
                         ' Free recording mode
                         ' Lock player according to free record setting:
                         Session.SetSTMProperty("player_locked", GUICommon.Enums.GetPlayerLockFreeRecord, True, False)
 
-                        ' ES-976 Set recording mode
+                        ' Set recording mode
                         'if the free mode is selected set the active_record_mode property
                         Session.SetSTMProperty("activity_record_mode", 2, True, False)
 
@@ -389,13 +389,13 @@ Public Class clsVideoPairingActivityView
                         Session.RemoveSTMProperty("activity_record_mode", False)
 
 
-                        ' ES-890:Lock player according to regular activity setting:
+                        ' Lock player according to regular activity setting:
                         Session.SetSTMProperty("player_locked", GUICommon.Enums.GetPlayerLockRegularActivity, True, False)
 
 
                     End If
 
-                    ' ES-832 See if we're recording the screen too
+                    ' See if we're recording the screen too
                     If chkRecordScreen.Checked = True Then
                         ' Record screen also
                         Session.Activity.CollectOtherTypes = True
@@ -407,11 +407,11 @@ Public Class clsVideoPairingActivityView
                     ' The student track is collected in both recording modes, so it is set
                     ' whenever either box is checked.
                     If chkRecordDiscussion.Checked = True Or chkFreeRecording.Checked Then
-                        ' ES-832 Record students
+                        ' Record students
                         Session.Activity.CollectStudentTrack = True
 
                     Else
-                        ' ES-832 Do not record students
+                        ' Do not record students
                         Session.Activity.CollectStudentTrack = False
 
                     End If
@@ -420,12 +420,11 @@ Public Class clsVideoPairingActivityView
                     If Not IsPauseState Then
                         ' Webcams start only on a fresh start. IsPauseState is True only when
                         ' resuming from Paused, so continuing does not restart audio or video.
-                        For Each g As clsGroup In Me.myGroups.Values   'SCR-1188:Argument not optional.  'ES-832 Added argument.
+                        For Each g As clsGroup In Me.myGroups.Values
                             LaunchVideoPairingActivity(g, chkRecordScreen.Checked)
                         Next g
                     End If
 
-                    ' ES-532
                     Me.OpenGroupAudios(True, Not IsPauseState)
 
                 End If
@@ -447,7 +446,6 @@ Public Class clsVideoPairingActivityView
 
                 If is_connection Then
 
-                    ' ES-532
                     Me.OpenGroupAudios(False, False)
 
                 End If
@@ -464,12 +462,11 @@ Public Class clsVideoPairingActivityView
                 ' Both recording modes enable replay whenever connected. Only the plain mode asks
                 ' IsReplayPossible.
                 If chkRecordDiscussion.Checked Then
-                    ' ES-832
                     ' If we're in "record discussion" mode, replay would only replay the last group.
                     ' So we'll plan to offer the normal activity replay capability even in this mode:
-                    btnReplay.Enabled = is_connection                                   ' ES-830
-                ElseIf chkFreeRecording.Checked Then                                    ' ES-830 free mode does not have rec files
-                    btnReplay.Enabled = is_connection                                   ' ES-830
+                    btnReplay.Enabled = is_connection
+                ElseIf chkFreeRecording.Checked Then                                    ' free mode does not have rec files
+                    btnReplay.Enabled = is_connection
                 Else
                     ' Normal replay behavior:
                     btnReplay.Enabled = Me.IsReplayPossible()
@@ -480,7 +477,6 @@ Public Class clsVideoPairingActivityView
 
                 If is_connection Then
 
-                    ' ES-532
                     Me.OpenGroupAudios(False, False)
 
                 End If
@@ -489,19 +485,16 @@ Public Class clsVideoPairingActivityView
 
                 IsPauseState = False
 
-                ' ES-832 Stop recording
+                ' Stop recording
                 If chkRecordDiscussion.Checked Or chkFreeRecording.Checked Then
 
-                    'SCR 1318 stop recording
+                    'stop recording
                     Call MySTM.PlayerStop(Session, False)
 
-                    'START SCR-1028
                     Session.SetSTMProperty("player_locked", GUICommon.Enums.GetPlayerLockRegularActivity, True, False)
-                    'END SCR-1028
                 End If
 
-                ' SCR-1470
-                For Each g As clsGroup In Me.myGroups.Values   'SCR-1188:Argument not optional.
+                For Each g As clsGroup In Me.myGroups.Values
                     ' Every group's webcam is ended on completion. Screen recording is ended only
                     ' when that box is checked.
                     EndVideoPairingActivity(g, chkRecordScreen.Checked)
@@ -509,9 +502,9 @@ Public Class clsVideoPairingActivityView
 
                 MyBase.SessionStateChanged(iState)
 
-                ' SCR 1318 remove player locked property
+                ' remove player locked property
                 If is_connection Then
-                    ' ES-976 RecordDiscussions needs no Free 
+                    ' RecordDiscussions needs no Free
                     ' Mode during session
                     If chkFreeRecording.Checked Then
                         Session.RemoveSTMProperty("activity_record_mode", False)
@@ -521,7 +514,7 @@ Public Class clsVideoPairingActivityView
                     Session.SetSTMProperty("player_locked", 0, True, False)
                 End If
 
-                ' SCR-1020 (CD-267) Disable STM connection button after 5 seconds to avoid a potential INET crash.
+                ' Disable STM connection button after 5 seconds to avoid a potential INET crash.
                 ' So, set a timer here and reset in an event handler:
                 m_StartButtonTimer.Interval = 5000
                 ' Start stays disabled for 5000 ms after completion. OnStartButtonTimer enables it
@@ -532,7 +525,7 @@ Public Class clsVideoPairingActivityView
 
     End Sub
 
-    ' SCR-1020 (CD-267) Disable STM connection button after 5 seconds to avoid a potential INET crash:
+    ' Disable STM connection button after 5 seconds to avoid a potential INET crash:
     Private Sub OnStartButtonTimer() Handles m_StartButtonTimer.Tick
         ' Stop and wait in case we're called a second time (due to alert appearing, for example...):
         m_StartButtonTimer.Stop()
@@ -558,7 +551,7 @@ Public Class clsVideoPairingActivityView
 
     Private Sub EndVideoPairingActivity(ByVal g As clsGroup, ByVal bStopRecScreen As Boolean)
 
-        ' ES-832 Stop discussion recording
+        ' Stop discussion recording
         MySTM.WebcamStop(g, Nothing)
 
         If bStopRecScreen Then
@@ -602,7 +595,6 @@ Public Class clsVideoPairingActivityView
                 .Enabled = APPMODEL.RecordingEnabled And Not bSesON
             End With
 
-            ' Start ES-832
             With chkFreeRecording
                 pnlOptionControls.Controls.Add(chkFreeRecording)
                 .Parent = pnlOptionControls
@@ -611,7 +603,6 @@ Public Class clsVideoPairingActivityView
                 .Enabled = APPMODEL.RecordingEnabled And Not bSesON
             End With
 
-            'START SCR-1028
             With chkRecordScreen
                 pnlOptionControls.Controls.Add(chkFreeRecording)
                 .Parent = pnlOptionControls
@@ -619,9 +610,6 @@ Public Class clsVideoPairingActivityView
                 .AutoSize = True
                 .Enabled = APPMODEL.RecordingEnabled And Not bSesON And APPMODEL.ScreenRecordAvailable
             End With
-            'END SCR-1028
-
-            ' End ES-832 
 
         End If
 
@@ -664,19 +652,18 @@ Public Class clsVideoPairingActivityView
             ' New Session:
 
             If is_file_source Then
-                ' SCR-1317
                 bRecording = APPMODEL.StreamTutorMediaFile
             Else
-                ' ES-832 Record 
+                ' Record
                 bRecording = chkRecordDiscussion.Checked Or chkFreeRecording.Checked
             End If
 
         End If
 
-        For Each oG In Me.myGroups.Values   'SCR-1188:Argument not optional.
+        For Each oG In Me.myGroups.Values
 
             ' Every group session gets the same open/close and recording flags.
-            MySTM.GroupAudioActivate(oG.STMSession, bOpen, chkRecordDiscussion.Checked, bRecording, False, chkFreeRecording.Checked)  ' ES-532 'ES-832 Added Argument
+            MySTM.GroupAudioActivate(oG.STMSession, bOpen, chkRecordDiscussion.Checked, bRecording, False, chkFreeRecording.Checked)
         Next
 
     End Sub
@@ -748,10 +735,8 @@ Public Class clsVideoPairingActivityView
             Case GUICommon.Enums.SessionStates.Running
                 Session.State = GUICommon.Enums.SessionStates.Paused
             Case GUICommon.Enums.SessionStates.Paused
-                'START SCR 1353
                 'If there is anyone calling user from apps, end the call and match STM state with audio/video state
                 EndActiveCalls()
-                'END SCR 1353
                 Session.State = GUICommon.Enums.SessionStates.Running
             Case GUICommon.Enums.SessionStates.Idle, GUICommon.Enums.SessionStates.Completed
 
@@ -766,11 +751,9 @@ Public Class clsVideoPairingActivityView
                             ' The player lock is cleared right after starting, and Start is
                             ' disabled until the state handler re-enables it.
                             Session.SetSTMProperty("player_locked", 0, True, False)
-                            'START SCR 1353
                             'Remove locks and set state to false
                             Me.btnStartActivity.Enabled = False
                             btnStartActivity.ButtonText = LOCAL.Text("ACT_BTN_START", "Start")
-                            'END SCR 1353
                         End If
 
                     End If
@@ -867,12 +850,11 @@ Public Class clsVideoPairingActivityView
                 oS.Group = Nothing
             Next
 
-            'SCR-883
             m_oCurrentGroup = Nothing
 
         End If
 
-        Me.HilightGroup(m_oCurrentGroup, False)    'SCR-1188:Invalid argument.
+        Me.HilightGroup(m_oCurrentGroup, False)
         btnSelect.Focus()
 
     End Sub
@@ -948,7 +930,7 @@ Public Class clsVideoPairingActivityView
             End If
 
             Me.CreateGroup(oG)
-            Me.HilightGroup(oG, False)  'SCR-1188
+            Me.HilightGroup(oG, False)
 
         Next i
 
@@ -1013,7 +995,7 @@ Public Class clsVideoPairingActivityView
         btnRandom.ButtonRefresh()
         btnFixed.ButtonRefresh()
 
-        ' ES-832 Activity Options enabling
+        ' Activity Options enabling
         chkRecordDiscussion.Enabled = bEnable And APPMODEL.RecordingEnabled And Not bSesON
         chkFreeRecording.Enabled = bEnable And APPMODEL.RecordingEnabled And Not bSesON
         chkRecordScreen.Enabled = bEnable And APPMODEL.RecordingEnabled And Not bSesON And APPMODEL.ScreenRecordAvailable
@@ -1049,7 +1031,7 @@ Public Class clsVideoPairingActivityView
             If m_oCurrentGroup.Users.Count = iGroupSize Then
 
                 Me.CreateGroup(m_oCurrentGroup)
-                Me.HilightGroup(m_oCurrentGroup, False) 'SCR-1188:Invalid argument.
+                Me.HilightGroup(m_oCurrentGroup, False)
 
                 m_oCurrentGroup = New clsGroup
                 With m_oCurrentGroup
@@ -1139,7 +1121,7 @@ Public Class clsVideoPairingActivityView
 
     Private Sub RemoveSTMGroup(ByVal oGroup As clsGroup)
 
-        ' ES-972 Remove all students from the group
+        ' Remove all students from the group
         Me.RemoveAllStudentsFromSTMGroup(oGroup)
         oGroup.Users.Clear()
 
@@ -1165,7 +1147,7 @@ Public Class clsVideoPairingActivityView
 
     Private Sub RemoveAllSTMGroups()
 
-        ' ES-972 Transfer all students back to the common teaching area
+        ' Transfer all students back to the common teaching area
         For Each oG As clsGroup In myGroups.Values
             Me.RemoveAllStudentsFromSTMGroup(oG)
         Next
@@ -1190,7 +1172,6 @@ Public Class clsVideoPairingActivityView
 
     Public Shared Sub HilightGroup(ByVal oGroup As clsGroup, ByVal bHilight As Boolean)
 
-        ' ES-972
         If oGroup IsNot Nothing Then
             For Each oS As clsUser In oGroup.Users.Values
                 If bHilight Then
