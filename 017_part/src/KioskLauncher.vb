@@ -398,19 +398,19 @@ Public NotInheritable Class KioskLauncher
     End Sub
 
     ''' <summary>Parses an interval in milliseconds from text.</summary>
-    ''' <param name="idText">The text that presumably contains the
+    ''' <param name="timeText">The text that presumably contains the
     ''' interval.</param>
     ''' <returns>The parsed interval, or the default interval when the text
     ''' is missing, invalid or out of range.</returns>
-    Public Shared Function ParseInterval(ByVal idText As String) As Integer
+    Public Shared Function ParseInterval(ByVal timeText As String) As Integer
 
         Dim defaultTimeInterval As Integer = 3000
 
         'Handle missing text here.
-        If idText Is Nothing Then
+        If timeText Is Nothing Then
             Return defaultTimeInterval
 
-        ElseIf idText.Length = 0 Then
+        ElseIf timeText.Length = 0 Then
             Return defaultTimeInterval
         End If
 
@@ -420,7 +420,7 @@ Public NotInheritable Class KioskLauncher
 
             ' The Integer style allows surrounding white space and a leading sign. A negative
             ' value parses, then falls below the range.
-            pWorkTime = Integer.Parse(idText.Trim, Globalization.NumberStyles.Integer, _
+            pWorkTime = Integer.Parse(timeText.Trim, Globalization.NumberStyles.Integer, _
                                       System.Globalization.CultureInfo.InvariantCulture)
 
             ' The accepted range is 100 to 360000 inclusive (six minutes). Example: "50" gives
@@ -433,17 +433,17 @@ Public NotInheritable Class KioskLauncher
             End If
 
         Catch ex As ArgumentNullException
-            Trace.WriteLine(My.Resources.ConversionInputEmpty & idText)
+            Trace.WriteLine(My.Resources.ConversionInputEmpty & timeText)
             Trace.WriteLine(My.Resources.ConversionErrorDetail & ex.Message)
 
         Catch ex As FormatException
             ' Non-numeric text and values beyond Int32 end here, and both fall through to the
             ' default.
-            Trace.WriteLine(My.Resources.ConversionInputEmpty & idText)
+            Trace.WriteLine(My.Resources.ConversionInputEmpty & timeText)
             Trace.WriteLine(My.Resources.ConversionErrorDetail & ex.Message)
 
         Catch ex As OverflowException
-            Trace.WriteLine(My.Resources.ConversionInputEmpty & idText)
+            Trace.WriteLine(My.Resources.ConversionInputEmpty & timeText)
             Trace.WriteLine(My.Resources.ConversionErrorDetail & ex.Message)
         End Try
 
