@@ -4,10 +4,10 @@ Imports System.Diagnostics
 
 Partial Public NotInheritable Class TraceLogger
 
-    Private Sub WriteStatus(e As String, notify As Boolean)
-        Trace.WriteLine("- " & e)
+    Private Sub WriteStatus(message As String, notify As Boolean)
+        Trace.WriteLine("- " & message)
         ' Listeners get the bare message, without the trace's dash prefix.
-        If notify Then RaiseEvent status(e)
+        If notify Then RaiseEvent status(message)
     End Sub
 
 End Class
