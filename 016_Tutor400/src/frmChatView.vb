@@ -93,9 +93,9 @@ Public Class frmChatView
                 ' xoffset.
                 iXend = .Left + .Width
                 .Tag = i.ToString
-                ' A tab button for a type 12 session is disabled at creation;
-                ' DisableSesChatControlsByActivityType later disables type 18 as well.
-                .Enabled = Not oSes.Activity.Type.Equals(12)
+                ' A tab button for a round-table session is disabled at creation;
+                ' DisableSesChatControlsByActivityType later disables telephone sessions as well.
+                .Enabled = Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE)
             End With
             AddHandler btnSes.ButtonMouseClick, AddressOf TabClicked
             m_colButtons.Add(i.ToString, btnSes)
@@ -341,9 +341,9 @@ Public Class frmChatView
             txtSes = CType(m_colTextboxes.GetByIndex(i), RichTextBox)
             lblSesLabel = CType(m_colSesLabels.GetByIndex(i), Label)
             btnSes = CType(m_colButtons.GetByIndex(i), CmdButton.CmdButton)
-            bRoundtable = oSes.Activity.Type.Equals(12)
+            bRoundtable = oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE)
 
-            Dim bPhone As Boolean = oSes.Activity.Type.Equals(18)
+            Dim bPhone As Boolean = oSes.Activity.Type.Equals(clsActivity.ACT_TELEPHONE)
 
             Dim bEnableChat As Boolean
             bEnableChat = Not bRoundtable And Not bPhone
@@ -624,8 +624,8 @@ Public Class frmChatView
         Dim t As RichTextBox = CType(m_colTextboxes(oSesID), RichTextBox)
         Dim l As Label = CType(m_colSesLabels(oSesID), Label)
 
-        ' Type 12 sessions are left untouched here, including the Enable button state and text.
-        If Not oSes.Activity.Type.Equals(12) Then
+        ' Round-table sessions are left untouched here, including the Enable button state and text.
+        If Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
             If bActivate Then
                 btnEnableChat.ButtonState = CmdButton.CmdButton.ButtonStateType.Selected
                 btnEnableChat.ButtonText = LOCAL.Text("CHAT_BTN_DISABLE", "Disable")
@@ -650,8 +650,8 @@ Public Class frmChatView
                 Dim t As RichTextBox
                 t = CType(Me.m_colTextboxes(oSender.Session.ID.ToString), RichTextBox)
 
-                ' Messages for type 12 sessions are dropped, and focus goes back to the input.
-                If APPMODEL.Sessions(CStr(t.Tag)).Activity.Type.Equals(12) Then
+                ' Messages for round-table sessions are dropped, and focus goes back to the input.
+                If APPMODEL.Sessions(CStr(t.Tag)).Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                     txtInput.Focus()
                     Exit Sub
                 End If
@@ -795,9 +795,9 @@ Public Class frmChatView
 
         For Each r In Me.m_colTextboxes.Values
             oSes = APPMODEL.Sessions(CStr(r.Tag))
-            ' Type 12 sessions are skipped. bRemove True deletes the stored history; False stores
+            ' Round-table sessions are skipped. bRemove True deletes the stored history; False stores
             ' the current RTF of the box.
-            If Not oSes.Activity.Type.Equals(12) Then
+            If Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                 Select Case (bRemove)
                     Case True
                         oSes.RemoveSTMProperty("chat_contents", False)
@@ -817,9 +817,9 @@ Public Class frmChatView
 
         For Each r In Me.m_colTextboxes.Values
             oSes = APPMODEL.Sessions(r.Tag.ToString)
-            ' Type 12 sessions are never restored from stored history, so their boxes keep the
+            ' Round-table sessions are never restored from stored history, so their boxes keep the
             ' disabled notice.
-            If Not oSes.Activity.Type.Equals(12) Then
+            If Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                 Dim sChatContents As String = CStr(oSes.GetSTMProperty("chat_contents"))
                 If sChatContents IsNot Nothing Then
                     r.Rtf = sChatContents
@@ -927,7 +927,7 @@ Public Class frmChatView
             ' Set chat_enabled property for all student workstations.
             Dim oSes As clsSession
             For Each oSes In APPMODEL.Sessions.Values
-                If Not oSes.Activity.Type.Equals(12) Then
+                If Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                     oSes.SetSTMProperty("chat_enabled", Not bEnableChat, True, False)
                 End If
             Next
@@ -973,7 +973,7 @@ Public Class frmChatView
             If bChatSent Then
                 ' The single broadcast is echoed locally into every session box by pointing
                 ' MYWORKSTATION.Session at each session in turn. Afterwards it is left on the last
-                ' session. Boxes of type 12 sessions reject the echo in ChatMessageReceived.
+                ' session. Boxes of round-table sessions reject the echo in ChatMessageReceived.
                 For Each oClsSes As clsSession In APPMODEL.Sessions.Values
 
                     MYWORKSTATION.Session = oClsSes
@@ -1020,9 +1020,9 @@ Public Class frmChatView
         If btnAll.ButtonState = CmdButton.CmdButton.ButtonStateType.Selected Then
             MySTM.SendChat(oMsg)
             For Each t In m_colTextboxes.Values
-                ' Local boxes of type 12 sessions keep their text, even though the clear message
+                ' Local boxes of round-table sessions keep their text, even though the clear message
                 ' goes to all sessions.
-                If Not APPMODEL.Sessions(CStr(t.Tag)).Activity.Type.Equals(12) Then
+                If Not APPMODEL.Sessions(CStr(t.Tag)).Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                     t.Text = ""
                 End If
             Next
@@ -1192,9 +1192,9 @@ Public Class frmChatView
 
         Dim r As RichTextBox = CType(sender, RichTextBox)
 
-        ' Clicking the box of a type 12 session does not select its tab; focus returns to the
+        ' Clicking the box of a round-table session does not select its tab; focus returns to the
         ' input.
-        If APPMODEL.Sessions(CStr(r.Tag)).Activity.Type.Equals(12) Then
+        If APPMODEL.Sessions(CStr(r.Tag)).Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
             txtInput.Focus()
             Exit Sub
         End If
