@@ -771,15 +771,15 @@ Public Class frmChatView
                 ' m_tPrintSource and m_sPrintingText must be set before each Print call, because
                 ' BeginPrint reads them. Print runs to completion before the next session starts.
                 m_tPrintSource = oTmpSes
-                sSesTitle = CStr(CType(m_colButtons.Item(oTmpSes.Tag.ToString), CmdButton.CmdButton).ButtonText)
+                sSesTitle = CType(m_colButtons.Item(oTmpSes.Tag.ToString), CmdButton.CmdButton).ButtonText
                 m_sPrintingText = LOCAL.Text("CHAT_PRINTING", "Printing chat contents") & " " & LOCAL.Text("CHAT_PRINTING_SES", "Session:") & " " & sSesTitle
                 pdoc.DocumentName = LOCAL.Text("CHAT_PRINT_LABEL", "Chat contents of session") & " " & sSesTitle
                 pdoc.PrinterSettings = oPrinterSettings
                 pdoc.Print()
             Next
         Else
-            m_tPrintSource = CType(m_colTextboxes.Item(CStr(m_sSelectedID)), RichTextBox)
-            sSesTitle = CStr(CType(m_colButtons.Item(CStr(m_sSelectedID)), CmdButton.CmdButton).ButtonText)
+            m_tPrintSource = CType(m_colTextboxes.Item(m_sSelectedID), RichTextBox)
+            sSesTitle = CType(m_colButtons.Item(m_sSelectedID), CmdButton.CmdButton).ButtonText
             m_sPrintingText = LOCAL.Text("CHAT_PRINTING", "Printing chat contents") & " " & LOCAL.Text("CHAT_PRINTING_SES", "Session:") & " " & sSesTitle
             pdoc.DocumentName = LOCAL.Text("CHAT_PRINT_LABEL", "Chat contents of session") & " " & sSesTitle
             pdoc.PrinterSettings = oPrinterSettings
@@ -939,7 +939,7 @@ Public Class frmChatView
             Next
 
         Else
-            Dim oUserSes As clsSession = APPMODEL.Sessions(CStr(m_sSelectedID))
+            Dim oUserSes As clsSession = APPMODEL.Sessions(m_sSelectedID)
             Dim bEnableChat As Boolean = CBool(oUserSes.GetSTMProperty("chat_enabled"))
             oUserSes.SetSTMProperty("chat_enabled", Not bEnableChat, True, False)
             UpdateActivationDependentControls(m_sSelectedID, Not bEnableChat)
@@ -984,10 +984,10 @@ Public Class frmChatView
         Else
 
             Dim oUserSes As clsSession
-            oUserSes = APPMODEL.Sessions(CStr(m_sSelectedID))
+            oUserSes = APPMODEL.Sessions(m_sSelectedID)
             bChatSent = MySTM.SendChat(oUserSes, oMsg)
             If bChatSent Then
-                MYWORKSTATION.Session = APPMODEL.Sessions(CStr(m_sSelectedID))
+                MYWORKSTATION.Session = APPMODEL.Sessions(m_sSelectedID)
                 ChatMessageReceived(MYWORKSTATION, oMsg)
             End If
         End If
@@ -1028,9 +1028,9 @@ Public Class frmChatView
             Next
         Else
 
-            Dim oUserSes As clsSession = APPMODEL.Sessions(CStr(m_sSelectedID))
+            Dim oUserSes As clsSession = APPMODEL.Sessions(m_sSelectedID)
             MySTM.SendChat(oUserSes, oMsg)
-            CType(m_colTextboxes.Item(CStr(m_sSelectedID)), RichTextBox).Text = ""
+            CType(m_colTextboxes.Item(m_sSelectedID), RichTextBox).Text = ""
 
         End If
 
@@ -1061,7 +1061,7 @@ Public Class frmChatView
         If btnAll.ButtonState = CmdButton.CmdButton.ButtonStateType.Selected Then
 
             For Each t In m_colTextboxes.Values
-                sSessionLabel = CStr(CType(m_colButtons.Item(t.Tag.ToString), CmdButton.CmdButton).ButtonText)
+                sSessionLabel = CType(m_colButtons.Item(t.Tag.ToString), CmdButton.CmdButton).ButtonText
                 sFileName = LOCAL.Text("CHAT_DEFAULT_FILENAME", "Chat of session") & " " & sSessionLabel
                 r = SaveContents(t, sFileName, sSessionLabel, ci, bCanceled)
                 ' Cancelling any dialog in the all-sessions loop stops the remaining saves; r
@@ -1070,9 +1070,9 @@ Public Class frmChatView
             Next
 
         Else
-            sSessionLabel = CStr(CType(m_colButtons.Item(CStr(m_sSelectedID)), CmdButton.CmdButton).ButtonText)
+            sSessionLabel = CType(m_colButtons.Item(m_sSelectedID), CmdButton.CmdButton).ButtonText
             sFileName = LOCAL.Text("CHAT_DEFAULT_FILENAME", "Chat of session") & " " & sSessionLabel
-            t = CType(m_colTextboxes.Item(CStr(m_sSelectedID)), RichTextBox)
+            t = CType(m_colTextboxes.Item(m_sSelectedID), RichTextBox)
             r = SaveContents(t, sFileName, sSessionLabel, ci, bCanceled)
         End If
 
