@@ -103,12 +103,13 @@ static class XorCipher // trivial encryption.  Not secure at all.
  /// </summary>
  public static byte [] Apply( byte [] key, byte [] data )
  {
-  byte b0 = key[1];
+  byte keyByte = key[1];
   int len = data.Length;
-  // + binds tighter than ^, so this is (len + 11) ^ (b0 + 7); len 5, b0 1 gives 16 ^ 8 = 24.
-  byte last = (byte) ( len + 11 ^ b0 + 7 );
-  uint sw0 = ( key[0] | (uint) key[2] << 8 ) + ( (uint) last << 3 );
-  ushort sw1 = 0;
+  // + binds tighter than ^, so this is (len + 11) ^ (keyByte + 7); len 5, keyByte 1 gives
+  // 16 ^ 8 = 24.
+  byte last = (byte) ( len + 11 ^ keyByte + 7 );
+  uint state = ( key[0] | (uint) key[2] << 8 ) + ( (uint) last << 3 );
+  ushort keyBits = 0;
 
   for( int i = 0; i < len; i++ )
   {
@@ -116,24 +117,24 @@ static class XorCipher // trivial encryption.  Not secure at all.
    // i.
    if( ( i & 1 ) == 0 )
    {
-    sw0 = sw0 * 214013 + 2531011;
-    sw1 = (ushort)( sw0 >> 16 );
+    state = state * 214013 + 2531011;
+    keyBits = (ushort)( state >> 16 );
    }
 
-   byte x = (byte) sw1;
-   sw1 >>= 8;
+   byte x = (byte) keyBits;
+   keyBits >>= 8;
 
-   byte data_was = data[i];
+   byte input = data[i];
 
    data[i] = (byte) (
-                     data_was
-                     ^ b0
+                     input
+                     ^ keyByte
                      ^ (byte) ( last + 3 )
                      ^ x
                     );
 
    // Chains on the input byte, not the output.
-   last = data_was;
+   last = input;
   }
 
   return data;   // encoded in-situ
