@@ -763,15 +763,15 @@ Public Class frmChatView
         oPrinterSettings = m_PrinterDialog.PrinterSettings
 
 
-        Dim oTmpSes As RichTextBox
+        Dim oSesBox As RichTextBox
 
         Dim sSesTitle As String
         If btnAll.ButtonState = CmdButton.CmdButton.ButtonStateType.Selected Then
-            For Each oTmpSes In m_colTextboxes.Values
+            For Each oSesBox In m_colTextboxes.Values
                 ' m_tPrintSource and m_sPrintingText must be set before each Print call, because
                 ' BeginPrint reads them. Print runs to completion before the next session starts.
-                m_tPrintSource = oTmpSes
-                sSesTitle = CType(m_colButtons.Item(oTmpSes.Tag.ToString), CmdButton.CmdButton).ButtonText
+                m_tPrintSource = oSesBox
+                sSesTitle = CType(m_colButtons.Item(oSesBox.Tag.ToString), CmdButton.CmdButton).ButtonText
                 m_sPrintingText = LOCAL.Text("CHAT_PRINTING", "Printing chat contents") & " " & LOCAL.Text("CHAT_PRINTING_SES", "Session:") & " " & sSesTitle
                 pdoc.DocumentName = LOCAL.Text("CHAT_PRINT_LABEL", "Chat contents of session") & " " & sSesTitle
                 pdoc.PrinterSettings = oPrinterSettings
@@ -933,9 +933,9 @@ Public Class frmChatView
             Next
 
             ' Update the session controls depending on the new property value.
-            Dim oTmpSes As New RichTextBox
-            For Each oTmpSes In m_colTextboxes.Values
-                UpdateActivationDependentControls(oTmpSes.Tag.ToString, Not bEnableChat)
+            Dim oSesBox As New RichTextBox
+            For Each oSesBox In m_colTextboxes.Values
+                UpdateActivationDependentControls(oSesBox.Tag.ToString, Not bEnableChat)
             Next
 
         Else
