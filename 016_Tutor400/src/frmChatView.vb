@@ -790,7 +790,7 @@ Public Class frmChatView
 
     Private Sub UpdateChatContentsToSTM(ByVal bRemove As Boolean)
 
-        Dim r As New RichTextBox
+        Dim r As RichTextBox
         Dim oSes As clsSession
 
         For Each r In Me.m_colTextboxes.Values
@@ -812,7 +812,7 @@ Public Class frmChatView
 
     Private Sub GetChatContentsFromSTM()
 
-        Dim r As New RichTextBox
+        Dim r As RichTextBox
         Dim oSes As clsSession
 
         For Each r In Me.m_colTextboxes.Values
@@ -933,7 +933,7 @@ Public Class frmChatView
             Next
 
             ' Update the session controls depending on the new property value.
-            Dim oSesBox As New RichTextBox
+            Dim oSesBox As RichTextBox
             For Each oSesBox In m_colTextboxes.Values
                 UpdateActivationDependentControls(oSesBox.Tag.ToString, Not bEnableChat)
             Next
