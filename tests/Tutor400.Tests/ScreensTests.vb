@@ -29,7 +29,10 @@ Public Class ScreensTests
     Public Sub Dispose() Implements IDisposable.Dispose
         m_tmrUnanswered.Dispose()
         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o IsNot Model.View AndAlso o.Visible).ToList()
+            Dim oCopy As Threading.Thread = If(TypeOf f Is frmSessionFiles, CType(Reach.Get(f, "threadCopyFile"), Threading.Thread), Nothing)
             If TypeOf f Is frmSessionFiles OrElse TypeOf f Is frmBlockApp OrElse TypeOf f Is frmHomeWorkView OrElse TypeOf f Is frmLaunchFilePrg Then f.Close()
+            ' The copy thread the close aborts ends here, not in the next test, whose own work could race its handler into a message box.
+            oCopy?.Join()
         Next
         ScreensClassroom.Events.Deliver()
         Assert.True(m_sUnanswered Is Nothing, m_sUnanswered)
