@@ -93,9 +93,9 @@ Public Class frmChatView
                 ' xoffset.
                 iXend = .Left + .Width
                 .Tag = i.ToString
-                ' A tab button for a type 12 session is disabled at creation;
-                ' DisableSesChatControlsByActivityType later disables type 18 as well.
-                .Enabled = Not oSes.Activity.Type.Equals(12)
+                ' A tab button for a round-table session is disabled at creation;
+                ' DisableSesChatControlsByActivityType later disables telephone sessions as well.
+                .Enabled = Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE)
             End With
             AddHandler btnSes.ButtonMouseClick, AddressOf TabClicked
             m_colButtons.Add(i.ToString, btnSes)
@@ -341,9 +341,9 @@ Public Class frmChatView
             txtSes = CType(m_colTextboxes.GetByIndex(i), RichTextBox)
             lblSesLabel = CType(m_colSesLabels.GetByIndex(i), Label)
             btnSes = CType(m_colButtons.GetByIndex(i), CmdButton.CmdButton)
-            bRoundtable = oSes.Activity.Type.Equals(12)
+            bRoundtable = oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE)
 
-            Dim bPhone As Boolean = oSes.Activity.Type.Equals(18)
+            Dim bPhone As Boolean = oSes.Activity.Type.Equals(clsActivity.ACT_TELEPHONE)
 
             Dim bEnableChat As Boolean
             bEnableChat = Not bRoundtable And Not bPhone
@@ -624,8 +624,8 @@ Public Class frmChatView
         Dim t As RichTextBox = CType(m_colTextboxes(oSesID), RichTextBox)
         Dim l As Label = CType(m_colSesLabels(oSesID), Label)
 
-        ' Type 12 sessions are left untouched here, including the Enable button state and text.
-        If Not oSes.Activity.Type.Equals(12) Then
+        ' Round-table sessions are left untouched here, including the Enable button state and text.
+        If Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
             If bActivate Then
                 btnEnableChat.ButtonState = CmdButton.CmdButton.ButtonStateType.Selected
                 btnEnableChat.ButtonText = LOCAL.Text("CHAT_BTN_DISABLE", "Disable")
@@ -650,8 +650,8 @@ Public Class frmChatView
                 Dim t As RichTextBox
                 t = CType(Me.m_colTextboxes(oSender.Session.ID.ToString), RichTextBox)
 
-                ' Messages for type 12 sessions are dropped, and focus goes back to the input.
-                If APPMODEL.Sessions(CStr(t.Tag)).Activity.Type.Equals(12) Then
+                ' Messages for round-table sessions are dropped, and focus goes back to the input.
+                If APPMODEL.Sessions(CStr(t.Tag)).Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                     txtInput.Focus()
                     Exit Sub
                 End If
@@ -763,23 +763,23 @@ Public Class frmChatView
         oPrinterSettings = m_PrinterDialog.PrinterSettings
 
 
-        Dim oTmpSes As RichTextBox
+        Dim oSesBox As RichTextBox
 
         Dim sSesTitle As String
         If btnAll.ButtonState = CmdButton.CmdButton.ButtonStateType.Selected Then
-            For Each oTmpSes In m_colTextboxes.Values
+            For Each oSesBox In m_colTextboxes.Values
                 ' m_tPrintSource and m_sPrintingText must be set before each Print call, because
                 ' BeginPrint reads them. Print runs to completion before the next session starts.
-                m_tPrintSource = oTmpSes
-                sSesTitle = CStr(CType(m_colButtons.Item(oTmpSes.Tag.ToString), CmdButton.CmdButton).ButtonText)
+                m_tPrintSource = oSesBox
+                sSesTitle = CType(m_colButtons.Item(oSesBox.Tag.ToString), CmdButton.CmdButton).ButtonText
                 m_sPrintingText = LOCAL.Text("CHAT_PRINTING", "Printing chat contents") & " " & LOCAL.Text("CHAT_PRINTING_SES", "Session:") & " " & sSesTitle
                 pdoc.DocumentName = LOCAL.Text("CHAT_PRINT_LABEL", "Chat contents of session") & " " & sSesTitle
                 pdoc.PrinterSettings = oPrinterSettings
                 pdoc.Print()
             Next
         Else
-            m_tPrintSource = CType(m_colTextboxes.Item(CStr(m_sSelectedID)), RichTextBox)
-            sSesTitle = CStr(CType(m_colButtons.Item(CStr(m_sSelectedID)), CmdButton.CmdButton).ButtonText)
+            m_tPrintSource = CType(m_colTextboxes.Item(m_sSelectedID), RichTextBox)
+            sSesTitle = CType(m_colButtons.Item(m_sSelectedID), CmdButton.CmdButton).ButtonText
             m_sPrintingText = LOCAL.Text("CHAT_PRINTING", "Printing chat contents") & " " & LOCAL.Text("CHAT_PRINTING_SES", "Session:") & " " & sSesTitle
             pdoc.DocumentName = LOCAL.Text("CHAT_PRINT_LABEL", "Chat contents of session") & " " & sSesTitle
             pdoc.PrinterSettings = oPrinterSettings
@@ -790,14 +790,14 @@ Public Class frmChatView
 
     Private Sub UpdateChatContentsToSTM(ByVal bRemove As Boolean)
 
-        Dim r As New RichTextBox
+        Dim r As RichTextBox
         Dim oSes As clsSession
 
         For Each r In Me.m_colTextboxes.Values
             oSes = APPMODEL.Sessions(CStr(r.Tag))
-            ' Type 12 sessions are skipped. bRemove True deletes the stored history; False stores
+            ' Round-table sessions are skipped. bRemove True deletes the stored history; False stores
             ' the current RTF of the box.
-            If Not oSes.Activity.Type.Equals(12) Then
+            If Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                 Select Case (bRemove)
                     Case True
                         oSes.RemoveSTMProperty("chat_contents", False)
@@ -812,14 +812,14 @@ Public Class frmChatView
 
     Private Sub GetChatContentsFromSTM()
 
-        Dim r As New RichTextBox
+        Dim r As RichTextBox
         Dim oSes As clsSession
 
         For Each r In Me.m_colTextboxes.Values
             oSes = APPMODEL.Sessions(r.Tag.ToString)
-            ' Type 12 sessions are never restored from stored history, so their boxes keep the
+            ' Round-table sessions are never restored from stored history, so their boxes keep the
             ' disabled notice.
-            If Not oSes.Activity.Type.Equals(12) Then
+            If Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                 Dim sChatContents As String = CStr(oSes.GetSTMProperty("chat_contents"))
                 If sChatContents IsNot Nothing Then
                     r.Rtf = sChatContents
@@ -927,19 +927,19 @@ Public Class frmChatView
             ' Set chat_enabled property for all student workstations.
             Dim oSes As clsSession
             For Each oSes In APPMODEL.Sessions.Values
-                If Not oSes.Activity.Type.Equals(12) Then
+                If Not oSes.Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                     oSes.SetSTMProperty("chat_enabled", Not bEnableChat, True, False)
                 End If
             Next
 
             ' Update the session controls depending on the new property value.
-            Dim oTmpSes As New RichTextBox
-            For Each oTmpSes In m_colTextboxes.Values
-                UpdateActivationDependentControls(oTmpSes.Tag.ToString, Not bEnableChat)
+            Dim oSesBox As RichTextBox
+            For Each oSesBox In m_colTextboxes.Values
+                UpdateActivationDependentControls(oSesBox.Tag.ToString, Not bEnableChat)
             Next
 
         Else
-            Dim oUserSes As clsSession = APPMODEL.Sessions(CStr(m_sSelectedID))
+            Dim oUserSes As clsSession = APPMODEL.Sessions(m_sSelectedID)
             Dim bEnableChat As Boolean = CBool(oUserSes.GetSTMProperty("chat_enabled"))
             oUserSes.SetSTMProperty("chat_enabled", Not bEnableChat, True, False)
             UpdateActivationDependentControls(m_sSelectedID, Not bEnableChat)
@@ -973,7 +973,7 @@ Public Class frmChatView
             If bChatSent Then
                 ' The single broadcast is echoed locally into every session box by pointing
                 ' MYWORKSTATION.Session at each session in turn. Afterwards it is left on the last
-                ' session. Boxes of type 12 sessions reject the echo in ChatMessageReceived.
+                ' session. Boxes of round-table sessions reject the echo in ChatMessageReceived.
                 For Each oClsSes As clsSession In APPMODEL.Sessions.Values
 
                     MYWORKSTATION.Session = oClsSes
@@ -984,10 +984,10 @@ Public Class frmChatView
         Else
 
             Dim oUserSes As clsSession
-            oUserSes = APPMODEL.Sessions(CStr(m_sSelectedID))
+            oUserSes = APPMODEL.Sessions(m_sSelectedID)
             bChatSent = MySTM.SendChat(oUserSes, oMsg)
             If bChatSent Then
-                MYWORKSTATION.Session = APPMODEL.Sessions(CStr(m_sSelectedID))
+                MYWORKSTATION.Session = APPMODEL.Sessions(m_sSelectedID)
                 ChatMessageReceived(MYWORKSTATION, oMsg)
             End If
         End If
@@ -1020,17 +1020,17 @@ Public Class frmChatView
         If btnAll.ButtonState = CmdButton.CmdButton.ButtonStateType.Selected Then
             MySTM.SendChat(oMsg)
             For Each t In m_colTextboxes.Values
-                ' Local boxes of type 12 sessions keep their text, even though the clear message
+                ' Local boxes of round-table sessions keep their text, even though the clear message
                 ' goes to all sessions.
-                If Not APPMODEL.Sessions(CStr(t.Tag)).Activity.Type.Equals(12) Then
+                If Not APPMODEL.Sessions(CStr(t.Tag)).Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
                     t.Text = ""
                 End If
             Next
         Else
 
-            Dim oUserSes As clsSession = APPMODEL.Sessions(CStr(m_sSelectedID))
+            Dim oUserSes As clsSession = APPMODEL.Sessions(m_sSelectedID)
             MySTM.SendChat(oUserSes, oMsg)
-            CType(m_colTextboxes.Item(CStr(m_sSelectedID)), RichTextBox).Text = ""
+            CType(m_colTextboxes.Item(m_sSelectedID), RichTextBox).Text = ""
 
         End If
 
@@ -1061,7 +1061,7 @@ Public Class frmChatView
         If btnAll.ButtonState = CmdButton.CmdButton.ButtonStateType.Selected Then
 
             For Each t In m_colTextboxes.Values
-                sSessionLabel = CStr(CType(m_colButtons.Item(t.Tag.ToString), CmdButton.CmdButton).ButtonText)
+                sSessionLabel = CType(m_colButtons.Item(t.Tag.ToString), CmdButton.CmdButton).ButtonText
                 sFileName = LOCAL.Text("CHAT_DEFAULT_FILENAME", "Chat of session") & " " & sSessionLabel
                 r = SaveContents(t, sFileName, sSessionLabel, ci, bCanceled)
                 ' Cancelling any dialog in the all-sessions loop stops the remaining saves; r
@@ -1070,9 +1070,9 @@ Public Class frmChatView
             Next
 
         Else
-            sSessionLabel = CStr(CType(m_colButtons.Item(CStr(m_sSelectedID)), CmdButton.CmdButton).ButtonText)
+            sSessionLabel = CType(m_colButtons.Item(m_sSelectedID), CmdButton.CmdButton).ButtonText
             sFileName = LOCAL.Text("CHAT_DEFAULT_FILENAME", "Chat of session") & " " & sSessionLabel
-            t = CType(m_colTextboxes.Item(CStr(m_sSelectedID)), RichTextBox)
+            t = CType(m_colTextboxes.Item(m_sSelectedID), RichTextBox)
             r = SaveContents(t, sFileName, sSessionLabel, ci, bCanceled)
         End If
 
@@ -1192,9 +1192,9 @@ Public Class frmChatView
 
         Dim r As RichTextBox = CType(sender, RichTextBox)
 
-        ' Clicking the box of a type 12 session does not select its tab; focus returns to the
+        ' Clicking the box of a round-table session does not select its tab; focus returns to the
         ' input.
-        If APPMODEL.Sessions(CStr(r.Tag)).Activity.Type.Equals(12) Then
+        If APPMODEL.Sessions(CStr(r.Tag)).Activity.Type.Equals(clsActivity.ACT_ROUND_TABLE) Then
             txtInput.Focus()
             Exit Sub
         End If

@@ -73,6 +73,26 @@ Public Class FileMenuTests
         Assert.Equal(New Point(60, 120), oStud.Location)
     End Sub
 
+    ''' <summary>A class that fails its check leaves the dialog open; one whose file name begins with a long number opens.</summary>
+    <Fact>
+    Public Sub ClassThatFailsKeepsTheDialogOpenAndANumberedOneOpens()
+        WriteClass("3A", "20240105093000.ccf")
+        ' Listed by its class name, but without sessions it fails the check.
+        File.WriteAllText(Path.Combine(m_sDir, "6D.ccf"), "<Class><Classroom ClassName=""6D"" /></Class>")
+        Dim bOpenAfterFailure As Boolean
+        WhenShown(Of frmOpenClassFile)(Sub(f)
+                                           ClassItem(f, "6D").Selected = True
+                                           Answer("OK")
+                                           Press(f, "btnOK")
+                                           bOpenAfterFailure = f.Visible
+                                           ClassItem(f, "3A").Selected = True
+                                           Press(f, "btnOK")
+                                       End Sub)
+        Reach.Call(TutorState.Model.Controller, "ShowOpenClassWindow")
+        Assert.True(bOpenAfterFailure)
+        Assert.Equal(Path.Combine(m_sDir, "20240105093000.ccf"), TutorState.Model.ClassFileName)
+    End Sub
+
     ''' <summary>The empty class has no file: its students go, and Save asks for a name.</summary>
     <Fact>
     Public Sub EmptyClassOpenedHasNoFileSoSaveAsksForAName()
@@ -165,6 +185,31 @@ Public Class FileMenuTests
         Assert.False(TutorState.Model.View.IsDisposed)
     End Sub
 
+    ''' <summary>
+    ''' After a class change whose excluded students all came to the corridor, the next change
+    ''' waits the corridor watcher's full five ticks for its own before giving them up.
+    ''' </summary>
+    <Fact>
+    Public Sub NextClassChangeWaitsTheWatchersFullTimeForItsExcludedStudents()
+        Dim oExcluded As SortedList = TutorState.Model.ExcludedStudents
+        Reach.Call(TutorState.Model.Controller, "StartCorridorWatcher")
+        oExcluded.Add("CLASSROOM:1", 1)
+        For i As Integer = 1 To 3
+            WatcherTick()
+        Next
+        oExcluded.Clear()
+        WatcherTick()
+
+        Reach.Call(TutorState.Model.Controller, "StartCorridorWatcher")
+        oExcluded.Add("CLASSROOM:2", 2)
+        For i As Integer = 1 To 4
+            WatcherTick()
+        Next
+        Assert.Equal(1, oExcluded.Count)
+        oExcluded.Clear()
+        WatcherTick()
+    End Sub
+
 #Region " Helpers "
 
     ''' <summary>Writes the current class under a class name, as Save as does.</summary>
@@ -195,6 +240,10 @@ Public Class FileMenuTests
     Private Shared Function ClassItem(ByVal fOpen As frmOpenClassFile, ByVal sClass As String) As ListViewItem
         Return CType(Reach.Get(fOpen, "lstClasses"), ListView).Items.Cast(Of ListViewItem).Single(Function(i) i.Text = sClass)
     End Function
+
+    Private Shared Sub WatcherTick()
+        Reach.Call(TutorState.Model.Controller, "tmrCorridorWatcher_Tick", Nothing, EventArgs.Empty)
+    End Sub
 
     ''' <summary>Acts on a window of type T as soon as it shows, from inside its modal loop.</summary>
     Private Sub WhenShown(Of T As Form)(ByVal aAct As Action(Of T))

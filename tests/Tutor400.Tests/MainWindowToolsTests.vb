@@ -176,6 +176,31 @@ Public Class MainWindowToolsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A name already in the layout is warned of, with spaces round it too; so is the computer of
+    ''' each student who shares a name with another.
+    ''' </summary>
+    <Fact>
+    Public Sub AddStudentIconsWarnsOfANameOrComputerAlreadyInTheLayout()
+        Using New ClassroomBehindLicence
+            Click("mnuIconAdd_Click")
+            Dim fIcons As Form = CType(Reach.Get(Model.View, "m_fIconAdd"), Form)
+            Dim lstShown As New List(Of String)
+            Dim pAdd As Action(Of String, String) = Sub(sName, sPC)
+                                                        CType(Reach.Get(fIcons, "txtName"), Control).Text = sName
+                                                        CType(Reach.Get(fIcons, "txtPCName"), Control).Text = sPC
+                                                        OnMessage(lstShown)
+                                                        Reach.Call(fIcons, "btnAdd_ButtonMouseClick", New Object() {Nothing})
+                                                        ForgetWindows()
+                                                    End Sub
+            pAdd("Ann Lee", "PC-21")
+            pAdd("Ann Lee ", "PC-22")
+            pAdd("Bo Park", Model.UsersList.Values.Last(Function(u) u.Name = "Ann Lee").ComputerName)
+            Assert.Equal({"Given Student name already exists in the layout.", "Given Computer name already exists."},
+                         lstShown.Select(Function(s) s.Split({" " & vbNewLine}, StringSplitOptions.None)(0)))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CheckStudentSoftwareListsTheStudentsWithTheirVersions()
         Using New ClassroomBehindLicence
@@ -199,6 +224,59 @@ Public Class MainWindowToolsTests
             Assert.All(oList.Items.Cast(Of ListViewItem), Sub(i) Assert.Equal("Querying...", i.SubItems(2).Text))
             Model.View.fStudSettings.Close()
             Assert.Null(Model.View.fStudSettings)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Collecting logs ends, with the wait message closed, when the student reports an exception and
+    ''' the server's log folder is missing.
+    ''' </summary>
+    <Fact>
+    Public Sub CollectingLogsEndsOnAStudentsExceptionAndAMissingServerLogFolder()
+        Using New ClassroomBehindLicence
+            AcceptAll()
+            Click("mnuStudSettings_Click")
+            Dim fSettings As frmStudSettings = Model.View.fStudSettings
+            CType(Reach.Get(fSettings, "tabSettings"), TabControl).SelectedIndex = 2
+            Dim oList As ListView = CType(Reach.Get(fSettings, "lstLogfilesStuds"), ListView)
+            oList.Items(0).Checked = True
+            CType(Reach.Get(fSettings, "chkCollectTutorLog"), CheckBox).Checked = False
+            CType(Reach.Get(fSettings, "chkCollectServer"), CheckBox).Checked = True
+            Dim lstTexts As New List(Of String)
+            OnMessage(lstTexts)
+            Reach.Call(fSettings, "btnCollectLogs_Click", Nothing, EventArgs.Empty)
+            Assert.Equal({"Compressing Tutor system log files failed" & vbCrLf & vbCrLf}, lstTexts)
+
+            Dim oBag As New STM.Objects.PropertyBag
+            oBag.SetProperty("LogfilesCollect/State", 3)
+            ClassroomState.MySTM.Statemanager.CommonOperations.SetState(ClassroomState.MySTM.Classroom, CType(oList.Items(0).Tag, clsUser).STMUser, oBag)
+            Dim tmrDelay As Timer = CType(Reach.Get(fSettings, "tmrDelay"), Timer)
+            ClassroomBehindLicence.Pump(Function() Not tmrDelay.Enabled, 5000)
+            Assert.False(tmrDelay.Enabled)
+            Assert.Empty(Application.OpenForms.OfType(Of frmWaitMessage))
+            fSettings.Close()
+        End Using
+    End Sub
+
+    ''' <summary>A state picked in the STM status window fills the panel, also when its value holds an equals sign.</summary>
+    <Fact>
+    Public Sub STMStatusFillsThePanelWithThePickedState()
+        Using New ClassroomBehindLicence
+            ClassroomState.MySTM.SetClassroomProperty("Lesson/Link", "page?id=7")
+            Click("mnuSTMStatus_Click")
+            Dim fSTM As Form = CType(Reach.Get(Model.View, "m_fSTM"), Form)
+            CType(Reach.Get(fSTM, "chkChangeProperty"), CheckBox).Checked = True
+            Dim oNodes As New Stack(Of TreeNode)(CType(Reach.Get(fSTM, "tView"), TreeView).Nodes.Cast(Of TreeNode))
+            Dim oNode As TreeNode = oNodes.Pop()
+            Do Until oNode.Text = "Link = page?id=7"
+                For Each oChild As TreeNode In oNode.Nodes
+                    oNodes.Push(oChild)
+                Next
+                oNode = oNodes.Pop()
+            Loop
+            Reach.Call(fSTM, "tView_AfterSelect", Nothing, New TreeViewEventArgs(oNode))
+            Assert.Equal({"Lesson/Link", "page?id=7"}, {CType(Reach.Get(fSTM, "txtPropName"), Control).Text, CType(Reach.Get(fSTM, "txtValue"), Control).Text})
+            Click("mnuSTMStatus_Click")
         End Using
     End Sub
 
@@ -256,6 +334,54 @@ Public Class MainWindowToolsTests
             Assert.Contains("ClassRoom " & ClassroomState.MySTM.Classroom.Name, oNames)
             Click("mnuSTMStatus_Click")
             Assert.Null(Reach.Get(Model.View, "m_fSTM"))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Stopped, the system test's audio test ends the call it was in and the thumbnail test reports
+    ''' a student who never answered as such; the utilities test starts with no interval, and the
+    ''' monitor view test whose only student has left ends and stays ended.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemTestsStartAndStopCleanly()
+        Using New ClassroomBehindLicence
+            AcceptAll()
+            ' Only the first student is still in the class when the window opens.
+            For iWs As Integer = 2 To 4
+                Model.Controller.ChangeStudentAcceptStatus(Student(iWs), False)
+            Next
+            Click("mnuSystemTest_Click")
+            Dim fTest As Form = Model.View.SystemTestWindow
+            Dim Check As Func(Of String, CheckBox) = Function(sName) CType(Reach.Get(fTest, sName), CheckBox)
+            Check("chkAudiotestStart").Checked = True
+            Assert.True(Model.ActiveSession.is_session_call())
+            Check("chkAudiotestStart").Checked = False
+            Assert.False(Model.Sessions.Values.Any(Function(s) s.is_session_call()))
+
+            Check("chkThumbnail").Checked = True
+            Check("chkThumbnail").Checked = False
+            Assert.Contains("Response time MAX: no response", CType(Reach.Get(fTest, "txtThumbNail"), Control).Text)
+
+            CType(Reach.Get(fTest, "txtWebInterval"), TextBox).Text = ""
+            Check("chkUtil").Checked = True
+            Check("chkUtil").Checked = False
+
+            Model.Controller.ChangeStudentAcceptStatus(Student(1), False)
+            Check("chkMonitorViewTestStart").Checked = True
+            Assert.False(Check("chkMonitorViewTestStart").Checked)
+            Assert.False(CType(Reach.Get(fTest, "tmrMonitorViewTest"), Timer).Enabled)
+            fTest.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CorridorLinkStopsFlashingInItsOwnColour()
+        Using New ClassroomBehindLicence
+            Dim oLink As LinkLabel = CType(Reach.Get(Model.View, "lnkCorridor"), LinkLabel)
+            Model.View.FlashCorridorLink(True)
+            Assert.Equal(Color.Red, oLink.LinkColor)
+            Click("lnkCorridor_LinkClicked")
+            Assert.Equal(oLink.ForeColor, oLink.LinkColor)
         End Using
     End Sub
 

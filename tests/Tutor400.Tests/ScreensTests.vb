@@ -29,7 +29,10 @@ Public Class ScreensTests
     Public Sub Dispose() Implements IDisposable.Dispose
         m_tmrUnanswered.Dispose()
         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o IsNot Model.View AndAlso o.Visible).ToList()
+            Dim oCopy As Threading.Thread = If(TypeOf f Is frmSessionFiles, CType(Reach.Get(f, "threadCopyFile"), Threading.Thread), Nothing)
             If TypeOf f Is frmSessionFiles OrElse TypeOf f Is frmBlockApp OrElse TypeOf f Is frmHomeWorkView OrElse TypeOf f Is frmLaunchFilePrg Then f.Close()
+            ' The copy thread the close aborts ends here, not in the next test, whose own work could race its handler into a message box.
+            oCopy?.Join()
         Next
         ScreensClassroom.Events.Deliver()
         Assert.True(m_sUnanswered Is Nothing, m_sUnanswered)
@@ -122,6 +125,35 @@ Public Class ScreensTests
         Assert.Empty(States(Model.Sessions("1").STMSession, STM.Names.Workstation.Handouts._Path))
     End Sub
 
+    ''' <summary>A header click sorts the list clicked; a folder change notice refreshes its session's list.</summary>
+    <Fact>
+    Public Sub SessionFilesHeaderClickAndFolderNoticeReachTheirOwnList()
+        Dim fFiles As frmSessionFiles = OpenSessionFiles("lesson.txt")
+        Dim lstB As ListView = FileList(fFiles, "1")
+        Reach.Call(fFiles, "ListView_GotFocus", Ctl(Of ListView)(fFiles, "lstTutorFiles"), EventArgs.Empty)
+        Reach.Call(lstB, "OnColumnClick", New ColumnClickEventArgs(0))
+        Assert.NotNull(lstB.ListViewItemSorter)
+
+        ' The folder named with a closing separator.
+        Dim sFolderB As String = Path.Combine(m_sDir, "files", "B")
+        File.WriteAllText(Path.Combine(sFolderB, "new.txt"), "x")
+        fFiles.FilesChanged(sFolderB & Path.DirectorySeparatorChar)
+        Assert.Contains("new.txt", lstB.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+    End Sub
+
+    <Fact>
+    Public Sub SessionFilesPasteOfAFileDeletedMeanwhileIsReported()
+        Dim fFiles As frmSessionFiles = OpenSessionFiles()
+        Dim sGone As String = Path.Combine(m_sDir, "gone.txt")
+        File.WriteAllText(sGone, "x")
+        Clipboard.SetDataObject(New DataObject(DataFormats.FileDrop, New String() {sGone}))
+        File.Delete(sGone)
+        ' Pasted on a session's list, as a right click there leaves it.
+        Reach.Set(fFiles, "m_sSelectedMouseUpFilelistID", "1")
+        Ctl(Of MenuItem)(fFiles, "mnuPasteClipboard").PerformClick()
+        Assert.Equal("Copying file failed", Ctl(Of Label)(fFiles, "lblStatus").Text)
+    End Sub
+
 #End Region
 
 #Region " Block applications "
@@ -188,6 +220,35 @@ Public Class ScreensTests
         End Try
     End Sub
 
+    ''' <summary>A Deny refused for a launched program leaves the Allow mode on, in the window as on the students.</summary>
+    <Fact>
+    Public Sub RefusedDenyLeavesTheAllowModeOn()
+        OpenProgramLaunch()
+        Dim fPrg As frmLaunchFilePrg = CType(Reach.Get(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
+        Ctl(Of TextBox)(fPrg, "txtInput").Text = "calc"
+        Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
+
+        APPVIEW_Click("mnuBlockAppView")
+        Dim fBlock As frmBlockApp = Model.Controller.BlockAppView
+        Dim lstDenied As ListView = Ctl(Of ListView)(fBlock, "lstDeniedApps")
+        Drop(fBlock, "AppsList_DragDrop", lstDenied, New DataObject(DataFormats.Text, "calc.exe"))
+        Dim oCalc As ListViewItem = lstDenied.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "calc.exe")
+        Dim btnAllow As CmdButton.CmdButton = Ctl(Of CmdButton.CmdButton)(fBlock, "btnAllow")
+        Dim sMode As String = STM.Names.Workstation.Programs._Path & STM.Names._Separator & CMCCommon.CMCCommonDefs.RROBJ_WKSCTRL_PROP_APP_MAN_MODE
+        Try
+            Press(btnAllow)
+            oCalc.Checked = True
+            Answer(DialogResult.OK)
+            Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
+            Assert.Equal(CmdButton.CmdButton.ButtonStateType.Down, btnAllow.ButtonState)
+            Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_ALLOW, CInt(Students.First.GetSTMProperty(sMode)))
+        Finally
+            oCalc.Checked = False
+            If btnAllow.ButtonState = CmdButton.CmdButton.ButtonStateType.Down Then Press(btnAllow)
+            Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnCloseAll"))
+        End Try
+    End Sub
+
 #End Region
 
 #Region " Program launch "
@@ -218,6 +279,20 @@ Public Class ScreensTests
         Assert.Contains("gedit.exe", File.ReadAllText(Path.Combine(Model.TutorConfPath, BRAND_File())))
     End Sub
 
+    <Fact>
+    Public Sub ProgramLaunchEscapeClosesAndKeepsTheShortcuts()
+        OpenProgramLaunch()
+        Dim fPrg As frmLaunchFilePrg = CType(Reach.Get(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
+        Ctl(Of TextBox)(fPrg, "txtInput").Text = "xterm"
+        Reach.Call(fPrg, "lnkAddShortcut_Click", fPrg, EventArgs.Empty)
+        Reach.Call(fPrg, "OnKeyDown", New KeyEventArgs(Keys.Escape))
+        ScreensClassroom.Events.Deliver()
+        Assert.Contains("xterm.exe", Model.TutorPreference.ProgramShortcuts.Values.Cast(Of String))
+        ' Closed as the controller sees it, so the window opens again.
+        Assert.Null(Reach.Get(Model.Controller, "fFilePrg"))
+        Model.TutorPreference.ProgramShortcuts.Remove(CStr(Model.TutorPreference.ProgramShortcuts.Count - 1))
+    End Sub
+
 #End Region
 
 #Region " Homework "
@@ -246,6 +321,23 @@ Public Class ScreensTests
         ' Ending it takes the return folder away from the students.
         Press(Ctl(Of CmdButton.CmdButton)(fHw, "btnCollect"))
         Assert.Null(Students.First.GetSTMProperty("Homework"))
+    End Sub
+
+    ''' <summary>A folder dropped is refused as a folder; the return folder's generated name is selected whole.</summary>
+    <Fact>
+    Public Sub HomeworkRefusesAFolderAndSelectsTheNameOfTheReturnFolder()
+        Model.StudentFilesCollectionPath = m_sDir & Path.DirectorySeparatorChar
+        Try
+            Model.HomeWorkTarget = ClassroomState.MySTM.Classroom
+            Dim fHw As frmHomeWorkView = Model.Controller.HomeWorkView
+            Dim txtPath As TextBox = Ctl(Of TextBox)(fHw, "txtCollectionPath")
+            Assert.Equal(txtPath.Text.Substring(m_sDir.Length + 1), txtPath.SelectedText)
+
+            Drop(fHw, "lstFiles_DragDrop", Ctl(Of ListView)(fHw, "lstFiles"), New DataObject(DataFormats.FileDrop, New String() {m_sDir}))
+            Assert.Equal("Copying folder is not supported!", Ctl(Of Label)(fHw, "lblStatus").Text)
+        Finally
+            Model.StudentFilesCollectionPath = ""
+        End Try
     End Sub
 
 #End Region
@@ -281,6 +373,38 @@ Public Class ScreensTests
             Answer(DialogResult.No)
             Assert.False(CBool(Reach.Call(Model.Controller, "IsVideoServerReady", Model.AliveStreamServers("127.0.0.9"))))
         Finally
+            Reach.Set(oSettings, "m_sAppSettingFilename", sSettingsFile)
+        End Try
+    End Sub
+
+    ''' <summary>A saved file stream opens on the file source; the source chosen then stays through Refresh.</summary>
+    <Fact>
+    Public Sub VideoStreamSelectOpensOnTheSavedFileAndKeepsTheChosenSourceOnRefresh()
+        Dim oSettings As clsAppSettings = CType(Reach.Global("APPSETTINGS"), clsAppSettings)
+        Dim sSettingsFile As String = CStr(Reach.Get(oSettings, "m_sAppSettingFilename"))
+        Reach.Set(oSettings, "m_sAppSettingFilename", Path.Combine(m_sDir, "Tutor.Settings"))
+        Try
+            oSettings.AddStreamer("127.0.0.1", "", "", False)
+            oSettings.AddStreamer("127.0.0.9", "", "", True)
+            ' The stream type as read from the server: File's text, in a string of its own.
+            Model.ActiveSession.SelectedVideoStream = New Hashtable From {{Streamer.Properties.StreamType, New String(Streamer.HttpTexts.Properties.File.ToCharArray())}}
+            Dim fSelect As New frmVideoStreamSelect With {.Target = Model.ActiveSession}
+            Model.VideoStreamSelectView = fSelect
+            Dim lstIndexes As New List(Of Integer)
+            Answer(DialogResult.Cancel, Sub(f)
+                                            Dim cboSource As ComboBox = Ctl(Of ComboBox)(f, "cboSource")
+                                            WaitFor(Function() Not Ctl(Of Label)(f, "lblWait").Visible)
+                                            lstIndexes.Add(cboSource.SelectedIndex)
+                                            cboSource.SelectedIndex = 0
+                                            Press(Ctl(Of CmdButton.CmdButton)(f, "btnRefresh"))
+                                            WaitFor(Function() Not Ctl(Of Label)(f, "lblWait").Visible)
+                                            lstIndexes.Add(cboSource.SelectedIndex)
+                                        End Sub)
+            fSelect.ShowDialog()
+            Assert.Equal({1, 0}, lstIndexes)
+        Finally
+            Model.VideoStreamSelectView = Nothing
+            Model.ActiveSession.SelectedVideoStream = New Hashtable
             Reach.Set(oSettings, "m_sAppSettingFilename", sSettingsFile)
         End Try
     End Sub
