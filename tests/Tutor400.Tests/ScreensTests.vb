@@ -180,7 +180,7 @@ Public Class ScreensTests
         Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_DEFAULT, CInt(Students.First.GetSTMProperty(sMode)))
     End Sub
 
-    ''' <summary>A program running on the students cannot be denied, and a denied one cannot be launched.</summary>
+    ''' <summary>A program running on the students cannot be denied (the Allow mode stays on), and a denied one cannot be launched.</summary>
     <Fact>
     Public Sub LaunchedProgramsAreNotDeniedAndDeniedOnesNotLaunched()
         Dim oRoom As Object = ClassroomState.MySTM.Classroom
@@ -195,14 +195,17 @@ Public Class ScreensTests
         Drop(fBlock, "AppsList_DragDrop", lstDenied, New DataObject(DataFormats.Text, "calc.exe;notepad.exe"))
         Dim oCalc As ListViewItem = lstDenied.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "calc.exe")
         Dim oNotepad As ListViewItem = lstDenied.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "notepad.exe")
+        Dim btnAllow As CmdButton.CmdButton = Ctl(Of CmdButton.CmdButton)(fBlock, "btnAllow")
         Dim sMode As String = STM.Names.Workstation.Programs._Path & STM.Names._Separator & CMCCommon.CMCCommonDefs.RROBJ_WKSCTRL_PROP_APP_MAN_MODE
         Try
+            Press(btnAllow)
             oCalc.Checked = True
             Dim iAsked As Integer
             Answer(DialogResult.OK, Sub(f) iAsked += 1)
             Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
             Assert.Equal(1, iAsked)
-            Assert.NotEqual(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_DENY, CInt(Students.First.GetSTMProperty(sMode)))
+            Assert.Equal(CmdButton.CmdButton.ButtonStateType.Down, btnAllow.ButtonState)
+            Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_ALLOW, CInt(Students.First.GetSTMProperty(sMode)))
 
             oCalc.Checked = False
             oNotepad.Checked = True
@@ -216,34 +219,6 @@ Public Class ScreensTests
         Finally
             oNotepad.Checked = False
             If Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny").ButtonState = CmdButton.CmdButton.ButtonStateType.Down Then Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
-            Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnCloseAll"))
-        End Try
-    End Sub
-
-    ''' <summary>A Deny refused for a launched program leaves the Allow mode on, in the window as on the students.</summary>
-    <Fact>
-    Public Sub RefusedDenyLeavesTheAllowModeOn()
-        OpenProgramLaunch()
-        Dim fPrg As frmLaunchFilePrg = CType(Reach.Get(Model.Controller, "fFilePrg"), frmLaunchFilePrg)
-        Ctl(Of TextBox)(fPrg, "txtInput").Text = "calc"
-        Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnLaunchPrg"))
-
-        APPVIEW_Click("mnuBlockAppView")
-        Dim fBlock As frmBlockApp = Model.Controller.BlockAppView
-        Dim lstDenied As ListView = Ctl(Of ListView)(fBlock, "lstDeniedApps")
-        Drop(fBlock, "AppsList_DragDrop", lstDenied, New DataObject(DataFormats.Text, "calc.exe"))
-        Dim oCalc As ListViewItem = lstDenied.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "calc.exe")
-        Dim btnAllow As CmdButton.CmdButton = Ctl(Of CmdButton.CmdButton)(fBlock, "btnAllow")
-        Dim sMode As String = STM.Names.Workstation.Programs._Path & STM.Names._Separator & CMCCommon.CMCCommonDefs.RROBJ_WKSCTRL_PROP_APP_MAN_MODE
-        Try
-            Press(btnAllow)
-            oCalc.Checked = True
-            Answer(DialogResult.OK)
-            Press(Ctl(Of CmdButton.CmdButton)(fBlock, "btnDeny"))
-            Assert.Equal(CmdButton.CmdButton.ButtonStateType.Down, btnAllow.ButtonState)
-            Assert.Equal(CMCCommon.CMCCommonDefs.RROBJ_WKS_APP_MODE_ALLOW, CInt(Students.First.GetSTMProperty(sMode)))
-        Finally
-            oCalc.Checked = False
             If btnAllow.ButtonState = CmdButton.CmdButton.ButtonStateType.Down Then Press(btnAllow)
             Press(Ctl(Of CmdButton.CmdButton)(fPrg, "btnCloseAll"))
         End Try
