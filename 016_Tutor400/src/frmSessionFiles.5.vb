@@ -76,7 +76,7 @@ Partial Public Class frmSessionFiles
             Dim args(1) As Object
             args(0) = sFilelistID
             args(1) = sSelectItem
-            Me.BeginInvoke(New Action(Of String, String)(AddressOf UpdateFilelist), args)
+            Me.BeginInvoke(New UpdateFilelist_Delegate(AddressOf UpdateFilelist), args)
             Exit Sub
         End If
 
@@ -506,7 +506,7 @@ Partial Public Class frmSessionFiles
             args(0) = sText
             args(1) = bHilight
             args(2) = bClearAutomaticly
-            Me.BeginInvoke(New Action(Of String, Boolean, Boolean)(AddressOf WriteStatus), args)
+            Me.BeginInvoke(New WriteStatus_Delegate(AddressOf WriteStatus), args)
             Exit Sub
         End If
 

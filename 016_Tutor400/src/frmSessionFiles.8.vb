@@ -93,7 +93,7 @@ Partial Public Class frmSessionFiles
   Private Delegate Sub FileWatcherRenameEventHandler_Delegate(ByVal sender As Object, ByVal e As RenamedEventArgs)
   Private Delegate Sub SetFocusToSelectedFileList_Delegate()
   Private Delegate Sub ShowWaitInfo_Delegate(ByVal bShow As Boolean, ByVal sText As String)
-  Private Delegate Sub UpdateFilelist_Delegate(ByVal sFilelistID As String)
-  Private Delegate Sub WriteStatus_Delegate(ByVal sText As String, ByVal bHilight As Boolean)
+  Private Delegate Sub UpdateFilelist_Delegate(ByVal sFilelistID As String, ByVal sSelectItem As String)
+  Private Delegate Sub WriteStatus_Delegate(ByVal sText As String, ByVal bHilight As Boolean, ByVal bClearAutomaticly As Boolean)
 
 End Class
