@@ -239,9 +239,6 @@ Public Class frmIconCreator
 
         Next
 
-        ' Drops the seed entry, whose value is Nothing.
-        oUsers.Remove(Me.txtName.Text.Trim.ToUpperInvariant)
-
         If Me.txtPCName.Text.Trim.Length > 0 Then
 
             For Each oUser In APPMODEL.UsersList.Values
