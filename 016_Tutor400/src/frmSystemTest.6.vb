@@ -68,8 +68,9 @@ Partial Public Class frmSystemTest
             ' interval.
             UtilTestLoop()
             ' The box holds seconds and the timer takes milliseconds, so "5" gives 5000.
-            If CInt(Val(txtWebInterval.Text) * 1000) > 0 Then
-                tmrWebTest.Interval = Val(txtWebInterval.Text) * 1000
+            Dim iWebInterval As Integer = CInt(Val(txtWebInterval.Text) * 1000)
+            If iWebInterval > 0 Then
+                tmrWebTest.Interval = iWebInterval
                 tmrWebTest.Enabled = True
             End If
 
