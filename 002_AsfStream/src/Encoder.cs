@@ -270,10 +270,11 @@ namespace AsfStream
 				{
 					DsCom.ReleaseComObject(previewWindow); previewWindow = null;
 				}
-				if(m_tmpfile!=null) System.IO.File.Delete(m_tmpfile);
-				// A failure at any step skips the rest, including CloseInterfaces.
+				// A failure at any step skips the rest, including CloseInterfaces; the temporary file
+				// is deleted last, so a failed delete cannot.
 				GC.SuppressFinalize(this);
 				CloseInterfaces();
+				if(m_tmpfile!=null) System.IO.File.Delete(m_tmpfile);
 			}
 			catch(Exception)
 			{

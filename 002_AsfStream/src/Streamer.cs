@@ -435,11 +435,11 @@ namespace AsfStream
 		{
 			try
 			{
-				// The temporary file is deleted before the COM objects are released; any exception
-				// here also skips CloseInterfaces because both sit in one try block.
-				if(m_tmpfile!=null) System.IO.File.Delete(m_tmpfile);
+				// The graph is stopped and released first, so the writer has closed the temporary
+				// file before it is deleted and a failed delete cannot skip CloseInterfaces.
 				GC.SuppressFinalize(this);
 				CloseInterfaces();
+				if(m_tmpfile!=null) System.IO.File.Delete(m_tmpfile);
 			}
 			catch(Exception)
 			{

@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
 
@@ -97,6 +98,31 @@ namespace AsfStream.Tests
             Streamer streamer = Keep(new Streamer(0, 0));
             Exception again = Assert.Throws<Exception>(() => streamer.Init(0, 0, Path.Combine(m_Dir, "x.asf"), 0, 0));
             Assert.Equal("Allready initialized, error!", again.Message);
+        }
+
+        [Fact]
+        public void DisposeReleasesTheGraphWhenTheTemporaryFileCannotBeDeleted()
+        {
+            Streamer streamer = Keep(new Streamer(0, 0));
+            Encoder encoder = Keep(new Encoder(1, 1));
+            Assert.True(streamer.Start());
+            Assert.True(encoder.Start(Path.Combine(m_Dir, "capture.wmv"), true));
+            // A folder where a temporary file was cannot be deleted as a file.
+            FieldInfo tmpfile = typeof(VideoCapture).GetField("m_tmpfile", BindingFlags.NonPublic | BindingFlags.Instance);
+            string[] folders = { (string)tmpfile.GetValue(streamer), (string)tmpfile.GetValue(encoder) };
+            foreach (string folder in folders)
+            {
+                File.Delete(folder);
+                Directory.CreateDirectory(folder);
+            }
+
+            streamer.Dispose();
+            encoder.Dispose();
+            foreach (string folder in folders)
+                Directory.Delete(folder);
+
+            Assert.False(streamer.IsStreaming);
+            Assert.False(encoder.IsEncoding);
         }
 
         [Fact]
