@@ -21,6 +21,7 @@ namespace AsfStream
 
 		private bool streaming=false; //tells us if we are streaming or not. we actually need this!
 		private bool inside_selected=false;
+		private bool ownStreamer=false; //the form made its container itself, so no one else can release the streamer
 		private ArrayList m_tvformat;
 		int video_device;
 		int audio_device;
@@ -150,6 +151,13 @@ namespace AsfStream
 				if (components != null) 
 				{
 					components.Dispose();
+				}
+				// The form's own streamer ends its stream and releases its graph with the form,
+				// however the form was closed.
+				if (ownStreamer && streamerContainer.Streamer != null)
+				{
+					streamerContainer.Streamer.Close();
+					streamerContainer.Streamer.Dispose();
 				}
 			}
 			base.Dispose( disposing );
@@ -543,6 +551,7 @@ namespace AsfStream
 			{
 				// The relative path resolves against the process working directory.
 				this.streamerContainer = new StreamerContainer(new Streamer(".\\streamsetting.xml"));
+				ownStreamer = true;
 			}
 			else if(this.streamerContainer.Streamer == null)
 			{

@@ -89,6 +89,20 @@ namespace AsfStream.Tests
         }
 
         [Fact]
+        public void ClosingTheDialogDuringATestStreamStopsIt()
+        {
+            StreamSettingsForm form = OpenDialog();
+            Streamer streamer = StreamerOf(form);
+            Click(form, "btn_start");
+
+            // As the title bar's close button does.
+            form.Close();
+            Application.DoEvents();
+
+            Assert.False(streamer.IsStreaming);
+        }
+
+        [Fact]
         public void SaveSettingsWritesTheFileThatANewDialogReadsBack()
         {
             StreamSettingsForm form = OpenDialog();
