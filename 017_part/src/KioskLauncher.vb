@@ -138,9 +138,10 @@ Public NotInheritable Class KioskLauncher
 
 
         'Validate the key/value data
-        If cmdOptionsMask.Length = 0 Then
+        If String.IsNullOrEmpty(cmdOptionsMask) Then
             Trace.WriteLine(My.Resources.LogCommandLineOptionsEmpty)
             Application.Exit()
+            Exit Sub
         End If
 
         'Validate the options as an integer.

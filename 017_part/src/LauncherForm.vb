@@ -159,7 +159,7 @@ Partial Public NotInheritable Class LauncherForm
         End If
 
         ' The flags value is required; without it the application closes without showing anything.
-        If MessageFormParam.Length.Equals(0) Then
+        If String.IsNullOrEmpty(MessageFormParam) Then
             Trace.WriteLine("Main - Length parameters 0")
             Application.Exit()
             Exit Sub

@@ -61,6 +61,14 @@ Public Class KioskLauncherTests
         Assert.False(File.Exists(Path.Combine(m_sDir, "launched")))
     End Sub
 
+    ''' <summary>A missing or bad switch ends the launcher with its log line, not with an exception.</summary>
+    <Fact>
+    Public Sub MissingOrBadSwitchesExitCleanly()
+        Dim sOut As String = RunLauncher("/DTHello")
+        Assert.Contains("Main - Length parameters 0", sOut)
+        Assert.DoesNotContain("Message:", sOut)
+    End Sub
+
     <Fact>
     Public Sub BadIntervalsFallBackTo3000()
         For Each sText As String In {Nothing, "", "abc", "99", "360001", "99999999999"}
