@@ -145,7 +145,7 @@ Public NotInheritable Class KioskLauncher
         End If
 
         'Validate the options as an integer.
-        If Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) < 0 Or Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) > Integer.MaxValue Then
+        If Not Integer.TryParse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture, Nothing) OrElse Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) < 0 OrElse Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) > Integer.MaxValue Then
             Trace.WriteLine(My.Resources.LogCommandLineOptionsEmpty)
             Application.Exit()
             Exit Sub

@@ -165,9 +165,10 @@ Partial Public NotInheritable Class LauncherForm
             Exit Sub
         End If
 
-        ' The flags value must be an invariant-culture integer, otherwise Integer.Parse throws
+        ' The flags value must be an invariant-culture integer, otherwise the application closes
         ' here.
-        If Integer.Parse(MessageFormParam, NumberStyles.Integer, CultureInfo.InvariantCulture) < 0 Or _
+        If Not Integer.TryParse(MessageFormParam, NumberStyles.Integer, CultureInfo.InvariantCulture, Nothing) OrElse _
+            Integer.Parse(MessageFormParam, NumberStyles.Integer, CultureInfo.InvariantCulture) < 0 OrElse _
             Integer.Parse(MessageFormParam, NumberStyles.Integer, CultureInfo.InvariantCulture) > Integer.MaxValue Then
             Trace.WriteLine("Main - Length parameters 0")
             Application.Exit()

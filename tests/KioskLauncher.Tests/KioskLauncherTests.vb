@@ -64,9 +64,11 @@ Public Class KioskLauncherTests
     ''' <summary>A missing or bad switch ends the launcher with its log line, not with an exception.</summary>
     <Fact>
     Public Sub MissingOrBadSwitchesExitCleanly()
-        Dim sOut As String = RunLauncher("/DTHello")
-        Assert.Contains("Main - Length parameters 0", sOut)
-        Assert.DoesNotContain("Message:", sOut)
+        For Each sSwitches As String In {"/DTHello", "/MFx /DTHello", "/mf7 /DTHello"}
+            Dim sOut As String = RunLauncher(sSwitches)
+            Assert.Contains("Main - Length parameters 0", sOut)
+            Assert.DoesNotContain("Message:", sOut)
+        Next
     End Sub
 
     <Fact>
