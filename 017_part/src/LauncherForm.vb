@@ -35,7 +35,7 @@ Partial Public NotInheritable Class LauncherForm
     ''' <summary>
     ''' Text shown before launching the process.
     ''' </summary>
-    Private Const SECOND_TEXT As String = "/IL"
+    Private Const SECOND_TEXT As String = "/ST"
     ''' <summary>
     ''' Time interval before launching the process.
     ''' </summary>
