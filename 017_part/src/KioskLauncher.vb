@@ -218,7 +218,7 @@ Public NotInheritable Class KioskLauncher
         If (cmdOptionsMaskValue And 2) <> 0 Then
             ' We only apply this to the use case when the process
             ' name was specified.
-            If processToKillName.Length > 0 Then
+            If Not String.IsNullOrEmpty(processToKillName) Then
                 ReapServer()
 
             End If

@@ -227,7 +227,7 @@ Partial Public NotInheritable Class LauncherForm
 
         If (args And PROCESS_KILL_TIME) Then
             ' An empty process name skips the kill, but the kill bit is still cleared.
-            If ProcessToKill.Length > 0 Then
+            If Not String.IsNullOrEmpty(ProcessToKill) Then
                 KillProcess()
             End If
             args = args And Not PROCESS_KILL_TIME

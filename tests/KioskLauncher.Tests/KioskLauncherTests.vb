@@ -61,7 +61,7 @@ Public Class KioskLauncherTests
         Assert.False(File.Exists(Path.Combine(m_sDir, "launched")))
     End Sub
 
-    ''' <summary>A missing or bad switch ends the launcher with its log line, not with an exception.</summary>
+    ''' <summary>A missing or bad switch skips its step or ends the launcher with its log line, not with an exception.</summary>
     <Fact>
     Public Sub MissingOrBadSwitchesExitCleanly()
         For Each sSwitches As String In {"/DTHello", "/MFx /DTHello", "/mf7 /DTHello"}
@@ -69,6 +69,7 @@ Public Class KioskLauncherTests
             Assert.Contains("Main - Length parameters 0", sOut)
             Assert.DoesNotContain("Message:", sOut)
         Next
+        Assert.Contains("Exit from application", RunLauncher("/MF2 /DTHello"))
     End Sub
 
     <Fact>
