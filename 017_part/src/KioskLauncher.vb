@@ -320,7 +320,7 @@ Public NotInheritable Class KioskLauncher
     Private Sub ShowMessage(ByVal pUserMessage As String)
 
         'Hide the form when no message is defined or showing it is turned off.
-        If pUserMessage.Length.Equals(0) Or Not messageAllowed Then
+        If String.IsNullOrEmpty(pUserMessage) Or Not messageAllowed Then
             ' The form stays open and its timers keep running; only its drawing is fully
             ' transparent.
             Opacity = 0

@@ -332,7 +332,7 @@ Partial Public NotInheritable Class LauncherForm
     Private Sub ShowText(ByVal labelText As String)
         ' With no text, or when the rule hides text, the form stays open but becomes fully
         ' transparent.
-        If labelText.Length.Equals(0) Or Not userTextIsShowed Then
+        If String.IsNullOrEmpty(labelText) Or Not userTextIsShowed Then
             Opacity = 0.0
             Exit Sub
         End If

@@ -70,6 +70,8 @@ Public Class KioskLauncherTests
             Assert.DoesNotContain("Message:", sOut)
         Next
         Assert.Contains("Exit from application", RunLauncher("/MF2 /DTHello"))
+        Assert.Contains("Exit from application", RunLauncher("/MF4 /IL100 /LUtouch /APlaunched /IS100"))
+        Assert.True(File.Exists(Path.Combine(m_sDir, "launched")))
     End Sub
 
     <Fact>
