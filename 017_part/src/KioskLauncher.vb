@@ -269,8 +269,9 @@ Public NotInheritable Class KioskLauncher
             Case 0
                 'Phase zero: start the process.
 
-                If applicationToStart.Length = 0 Then
+                If String.IsNullOrEmpty(applicationToStart) Then
                     ExitApplication()
+                    Exit Sub
                 End If
 
                 ' A failed start is only logged. The phase still advances, so the helper still

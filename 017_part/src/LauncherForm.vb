@@ -358,7 +358,7 @@ Partial Public NotInheritable Class LauncherForm
         Select Case routeProcessWasWritten
             Case 0
                 ' With no path the application exits at once and skips the /IS wait.
-                If PathProcessToLaunch.Length.Equals(0) Then
+                If String.IsNullOrEmpty(PathProcessToLaunch) Then
                     ExitApplication()
                     Exit Sub
                 End If

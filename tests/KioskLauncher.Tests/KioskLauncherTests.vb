@@ -72,6 +72,11 @@ Public Class KioskLauncherTests
         Assert.Contains("Exit from application", RunLauncher("/MF2 /DTHello"))
         Assert.Contains("Exit from application", RunLauncher("/MF4 /IL100 /LUtouch /APlaunched /IS100"))
         Assert.True(File.Exists(Path.Combine(m_sDir, "launched")))
+        For Each sSwitches As String In {"/MF4 /IL100 /STgo /IS100", "/MF4 /IL100 /STgo /LU /IS100"}
+            Dim sOut As String = RunLauncher(sSwitches)
+            Assert.Contains("Exit from application", sOut)
+            Assert.DoesNotContain("Launching:", sOut)
+        Next
     End Sub
 
     <Fact>
