@@ -191,7 +191,7 @@ namespace pridelio.mobile
             if (userLogin == string.Empty)
                 return null;
 
-            string[] parms = new string[] { Constants.Login, userLogin, deviceId, HashPassword(password) };
+            string[] parms = new string[] { Constants.Login, Uri.EscapeDataString(userLogin), deviceId, HashPassword(password) };
 
             string jsonResponse = HttpGet(string.Format("{0}LOGIN={1}&DEVICEID={2}&PASSWORD={3}", parms));
             if (jsonResponse == null)
@@ -218,7 +218,7 @@ namespace pridelio.mobile
 
         public JSONSimpleResponse ResetPassword(string userLogin)
         {
-            string jsonResponse = HttpGet(string.Format(Constants.ResetPassword, userLogin));
+            string jsonResponse = HttpGet(string.Format(Constants.ResetPassword, Uri.EscapeDataString(userLogin)));
             if (jsonResponse == null)
                 return null;
             JSONSimpleResponse response = JsonConvert.DeserializeObject<JSONSimpleResponse>(jsonResponse);

@@ -180,7 +180,8 @@ namespace MobileServer
         void Answer(HttpListenerContext context)
         {
             HttpListenerRequest request = context.Request;
-            string path = Uri.UnescapeDataString(request.Url.AbsolutePath).Substring(new Uri(rootUri).AbsolutePath.Length);
+            // From the raw address: Mono's request.Url holds the path unescaped, so an escaped # or ? cut it short.
+            string path = Uri.UnescapeDataString(new Uri(new Uri(rootUri), request.RawUrl).AbsolutePath).Substring(new Uri(rootUri).AbsolutePath.Length);
             object reply;
             int status = 200;
             try

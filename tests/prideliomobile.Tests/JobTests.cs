@@ -56,6 +56,17 @@ namespace prideliomobile.Tests
         }
 
         [Fact]
+        public void LogsInAndResetsALoginHoldingQueryCharacters()
+        {
+            MobileClient client = Client();
+            string login = "ann+fr&x=1#" + NewLogin();
+            client.RegisterStudent("Ann", login, "secret", Device);
+
+            Assert.Equal(0, client.Login(login, "secret", Device).errorCode);
+            Assert.Equal(0, client.ResetPassword(login).errorCode);
+        }
+
+        [Fact]
         public void LogoutEndsTheSessionOnTheServer()
         {
             MobileClient client = SignedIn(false, "Ann");
