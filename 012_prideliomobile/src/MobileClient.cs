@@ -105,18 +105,18 @@ namespace pridelio.mobile
             }
 
             request.ServicePoint.Expect100Continue = false;
-            if (myRequest != null)
-            {
-                byte[] buffer = Encoding.UTF8.GetBytes(myRequest);
-                request.ContentLength = buffer.Length;
-                System.IO.Stream requestStream = request.GetRequestStream();
-                requestStream.Write(buffer, 0, buffer.Length);
-                requestStream.Close();
-            }
-
             WebResponse response = null;
             try
             {
+                if (myRequest != null)
+                {
+                    byte[] buffer = Encoding.UTF8.GetBytes(myRequest);
+                    request.ContentLength = buffer.Length;
+                    System.IO.Stream requestStream = request.GetRequestStream();
+                    requestStream.Write(buffer, 0, buffer.Length);
+                    requestStream.Close();
+                }
+
                 WriteLog(FormatRequest(request));
                 WriteLog(myRequest);
                 response = request.GetResponse();
@@ -198,7 +198,7 @@ namespace pridelio.mobile
                 return null;
 
             JSONLoginResponse response = JsonConvert.DeserializeObject<JSONLoginResponse>(jsonResponse);
-            if (response.errorCode != 0)
+            if (response == null || response.errorCode != 0)
                 return response;
 
             string token = response.data.token;
@@ -309,7 +309,11 @@ namespace pridelio.mobile
 
             string relativeUri = studentId == 0 ? string.Format(Constants.LessonUploadTo, lessonId) : string.Format(Constants.LessonUploadReturn, lessonId, studentId);
             string myUploadSignResponseJson = HttpRequest(relativeUri, MyHttpMethod.Post, myUploadSignRequestJson);
+            if (myUploadSignResponseJson == null)
+                return null;
             JSONUploadResponse myUploadInfoResponse = JsonConvert.DeserializeObject<JSONUploadResponse>(myUploadSignResponseJson);
+            if (myUploadInfoResponse == null)
+                return null;
 
 
             // upload files to blob

@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Net;
 using pridelio.mobile;
 using Xunit;
 
@@ -289,10 +290,30 @@ namespace prideliomobile.Tests
                 Assert.Null(client.Login("ann@school.test", "secret", Device));
                 Assert.Null(client.authorizationKey);
                 Assert.Null(client.ResetPassword("ann@school.test"));
+                Assert.Null(client.UploadLessonFiles(new string[0], 1, false));
             }
             finally
             {
                 Constants.RootUri = root;
+            }
+        }
+
+        [Fact]
+        public void AnErrorWithoutBodyGivesNoResponse()
+        {
+            string root = Constants.RootUri;
+            HttpListener gateway = Gateway(root + "gateway/");
+            try
+            {
+                Constants.RootUri = root + "gateway/";
+                MobileClient client = Client();
+                Assert.Null(client.Login("ann@school.test", "secret", Device));
+                Assert.Null(client.UploadLessonFiles(new string[0], 1, false));
+            }
+            finally
+            {
+                Constants.RootUri = root;
+                gateway.Close();
             }
         }
     }

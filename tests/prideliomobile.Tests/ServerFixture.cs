@@ -89,6 +89,30 @@ namespace prideliomobile.Tests
             return teacher.ClassLessonsTeacher(classId).data.Find(l => l.title == title);
         }
 
+        // A gateway under the given address of the stand-in that answers every request 502 with no body.
+        protected static HttpListener Gateway(string prefix)
+        {
+            HttpListener gateway = new HttpListener();
+            gateway.Prefixes.Add(prefix);
+            gateway.Start();
+            new System.Threading.Thread(() =>
+            {
+                try
+                {
+                    while (true)
+                    {
+                        HttpListenerContext context = gateway.GetContext();
+                        context.Response.StatusCode = 502;
+                        context.Response.Close();
+                    }
+                }
+                catch (Exception)
+                {
+                }
+            }) { IsBackground = true }.Start();
+            return gateway;
+        }
+
         // A teacher's class with one lesson file, and a student who joined it by its code.
         protected void Classroom(out MobileClient teacher, out MobileClient student, out JSONClass cls, out JSONLesson lesson)
         {
