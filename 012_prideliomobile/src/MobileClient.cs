@@ -353,6 +353,7 @@ namespace pridelio.mobile
                                     Console.WriteLine("EXCEPTION : " + e.Message);
                                     if (e.Response != null)
                                         Console.WriteLine("RESPONSE:" + ReadStream(e.Response.GetResponseStream()));
+                                    return new JSONUploadCompleteResponse() { errorCode = 30, errorMessage = e.Message };
                                 }
                             }
                         }

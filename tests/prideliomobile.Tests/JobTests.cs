@@ -217,6 +217,17 @@ namespace prideliomobile.Tests
             Assert.Equal(JSONConstants.statusInProgress, StudentLesson(student, cls).status);
 
             File.WriteAllText(Path.Combine(folder, "answer.txt"), "my answer");
+            // A file whose upload fails ends the upload with its error; the lesson stays as it was.
+            HttpListener gateway = Gateway(Constants.RootUri + "blob/work/");
+            try
+            {
+                Assert.NotEqual(0, student.UploadLessonFiles(lesson.lessonId, true).errorCode);
+                Assert.Equal(JSONConstants.statusInProgress, StudentLesson(student, cls).status);
+            }
+            finally
+            {
+                gateway.Close();
+            }
             Assert.Equal(0, student.UploadLessonFiles(lesson.lessonId, false).errorCode);
             JSONLesson state = StudentLesson(student, cls);
             Assert.Equal(JSONConstants.statusInProgress, state.status);
