@@ -517,9 +517,10 @@ namespace pridelio.mobile
             int offset = 0, count;
 
             // Send the request.
-            Stream requestStream = lessonRequest.GetRequestStream();
+            Stream requestStream = null;
             try
             {
+                requestStream = lessonRequest.GetRequestStream();
                 while (offset < formData.Length)
                 {
                     if (offset + bufferSize > formData.Length)
@@ -534,6 +535,11 @@ namespace pridelio.mobile
                 }
                 requestStream.Close();
 
+                lessonResponse = lessonRequest.GetResponse() as HttpWebResponse;
+            }
+            catch (System.Net.WebException e)
+            {
+                lessonResponse = e.Response as HttpWebResponse;
             }
             finally
             {
@@ -541,7 +547,6 @@ namespace pridelio.mobile
                     requestStream.Dispose();
             }
 
-            lessonResponse = lessonRequest.GetResponse() as HttpWebResponse;
             if (sendLessonProgress != null)
                 sendLessonProgress(filename, 100);   // complete	
         }

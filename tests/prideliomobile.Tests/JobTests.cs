@@ -188,6 +188,26 @@ namespace prideliomobile.Tests
             Assert.Equal(0, teacher.DeleteLesson(lesson.lessonId).errorCode);
             Assert.Empty(teacher.ClassLessonsTeacher(cls.id).data);
         }
+
+        [Fact]
+        public void ALessonSentToADeletedClassGetsTheServersRefusal()
+        {
+            MobileClient teacher = SignedIn(true, "Ms Teach");
+            JSONClass cls = CreateClass(teacher, "French 1");
+            teacher.DeleteClass(cls.id);
+            Directory.CreateDirectory(teacher.localStorage);
+            string file = Path.Combine(teacher.localStorage, "Unit3.txt");
+            File.WriteAllText(file, "lesson text");
+
+            teacher.UploadClassLesson(file, "Unit3.txt", cls.id, "Unit 3");
+            JSONSimpleResponse sent = null;
+            for (int i = 0; i < 100 && sent == null; i++)
+            {
+                System.Threading.Thread.Sleep(50);
+                sent = teacher.GetLessonSendResponse();
+            }
+            Assert.Equal(404, sent.errorCode);
+        }
     }
 
     [Collection("server")]
