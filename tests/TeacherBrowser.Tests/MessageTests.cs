@@ -1,5 +1,6 @@
 using System.Collections;
 using System.IO;
+using System.Runtime.Serialization;
 using System.Runtime.Serialization.Formatters.Binary;
 using System.Threading;
 using System.Windows.Forms;
@@ -63,6 +64,40 @@ namespace TeacherBrowser.Tests
             Browser.ExtReceiveMessage(data.ToArray(), (int)data.Length, 14, 1, 2);
 
             Assert.Equal(new[] { "Message 14 to classroom 1, session 2: SETBLOCKPOPUP=0 | SETSHOWTOOLBAR=1 | ADDTOALLOWEDLIST=about:blank||" + SessionName }, Sent());
+        }
+
+        [Fact]
+        public void ACommandListHoldingATypeThatTheClassroomDoesNotSendIsNotMade()
+        {
+            Start();
+            Sent();
+            MemoryStream data = new MemoryStream();
+            new BinaryFormatter().Serialize(data, new ArrayList { new ForeignItem() });
+            ForeignItem.Made = false;
+
+            Browser.ExtReceiveMessage(data.ToArray(), (int)data.Length, 14, 1, 2);
+
+            Assert.False(ForeignItem.Made);
+            Assert.Empty(Sent());
+        }
+
+        [System.Serializable]
+        public class ForeignItem : ISerializable
+        {
+            public static bool Made;
+
+            public ForeignItem()
+            {
+            }
+
+            protected ForeignItem(SerializationInfo info, StreamingContext context)
+            {
+                Made = true;
+            }
+
+            public void GetObjectData(SerializationInfo info, StreamingContext context)
+            {
+            }
         }
 
         [Fact]

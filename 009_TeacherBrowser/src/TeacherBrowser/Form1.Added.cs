@@ -94,5 +94,21 @@ namespace TeacherBrowser
 			GC.KeepAlive(this);
 			return retval;
 		}
+
+		/// <summary>
+		/// Lets the binary formatter make only what the classroom sends: a session's properties
+		/// (Hashtable) and command lists (ArrayList) of strings and numbers. Any other type is refused.
+		/// </summary>
+		private sealed class ClassroomMessageBinder : System.Runtime.Serialization.SerializationBinder
+		{
+			private static readonly String[] sentTypes = { "System.Collections.Hashtable", "System.Collections.ArrayList" };
+
+			public override Type BindToType(String assemblyName, String typeName)
+			{
+				if (Array.IndexOf(sentTypes, typeName) < 0)
+					throw new System.Runtime.Serialization.SerializationException("Not a classroom message type: " + typeName);
+				return typeof(Object).Assembly.GetType(typeName);
+			}
+		}
 	}
 }

@@ -1115,6 +1115,7 @@ namespace TeacherBrowser
 					Hashtable settings = null;
 					BinaryFormatter iStream = new BinaryFormatter();
 					MemoryStream bInputStream = new MemoryStream(bData);
+					iStream.Binder = new ClassroomMessageBinder();
 					settings = iStream.Deserialize(bInputStream) as Hashtable;
 					if(settings != null)
 					{
@@ -1131,6 +1132,7 @@ namespace TeacherBrowser
 				//Deserialisation of the received object.
 				MemoryStream memStream = new MemoryStream(bData);
 				BinaryFormatter binFormatter = new BinaryFormatter();
+				binFormatter.Binder = new ClassroomMessageBinder();
 				Encoding unicodeEncoding = Encoding.UTF8;
 				str="";
 				tmpStr="";
@@ -1153,7 +1155,7 @@ namespace TeacherBrowser
 				}
 				catch(System.Runtime.Serialization.SerializationException e)
 				{
-					//Received data is not serialised
+					//Received data is not serialised, or holds a type that the classroom does not send
 					WriteLog("XRDOnReceived: Received data is not serialised. Exception: " + e.ToString());
 					str = unicodeEncoding.GetString(bData);
 					//Add scandic letters to this string
