@@ -297,8 +297,8 @@ Public Class frmChatView
         End With
 
         DisableSesChatControlsByActivityType()
-        ' Must run after DisableSesChatControlsByActivityType, which empties the boxes of
-        ' chat-capable sessions; in the other order the restored history would be wiped.
+        ' Runs after DisableSesChatControlsByActivityType, which writes the disabled notices; the
+        ' stored history is then put in the boxes.
         GetChatContentsFromSTM()
         CultureChanged()
 
@@ -348,12 +348,13 @@ Public Class frmChatView
             Dim bEnableChat As Boolean
             bEnableChat = Not bRoundtable And Not bPhone
 
+            Dim bWasDisabled As Boolean = Not btnSes.Enabled
             btnSes.Enabled = bEnableChat
 
             If bEnableChat Then
-                ' Every call empties the visible history of each session that can chat, including
-                ' the calls from EnableSessionChat and DisableSessionChat.
-                txtSes.Text = ""
+                ' Only a box that showed the disabled notice is emptied; the history of the others
+                ' stays, also through the calls from EnableSessionChat and DisableSessionChat.
+                If bWasDisabled Then txtSes.Text = ""
                 oSes.Controller.GetAcceptedUsersCount()
 
                 If CBool(oSes.GetSTMProperty("chat_enabled")) Then

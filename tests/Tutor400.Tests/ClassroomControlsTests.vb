@@ -86,6 +86,9 @@ Public Class ClassroomControlsTests
         Next
         Dim txtSession As RichTextBox = CType(CType(Reach.Get(fChat, "m_colTextboxes"), SortedList)("0"), RichTextBox)
         Assert.Contains("Page 12, please", txtSession.Text)
+        ' Another session's chat turned off, as the telephone activity does, leaves this history.
+        fChat.DisableSessionChat(Model.Sessions("1"))
+        Assert.Contains("Page 12, please", txtSession.Text)
 
         Press(CType(Reach.Get(fChat, "btnClear"), Control))
         Assert.Equal(GUIMessages.ChatMessage.ChatMessageType.ClearContent, CType(StateOf(m_oStudents(0).STMUser, "Received/ChatMessage"), GUIMessages.ChatMessage).Type)
