@@ -735,10 +735,10 @@ Public Class clsAPTestActivityView
 
             ' The success icon is set only when every student reported playback.
             If listNotPlayStud.Count > 0 Then
-                ' Names are joined with a comma and no space.
-                MessageBox.Show(LOCAL.Text("APTEST_STUDENTPLAYERS_NOTPLAYING", "Following Student players indicate that they " & _
-                        "did not play the ID correctly: " & String.Join(",", CType(listNotPlayStud.ToArray( _
-                        Type.GetType("System.String")), String())) & ". Check the workstations."), BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, _
+                ' Names are joined with a comma and no space, and go in at the text's {0}.
+                MessageBox.Show(String.Format(LOCAL.Text("APTEST_STUDENTPLAYERS_NOTPLAYING", "Following Student players indicate that they " & _
+                        "did not play the ID correctly: {0}. Check the workstations."), String.Join(",", CType(listNotPlayStud.ToArray( _
+                        Type.GetType("System.String")), String()))), BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, _
                         MessageBoxIcon.Exclamation)
             Else
                 btnPlayId.ButtonIconIndex = 37

@@ -185,7 +185,8 @@ Public Class ActivityTests
         Click(View, "btnRecordID")
         Assert.False(CBool(oStud.GetSTMProperty("player/record")))
 
-        ' The recorded IDs played back: the student whose player did not play is named.
+        ' The recorded IDs played back: the student whose player did not play is named, also in
+        ' a translated text.
         Click(View, "btnPlayId")
         Assert.Equal(0, CInt(oStud.GetSTMProperty("player/seek")))
         For i As Integer = 0 To 2
@@ -195,6 +196,13 @@ Public Class ActivityTests
         OnMessage(lstMessages)
         Click(View, "btnPlayId")
         Assert.EndsWith(Students(3).Name & ". Check the workstations.", String.Join("", lstMessages))
+        Dim oTexts As Dictionary(Of String, String) = CType(Reach.Get(Reach.Global("LOCAL"), "m_Texts"), Dictionary(Of String, String))
+        oTexts("APTEST_STUDENTPLAYERS_NOTPLAYING") = "Diese Spieler haben die ID nicht abgespielt: {0}. Arbeitsplaetze pruefen."
+        Click(View, "btnPlayId")
+        OnMessage(lstMessages)
+        Click(View, "btnPlayId")
+        oTexts.Remove("APTEST_STUDENTPLAYERS_NOTPLAYING")
+        Assert.EndsWith(Students(3).Name & ". Arbeitsplaetze pruefen.", String.Join("", lstMessages))
 
         Click(View, "btnStartActivity")
         Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
