@@ -213,8 +213,9 @@ Partial Public Class frmSystemTest
             chkStart.Text = "Start"
             chkStart.BackColor = Color.Transparent
             Call ActivityTestLoop(True)
-            ' ActivityTestLoop re-enables Timer1 before it returns, so the timer has to be stopped
-            ' again here or the session would keep cycling after Stop.
+            ' ActivityTestLoop re-enables Timer1 before it returns when the OFF box holds an
+            ' interval, so the timer has to be stopped again here or the session would keep
+            ' cycling after Stop.
             Timer1.Enabled = False
             ' Duration makes the span positive. Days are shown only from one full day up, e.g. 1
             ' day 2 h 3 min 4 s gives "1 Days  02:03:04".
@@ -246,6 +247,7 @@ Partial Public Class frmSystemTest
         ' Turning the timer off and back on makes the new interval count from now. Without that,
         ' the old countdown would carry over.
         Timer1.Enabled = False
+        Dim iInterval As Integer
         If m_iActState = GUICommon.Enums.SessionStates.e_EndOfSession Then
             m_iActivityLoop += 1
             APPLOG.WriteLine()
@@ -255,7 +257,7 @@ Partial Public Class frmSystemTest
             lblSesState.Text = "Session  STARTED"
             m_iActState = GUICommon.Enums.SessionStates.e_Pla
             ' The text box holds seconds and the timer takes milliseconds, e.g. "5" gives 5000.
-            Timer1.Interval = Val(txtInterval.Text) * 1000
+            iInterval = CInt(Val(txtInterval.Text) * 1000)
         Else
             APPLOG.WriteLine()
             APPLOG.WriteLine("- SystemTest - Ending activity " & " LOOP:  " & m_iActivityLoop)
@@ -263,9 +265,12 @@ Partial Public Class frmSystemTest
             lblCurLoop.Text = "Current loop:  " & m_iActivityLoop
             lblSesState.Text = "Session  ENDED"
             m_iActState = GUICommon.Enums.SessionStates.e_EndOfSession
-            Timer1.Interval = Val(txtIntervalOFF.Text) * 1000
+            iInterval = CInt(Val(txtIntervalOFF.Text) * 1000)
         End If
-        Timer1.Enabled = True
+        If iInterval > 0 Then
+            Timer1.Interval = iInterval
+            Timer1.Enabled = True
+        End If
     End Sub
 
 
@@ -342,11 +347,14 @@ Partial Public Class frmSystemTest
         lblAuditestStatus.Text = "AllCall ON"
         lblAuditestCounter.Text = "Current loop:  1"
         AudioTestState = AudioTestStates.AllCall_ON
-        tmrAudiotest.Interval = Val(txtAudiotestInterval.Text) * 1000
-        tmrAudiotest.Enabled = True
-        ' The student timer only gets its interval here. TestStudAudio enables it when a student
-        ' round begins.
-        tmrStudAudioTest.Interval = Val(txtAudiotestInterval.Text) * 1000
+        Dim iAudioInterval As Integer = CInt(Val(txtAudiotestInterval.Text) * 1000)
+        If iAudioInterval > 0 Then
+            tmrAudiotest.Interval = iAudioInterval
+            tmrAudiotest.Enabled = True
+            ' The student timer only gets its interval here. TestStudAudio enables it when a
+            ' student round begins.
+            tmrStudAudioTest.Interval = iAudioInterval
+        End If
     End Sub
 
 
@@ -524,8 +532,11 @@ Partial Public Class frmSystemTest
             ' The first toggle is sent at once. The timer then repeats it every interval, and the
             ' loop counter was reset to 0 just before, so this call counts as loop 1.
             tmrThumbnailTest_Tick(Nothing, Nothing)
-            tmrThumbnailTest.Interval = Val(txtThumbnailInterval.Text) * 1000
-            tmrThumbnailTest.Enabled = True
+            Dim iThumbnailInterval As Integer = CInt(Val(txtThumbnailInterval.Text) * 1000)
+            If iThumbnailInterval > 0 Then
+                tmrThumbnailTest.Interval = iThumbnailInterval
+                tmrThumbnailTest.Enabled = True
+            End If
         Else
             chkThumbnail.Text = "Start"
             chkThumbnail.BackColor = Color.Transparent

@@ -100,10 +100,13 @@ Partial Public Class frmSystemTest
 
             ' The first round runs at once, and the timer then fires every interval. The box holds
             ' seconds, so "2.5" gives 2500 ms. Val returns 0 for empty or non-numeric text, and a
-            ' Windows Forms timer refuses an interval below 1.
+            ' Windows Forms timer refuses an interval below 1, so then the first round runs alone.
             tmrResponseTest_Tick(Nothing, Nothing)
-            tmrResponseTest.Interval = Val(txtRespnseInterval.Text) * 1000
-            tmrResponseTest.Enabled = True
+            Dim iResponseInterval As Integer = CInt(Val(txtRespnseInterval.Text) * 1000)
+            If iResponseInterval > 0 Then
+                tmrResponseTest.Interval = iResponseInterval
+                tmrResponseTest.Enabled = True
+            End If
         Else
             chkResponseTest.Text = "Start"
             chkResponseTest.BackColor = Color.Transparent
@@ -309,11 +312,14 @@ Partial Public Class frmSystemTest
             chkMonitorViewTestStart.BackColor = Color.Pink
             m_iMonitorViewTestLoop = 0
             MonitorViewTestLoop()
-            tmrMonitorViewTest.Interval = Val(txtMonitorViewInterval.Text) * 1000
-            tmrMonitorViewTest.Enabled = chkMonitorViewTestStart.Checked
-            ' The talk-back timer runs at half the monitoring interval, so with 10000 ms
-            ' monitoring each intercom starts 5000 ms after monitoring of that student began.
-            tmrMonitorViewDiscuss.Interval = tmrMonitorViewTest.Interval / 2
+            Dim iMonitorViewInterval As Integer = CInt(Val(txtMonitorViewInterval.Text) * 1000)
+            If iMonitorViewInterval > 0 Then
+                tmrMonitorViewTest.Interval = iMonitorViewInterval
+                tmrMonitorViewTest.Enabled = chkMonitorViewTestStart.Checked
+                ' The talk-back timer runs at half the monitoring interval, so with 10000 ms
+                ' monitoring each intercom starts 5000 ms after monitoring of that student began.
+                tmrMonitorViewDiscuss.Interval = tmrMonitorViewTest.Interval / 2
+            End If
         Else
             chkMonitorViewTestStart.Text = "Start"
             chkMonitorViewTestStart.BackColor = Color.Transparent
@@ -524,8 +530,11 @@ Partial Public Class frmSystemTest
             MixerTestLoop()
             ' Unlike the other tests, this interval is in milliseconds, taken straight from the
             ' box.
-            tmrMixerTest.Interval = Val(txtMixerTestInterval.Text)
-            tmrMixerTest.Enabled = True
+            Dim iMixerInterval As Integer = CInt(Val(txtMixerTestInterval.Text))
+            If iMixerInterval > 0 Then
+                tmrMixerTest.Interval = iMixerInterval
+                tmrMixerTest.Enabled = True
+            End If
         Else
             chkMixerTest.Text = "Start"
             chkMixerTest.BackColor = Color.Transparent

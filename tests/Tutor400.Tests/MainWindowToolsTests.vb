@@ -339,8 +339,8 @@ Public Class MainWindowToolsTests
 
     ''' <summary>
     ''' Stopped, the system test's audio test ends the call it was in and the thumbnail test reports
-    ''' a student who never answered as such; the utilities test starts with no interval, and the
-    ''' monitor view test whose only student has left ends and stays ended.
+    ''' a student who never answered as such; every test starts with no interval, and the monitor
+    ''' view test whose only student has left ends and stays ended.
     ''' </summary>
     <Fact>
     Public Sub SystemTestsStartAndStopCleanly()
@@ -353,6 +353,13 @@ Public Class MainWindowToolsTests
             Click("mnuSystemTest_Click")
             Dim fTest As Form = Model.View.SystemTestWindow
             Dim Check As Func(Of String, CheckBox) = Function(sName) CType(Reach.Get(fTest, sName), CheckBox)
+            For Each sBox As String In {"txtInterval", "txtAudiotestInterval", "txtThumbnailInterval", "txtRespnseInterval", "txtMonitorViewInterval", "txtMixerTestInterval"}
+                CType(Reach.Get(fTest, sBox), TextBox).Text = ""
+            Next
+            For Each sTest As String In {"chkStart", "chkResponseTest", "chkMixerTest"}
+                Check(sTest).Checked = True
+                Check(sTest).Checked = False
+            Next
             Check("chkAudiotestStart").Checked = True
             Assert.True(Model.ActiveSession.is_session_call())
             Check("chkAudiotestStart").Checked = False
