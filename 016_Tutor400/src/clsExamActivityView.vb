@@ -410,9 +410,9 @@ Public Class clsExamActivityView
                         APPLOG.WriteLine("Copying file" & sExamFileFolder & "\" & sLine & " to " & IO.Path.GetTempPath() & "\" & fiToCopy.Name)
 
 
-                        ' No overwrite here, unlike the exam file itself; a file already in the
-                        ' temp folder ends the best-effort loop.
-                        fiToCopy.CopyTo(IO.Path.GetTempPath() & "\" & fiToCopy.Name)
+                        ' Overwritten like the exam file itself, so an earlier preview's copy
+                        ' does not end the best-effort loop.
+                        fiToCopy.CopyTo(IO.Path.GetTempPath() & "\" & fiToCopy.Name, True)
                     Loop
                 Catch ex As Exception
                     'do nothing
@@ -554,14 +554,15 @@ Public Class clsExamActivityView
                                 ' collection folder.
                                 Dim fiToCopy = New IO.FileInfo(sExamFileFolder & "\" & srConfigIn.ReadLine())
 
-                                ' CopyTo without overwrite throws if the target exists; the catch
-                                ' below then ends the loop, so the remaining lines of the list are
-                                ' not copied.
-                                fiToCopy.CopyTo(Session.ExamCollectionFolder & "\" & fiToCopy.Name)
+                                ' Overwritten like the exam itself, so files of an earlier copy are
+                                ' replaced.
+                                fiToCopy.CopyTo(Session.ExamCollectionFolder & "\" & fiToCopy.Name, True)
                             Loop
                         Catch ex As Exception
-                            'do nothing
-                            'best effort
+                            ' A listed file that cannot be copied stops the start as the exam's own
+                            ' copy does; the exam's copy goes, so the next Start copies again.
+                            sError = ex.Message
+                            fcExamCopied.Delete()
                         End Try
                     End If
 

@@ -91,6 +91,8 @@ Public Class ActivityTests
         File.WriteAllText(Path.Combine(m_sDir, "unit.exm"), "exam")
         File.WriteAllText(Path.Combine(m_sDir, "unit.exm.cfg"), "pic.png")
         File.WriteAllText(Path.Combine(m_sDir, "pic.png"), "picture")
+        ' The folder keeps a file of the same name from an earlier exam.
+        File.WriteAllText(Path.Combine(Directory.CreateDirectory(sCollect).FullName, "pic.png"), "old")
         Choose(clsActivity.ACT_EXAM)
         Session.ExamFile = New FileInfo(Path.Combine(m_sDir, "unit.exm"))
 
@@ -101,6 +103,7 @@ Public Class ActivityTests
         Click(View, "btnStartActivity")
         SessionActivitiesClassroom.Events.Deliver()
         Assert.Equal({"pic.png", "unit.exm"}, Directory.GetFiles(sCollect).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s))
+        Assert.Equal("picture", File.ReadAllText(Path.Combine(sCollect, "pic.png")))
         Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
         Dim sProgram As String = STM.Names.Workstation.Programs._Path & "/" & CStr(Reach.Global("BRAND").DEFAULT_EXAM_EXE)
         Assert.Equal("""" & sCollect & Path.DirectorySeparatorChar & "unit.exm""", Session.GetSTMProperty(sProgram & "/" & CMCCommon.CMCCommonDefs.RROBJ_PRGCTRL_PROP_ARGUMENTS))
@@ -142,10 +145,36 @@ Public Class ActivityTests
     End Sub
 
     <Fact>
+    Public Sub ExamWhoseListedFileIsMissingSaysSoAndStartsOnlyOnceTheFileIsCopied()
+        Dim sCollect As String = Path.Combine(m_sDir, "collect")
+        File.WriteAllText(Path.Combine(m_sDir, "unit.exm"), "exam")
+        File.WriteAllText(Path.Combine(m_sDir, "unit.exm.cfg"), "pic.png")
+        Choose(clsActivity.ACT_EXAM)
+        Session.ExamFile = New FileInfo(Path.Combine(m_sDir, "unit.exm"))
+        Dim lstMessages As New List(Of String)
+        For Each bMissing As Boolean In {True, False}
+            If bMissing Then OnMessage(lstMessages) Else File.WriteAllText(Path.Combine(m_sDir, "pic.png"), "picture")
+            OnDialog(Of frmFileCollect)(Sub(f)
+                                            Reach.Get(f, "txtCollectPath").Text = sCollect
+                                            Click(f, "btnCollect")
+                                        End Sub)
+            Click(View, "btnStartActivity")
+            SessionActivitiesClassroom.Events.Deliver()
+            Assert.Equal(If(bMissing, GUICommon.Enums.SessionStates.Unknown, GUICommon.Enums.SessionStates.Active), State)
+        Next
+        Assert.StartsWith("Could not copy the test file", Assert.Single(lstMessages))
+        Assert.True(File.Exists(Path.Combine(sCollect, "pic.png")))
+    End Sub
+
+    <Fact>
     Public Sub ExamPreviewWithoutTheExamPlayerSaysSoOnceAndStopsWaiting()
         ' The exam player is not in this source: the preview copies the exam and cannot open it.
         Dim sExam As String = "preview-" & Guid.NewGuid().ToString("N") & ".exm"
         File.WriteAllText(Path.Combine(m_sDir, sExam), "exam")
+        ' Its listed file, of which an earlier preview left a copy.
+        File.WriteAllText(Path.Combine(m_sDir, sExam & ".cfg"), sExam & ".png")
+        File.WriteAllText(Path.Combine(m_sDir, sExam & ".png"), "picture")
+        File.WriteAllText(Path.Combine(Path.GetTempPath(), sExam & ".png"), "old")
         Session.ExamFile = New FileInfo(Path.Combine(m_sDir, sExam))
         Choose(clsActivity.ACT_EXAM)
         Dim lstMessages As New List(Of String)
@@ -154,8 +183,10 @@ Public Class ActivityTests
         Try
             Click(View, "btnPreview")
             Assert.True(File.Exists(Path.Combine(Path.GetTempPath(), sExam)))
+            Assert.Equal("picture", File.ReadAllText(Path.Combine(Path.GetTempPath(), sExam & ".png")))
         Finally
             File.Delete(Path.Combine(Path.GetTempPath(), sExam))
+            File.Delete(Path.Combine(Path.GetTempPath(), sExam & ".png"))
         End Try
         Assert.StartsWith("Exam file could not be opened.", Assert.Single(lstMessages))
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) TypeOf f Is frmWaitMessage)
