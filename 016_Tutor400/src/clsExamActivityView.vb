@@ -439,6 +439,13 @@ Public Class clsExamActivityView
 
             MessageBox.Show(LOCAL.Text("ACT_DLG_TESTFILE_ERR_1", "Exam file could not be opened. ") & vbCrLf & vbCrLf & LOCAL.Text("ACT_DLG_FILE", "File: ") & " " & sExamApp & vbCrLf & vbCrLf & ex.Message, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
 
+        Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+            ' The exam or its temp copy could not be copied or read.
+            CloseWaitMessage()
+            APPMODEL.OwnExceptionHandling = True
+            LogException(ex)
+
+            MessageBox.Show(LOCAL.Text("ACT_DLG_TESTFILE_ERR_1", "Exam file could not be opened. ") & vbCrLf & vbCrLf & LOCAL.Text("ACT_DLG_FILE", "File: ") & " " & Session.ExamFile.FullName & vbCrLf & vbCrLf & ex.Message, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
 
         End Try
     End Function
@@ -598,6 +605,7 @@ Public Class clsExamActivityView
 
 
             If sError.Length > 0 Then
+                CloseWaitMessage()
                 APPLOG.WriteLine(Logger.MessageLevel.Exception, "Copying exam test file to selected folder failed. ")
                 myResult = MessageBox.Show(LOCAL.Text("ACT_DLG_TESTFILE_ERR_2", "Could not copy the test file to the collection folder.") & vbCrLf & sError, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
                 Return

@@ -193,6 +193,35 @@ Public Class ActivityTests
     End Sub
 
     <Fact>
+    Public Sub ExamWhoseCopiesAreHeldOpenSaysSoAtPreviewAndStartAndStopsWaiting()
+        Dim sExam As String = "held-" & Guid.NewGuid().ToString("N") & ".exm"
+        Dim sCollect As String = Directory.CreateDirectory(Path.Combine(m_sDir, "collect")).FullName
+        File.WriteAllText(Path.Combine(m_sDir, sExam), "exam")
+        Session.ExamFile = New FileInfo(Path.Combine(m_sDir, sExam))
+        Choose(clsActivity.ACT_EXAM)
+        Dim lstMessages As New List(Of String)
+        ' The copies in the temp and collection folders are held open, as a running exam program holds them.
+        Using fsTemp As New FileStream(Path.Combine(Path.GetTempPath(), sExam), FileMode.Create, FileAccess.ReadWrite, FileShare.None),
+              fsCollect As New FileStream(Path.Combine(sCollect, sExam), FileMode.Create, FileAccess.ReadWrite, FileShare.None)
+            OnMessage(lstMessages)
+            Click(View, "btnPreview")
+            OnDialog(Of frmFileCollect)(Sub(f)
+                                            Reach.Get(f, "txtCollectPath").Text = sCollect
+                                            Click(f, "btnCollect")
+                                        End Sub)
+            OnMessage(lstMessages)
+            Click(View, "btnStartActivity")
+            SessionActivitiesClassroom.Events.Deliver()
+        End Using
+        File.Delete(Path.Combine(Path.GetTempPath(), sExam))
+        Assert.Equal(2, lstMessages.Count)
+        Assert.StartsWith("Exam file could not be opened.", lstMessages(0))
+        Assert.StartsWith("Could not copy the test file", lstMessages(1))
+        Assert.Equal(GUICommon.Enums.SessionStates.Unknown, State)
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) TypeOf f Is frmWaitMessage)
+    End Sub
+
+    <Fact>
     Public Sub APExamTestsAudioTakesRecordsAndPlaysTheIDsThenRecordsTheExamThroughPauseAndContinue()
         Choose(clsActivity.ACT_APTEST)
         Dim oStud As clsUser = Students(0)
