@@ -105,18 +105,18 @@ namespace pridelio.mobile
             }
 
             request.ServicePoint.Expect100Continue = false;
-            if (myRequest != null)
-            {
-                byte[] buffer = Encoding.UTF8.GetBytes(myRequest);
-                request.ContentLength = buffer.Length;
-                System.IO.Stream requestStream = request.GetRequestStream();
-                requestStream.Write(buffer, 0, buffer.Length);
-                requestStream.Close();
-            }
-
             WebResponse response = null;
             try
             {
+                if (myRequest != null)
+                {
+                    byte[] buffer = Encoding.UTF8.GetBytes(myRequest);
+                    request.ContentLength = buffer.Length;
+                    System.IO.Stream requestStream = request.GetRequestStream();
+                    requestStream.Write(buffer, 0, buffer.Length);
+                    requestStream.Close();
+                }
+
                 WriteLog(FormatRequest(request));
                 WriteLog(myRequest);
                 response = request.GetResponse();
@@ -191,14 +191,14 @@ namespace pridelio.mobile
             if (userLogin == string.Empty)
                 return null;
 
-            string[] parms = new string[] { Constants.Login, userLogin, deviceId, HashPassword(password) };
+            string[] parms = new string[] { Constants.Login, Uri.EscapeDataString(userLogin), deviceId, HashPassword(password) };
 
             string jsonResponse = HttpGet(string.Format("{0}LOGIN={1}&DEVICEID={2}&PASSWORD={3}", parms));
             if (jsonResponse == null)
                 return null;
 
             JSONLoginResponse response = JsonConvert.DeserializeObject<JSONLoginResponse>(jsonResponse);
-            if (response.errorCode != 0)
+            if (response == null || response.errorCode != 0)
                 return response;
 
             string token = response.data.token;
@@ -218,7 +218,7 @@ namespace pridelio.mobile
 
         public JSONSimpleResponse ResetPassword(string userLogin)
         {
-            string jsonResponse = HttpGet(string.Format(Constants.ResetPassword, userLogin));
+            string jsonResponse = HttpGet(string.Format(Constants.ResetPassword, Uri.EscapeDataString(userLogin)));
             if (jsonResponse == null)
                 return null;
             JSONSimpleResponse response = JsonConvert.DeserializeObject<JSONSimpleResponse>(jsonResponse);
@@ -309,7 +309,11 @@ namespace pridelio.mobile
 
             string relativeUri = studentId == 0 ? string.Format(Constants.LessonUploadTo, lessonId) : string.Format(Constants.LessonUploadReturn, lessonId, studentId);
             string myUploadSignResponseJson = HttpRequest(relativeUri, MyHttpMethod.Post, myUploadSignRequestJson);
+            if (myUploadSignResponseJson == null)
+                return null;
             JSONUploadResponse myUploadInfoResponse = JsonConvert.DeserializeObject<JSONUploadResponse>(myUploadSignResponseJson);
+            if (myUploadInfoResponse == null)
+                return null;
 
 
             // upload files to blob
@@ -349,6 +353,7 @@ namespace pridelio.mobile
                                     Console.WriteLine("EXCEPTION : " + e.Message);
                                     if (e.Response != null)
                                         Console.WriteLine("RESPONSE:" + ReadStream(e.Response.GetResponseStream()));
+                                    return new JSONUploadCompleteResponse() { errorCode = 30, errorMessage = e.Message };
                                 }
                             }
                         }
@@ -512,9 +517,10 @@ namespace pridelio.mobile
             int offset = 0, count;
 
             // Send the request.
-            Stream requestStream = lessonRequest.GetRequestStream();
+            Stream requestStream = null;
             try
             {
+                requestStream = lessonRequest.GetRequestStream();
                 while (offset < formData.Length)
                 {
                     if (offset + bufferSize > formData.Length)
@@ -529,6 +535,11 @@ namespace pridelio.mobile
                 }
                 requestStream.Close();
 
+                lessonResponse = lessonRequest.GetResponse() as HttpWebResponse;
+            }
+            catch (System.Net.WebException e)
+            {
+                lessonResponse = e.Response as HttpWebResponse;
             }
             finally
             {
@@ -536,7 +547,6 @@ namespace pridelio.mobile
                     requestStream.Dispose();
             }
 
-            lessonResponse = lessonRequest.GetResponse() as HttpWebResponse;
             if (sendLessonProgress != null)
                 sendLessonProgress(filename, 100);   // complete	
         }

@@ -410,9 +410,9 @@ Public Class clsExamActivityView
                         APPLOG.WriteLine("Copying file" & sExamFileFolder & "\" & sLine & " to " & IO.Path.GetTempPath() & "\" & fiToCopy.Name)
 
 
-                        ' No overwrite here, unlike the exam file itself; a file already in the
-                        ' temp folder ends the best-effort loop.
-                        fiToCopy.CopyTo(IO.Path.GetTempPath() & "\" & fiToCopy.Name)
+                        ' Overwritten like the exam file itself, so an earlier preview's copy
+                        ' does not end the best-effort loop.
+                        fiToCopy.CopyTo(IO.Path.GetTempPath() & "\" & fiToCopy.Name, True)
                     Loop
                 Catch ex As Exception
                     'do nothing
@@ -439,6 +439,13 @@ Public Class clsExamActivityView
 
             MessageBox.Show(LOCAL.Text("ACT_DLG_TESTFILE_ERR_1", "Exam file could not be opened. ") & vbCrLf & vbCrLf & LOCAL.Text("ACT_DLG_FILE", "File: ") & " " & sExamApp & vbCrLf & vbCrLf & ex.Message, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
 
+        Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+            ' The exam or its temp copy could not be copied or read.
+            CloseWaitMessage()
+            APPMODEL.OwnExceptionHandling = True
+            LogException(ex)
+
+            MessageBox.Show(LOCAL.Text("ACT_DLG_TESTFILE_ERR_1", "Exam file could not be opened. ") & vbCrLf & vbCrLf & LOCAL.Text("ACT_DLG_FILE", "File: ") & " " & Session.ExamFile.FullName & vbCrLf & vbCrLf & ex.Message, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
 
         End Try
     End Function
@@ -554,14 +561,15 @@ Public Class clsExamActivityView
                                 ' collection folder.
                                 Dim fiToCopy = New IO.FileInfo(sExamFileFolder & "\" & srConfigIn.ReadLine())
 
-                                ' CopyTo without overwrite throws if the target exists; the catch
-                                ' below then ends the loop, so the remaining lines of the list are
-                                ' not copied.
-                                fiToCopy.CopyTo(Session.ExamCollectionFolder & "\" & fiToCopy.Name)
+                                ' Overwritten like the exam itself, so files of an earlier copy are
+                                ' replaced.
+                                fiToCopy.CopyTo(Session.ExamCollectionFolder & "\" & fiToCopy.Name, True)
                             Loop
                         Catch ex As Exception
-                            'do nothing
-                            'best effort
+                            ' A listed file that cannot be copied stops the start as the exam's own
+                            ' copy does; the exam's copy goes, so the next Start copies again.
+                            sError = ex.Message
+                            fcExamCopied.Delete()
                         End Try
                     End If
 
@@ -597,6 +605,7 @@ Public Class clsExamActivityView
 
 
             If sError.Length > 0 Then
+                CloseWaitMessage()
                 APPLOG.WriteLine(Logger.MessageLevel.Exception, "Copying exam test file to selected folder failed. ")
                 myResult = MessageBox.Show(LOCAL.Text("ACT_DLG_TESTFILE_ERR_2", "Could not copy the test file to the collection folder.") & vbCrLf & sError, BRAND.THISAPPLICATION_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, LOCAL.MessageBoxOption)
                 Return

@@ -138,13 +138,14 @@ Public NotInheritable Class KioskLauncher
 
 
         'Validate the key/value data
-        If cmdOptionsMask.Length = 0 Then
+        If String.IsNullOrEmpty(cmdOptionsMask) Then
             Trace.WriteLine(My.Resources.LogCommandLineOptionsEmpty)
             Application.Exit()
+            Exit Sub
         End If
 
         'Validate the options as an integer.
-        If Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) < 0 Or Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) > Integer.MaxValue Then
+        If Not Integer.TryParse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture, Nothing) OrElse Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) < 0 OrElse Integer.Parse(cmdOptionsMask, Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture) > Integer.MaxValue Then
             Trace.WriteLine(My.Resources.LogCommandLineOptionsEmpty)
             Application.Exit()
             Exit Sub
@@ -217,7 +218,7 @@ Public NotInheritable Class KioskLauncher
         If (cmdOptionsMaskValue And 2) <> 0 Then
             ' We only apply this to the use case when the process
             ' name was specified.
-            If processToKillName.Length > 0 Then
+            If Not String.IsNullOrEmpty(processToKillName) Then
                 ReapServer()
 
             End If
@@ -268,8 +269,9 @@ Public NotInheritable Class KioskLauncher
             Case 0
                 'Phase zero: start the process.
 
-                If applicationToStart.Length = 0 Then
+                If String.IsNullOrEmpty(applicationToStart) Then
                     ExitApplication()
+                    Exit Sub
                 End If
 
                 ' A failed start is only logged. The phase still advances, so the helper still
@@ -319,7 +321,7 @@ Public NotInheritable Class KioskLauncher
     Private Sub ShowMessage(ByVal pUserMessage As String)
 
         'Hide the form when no message is defined or showing it is turned off.
-        If pUserMessage.Length.Equals(0) Or Not messageAllowed Then
+        If String.IsNullOrEmpty(pUserMessage) Or Not messageAllowed Then
             ' The form stays open and its timers keep running; only its drawing is fully
             ' transparent.
             Opacity = 0

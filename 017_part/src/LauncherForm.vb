@@ -35,7 +35,7 @@ Partial Public NotInheritable Class LauncherForm
     ''' <summary>
     ''' Text shown before launching the process.
     ''' </summary>
-    Private Const SECOND_TEXT As String = "/IL"
+    Private Const SECOND_TEXT As String = "/ST"
     ''' <summary>
     ''' Time interval before launching the process.
     ''' </summary>
@@ -159,15 +159,16 @@ Partial Public NotInheritable Class LauncherForm
         End If
 
         ' The flags value is required; without it the application closes without showing anything.
-        If MessageFormParam.Length.Equals(0) Then
+        If String.IsNullOrEmpty(MessageFormParam) Then
             Trace.WriteLine("Main - Length parameters 0")
             Application.Exit()
             Exit Sub
         End If
 
-        ' The flags value must be an invariant-culture integer, otherwise Integer.Parse throws
+        ' The flags value must be an invariant-culture integer, otherwise the application closes
         ' here.
-        If Integer.Parse(MessageFormParam, NumberStyles.Integer, CultureInfo.InvariantCulture) < 0 Or _
+        If Not Integer.TryParse(MessageFormParam, NumberStyles.Integer, CultureInfo.InvariantCulture, Nothing) OrElse _
+            Integer.Parse(MessageFormParam, NumberStyles.Integer, CultureInfo.InvariantCulture) < 0 OrElse _
             Integer.Parse(MessageFormParam, NumberStyles.Integer, CultureInfo.InvariantCulture) > Integer.MaxValue Then
             Trace.WriteLine("Main - Length parameters 0")
             Application.Exit()
@@ -226,7 +227,7 @@ Partial Public NotInheritable Class LauncherForm
 
         If (args And PROCESS_KILL_TIME) Then
             ' An empty process name skips the kill, but the kill bit is still cleared.
-            If ProcessToKill.Length > 0 Then
+            If Not String.IsNullOrEmpty(ProcessToKill) Then
                 KillProcess()
             End If
             args = args And Not PROCESS_KILL_TIME
@@ -331,7 +332,7 @@ Partial Public NotInheritable Class LauncherForm
     Private Sub ShowText(ByVal labelText As String)
         ' With no text, or when the rule hides text, the form stays open but becomes fully
         ' transparent.
-        If labelText.Length.Equals(0) Or Not userTextIsShowed Then
+        If String.IsNullOrEmpty(labelText) Or Not userTextIsShowed Then
             Opacity = 0.0
             Exit Sub
         End If
@@ -357,7 +358,7 @@ Partial Public NotInheritable Class LauncherForm
         Select Case routeProcessWasWritten
             Case 0
                 ' With no path the application exits at once and skips the /IS wait.
-                If PathProcessToLaunch.Length.Equals(0) Then
+                If String.IsNullOrEmpty(PathProcessToLaunch) Then
                     ExitApplication()
                     Exit Sub
                 End If

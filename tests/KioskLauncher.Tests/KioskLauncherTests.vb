@@ -61,6 +61,24 @@ Public Class KioskLauncherTests
         Assert.False(File.Exists(Path.Combine(m_sDir, "launched")))
     End Sub
 
+    ''' <summary>A missing or bad switch skips its step or ends the launcher with its log line, not with an exception.</summary>
+    <Fact>
+    Public Sub MissingOrBadSwitchesExitCleanly()
+        For Each sSwitches As String In {"/DTHello", "/MFx /DTHello", "/mf7 /DTHello"}
+            Dim sOut As String = RunLauncher(sSwitches)
+            Assert.Contains("Main - Length parameters 0", sOut)
+            Assert.DoesNotContain("Message:", sOut)
+        Next
+        Assert.Contains("Exit from application", RunLauncher("/MF2 /DTHello"))
+        Assert.Contains("Exit from application", RunLauncher("/MF4 /IL100 /LUtouch /APlaunched /IS100"))
+        Assert.True(File.Exists(Path.Combine(m_sDir, "launched")))
+        For Each sSwitches As String In {"/MF4 /IL100 /STgo /IS100", "/MF4 /IL100 /STgo /LU /IS100"}
+            Dim sOut As String = RunLauncher(sSwitches)
+            Assert.Contains("Exit from application", sOut)
+            Assert.DoesNotContain("Launching:", sOut)
+        Next
+    End Sub
+
     <Fact>
     Public Sub BadIntervalsFallBackTo3000()
         For Each sText As String In {Nothing, "", "abc", "99", "360001", "99999999999"}

@@ -91,6 +91,8 @@ Public Class ActivityTests
         File.WriteAllText(Path.Combine(m_sDir, "unit.exm"), "exam")
         File.WriteAllText(Path.Combine(m_sDir, "unit.exm.cfg"), "pic.png")
         File.WriteAllText(Path.Combine(m_sDir, "pic.png"), "picture")
+        ' The folder keeps a file of the same name from an earlier exam.
+        File.WriteAllText(Path.Combine(Directory.CreateDirectory(sCollect).FullName, "pic.png"), "old")
         Choose(clsActivity.ACT_EXAM)
         Session.ExamFile = New FileInfo(Path.Combine(m_sDir, "unit.exm"))
 
@@ -101,6 +103,7 @@ Public Class ActivityTests
         Click(View, "btnStartActivity")
         SessionActivitiesClassroom.Events.Deliver()
         Assert.Equal({"pic.png", "unit.exm"}, Directory.GetFiles(sCollect).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s))
+        Assert.Equal("picture", File.ReadAllText(Path.Combine(sCollect, "pic.png")))
         Assert.Equal(GUICommon.Enums.SessionStates.Active, State)
         Dim sProgram As String = STM.Names.Workstation.Programs._Path & "/" & CStr(Reach.Global("BRAND").DEFAULT_EXAM_EXE)
         Assert.Equal("""" & sCollect & Path.DirectorySeparatorChar & "unit.exm""", Session.GetSTMProperty(sProgram & "/" & CMCCommon.CMCCommonDefs.RROBJ_PRGCTRL_PROP_ARGUMENTS))
@@ -142,10 +145,36 @@ Public Class ActivityTests
     End Sub
 
     <Fact>
+    Public Sub ExamWhoseListedFileIsMissingSaysSoAndStartsOnlyOnceTheFileIsCopied()
+        Dim sCollect As String = Path.Combine(m_sDir, "collect")
+        File.WriteAllText(Path.Combine(m_sDir, "unit.exm"), "exam")
+        File.WriteAllText(Path.Combine(m_sDir, "unit.exm.cfg"), "pic.png")
+        Choose(clsActivity.ACT_EXAM)
+        Session.ExamFile = New FileInfo(Path.Combine(m_sDir, "unit.exm"))
+        Dim lstMessages As New List(Of String)
+        For Each bMissing As Boolean In {True, False}
+            If bMissing Then OnMessage(lstMessages) Else File.WriteAllText(Path.Combine(m_sDir, "pic.png"), "picture")
+            OnDialog(Of frmFileCollect)(Sub(f)
+                                            Reach.Get(f, "txtCollectPath").Text = sCollect
+                                            Click(f, "btnCollect")
+                                        End Sub)
+            Click(View, "btnStartActivity")
+            SessionActivitiesClassroom.Events.Deliver()
+            Assert.Equal(If(bMissing, GUICommon.Enums.SessionStates.Unknown, GUICommon.Enums.SessionStates.Active), State)
+        Next
+        Assert.StartsWith("Could not copy the test file", Assert.Single(lstMessages))
+        Assert.True(File.Exists(Path.Combine(sCollect, "pic.png")))
+    End Sub
+
+    <Fact>
     Public Sub ExamPreviewWithoutTheExamPlayerSaysSoOnceAndStopsWaiting()
         ' The exam player is not in this source: the preview copies the exam and cannot open it.
         Dim sExam As String = "preview-" & Guid.NewGuid().ToString("N") & ".exm"
         File.WriteAllText(Path.Combine(m_sDir, sExam), "exam")
+        ' Its listed file, of which an earlier preview left a copy.
+        File.WriteAllText(Path.Combine(m_sDir, sExam & ".cfg"), sExam & ".png")
+        File.WriteAllText(Path.Combine(m_sDir, sExam & ".png"), "picture")
+        File.WriteAllText(Path.Combine(Path.GetTempPath(), sExam & ".png"), "old")
         Session.ExamFile = New FileInfo(Path.Combine(m_sDir, sExam))
         Choose(clsActivity.ACT_EXAM)
         Dim lstMessages As New List(Of String)
@@ -154,10 +183,41 @@ Public Class ActivityTests
         Try
             Click(View, "btnPreview")
             Assert.True(File.Exists(Path.Combine(Path.GetTempPath(), sExam)))
+            Assert.Equal("picture", File.ReadAllText(Path.Combine(Path.GetTempPath(), sExam & ".png")))
         Finally
             File.Delete(Path.Combine(Path.GetTempPath(), sExam))
+            File.Delete(Path.Combine(Path.GetTempPath(), sExam & ".png"))
         End Try
         Assert.StartsWith("Exam file could not be opened.", Assert.Single(lstMessages))
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) TypeOf f Is frmWaitMessage)
+    End Sub
+
+    <Fact>
+    Public Sub ExamWhoseCopiesAreHeldOpenSaysSoAtPreviewAndStartAndStopsWaiting()
+        Dim sExam As String = "held-" & Guid.NewGuid().ToString("N") & ".exm"
+        Dim sCollect As String = Directory.CreateDirectory(Path.Combine(m_sDir, "collect")).FullName
+        File.WriteAllText(Path.Combine(m_sDir, sExam), "exam")
+        Session.ExamFile = New FileInfo(Path.Combine(m_sDir, sExam))
+        Choose(clsActivity.ACT_EXAM)
+        Dim lstMessages As New List(Of String)
+        ' The copies in the temp and collection folders are held open, as a running exam program holds them.
+        Using fsTemp As New FileStream(Path.Combine(Path.GetTempPath(), sExam), FileMode.Create, FileAccess.ReadWrite, FileShare.None),
+              fsCollect As New FileStream(Path.Combine(sCollect, sExam), FileMode.Create, FileAccess.ReadWrite, FileShare.None)
+            OnMessage(lstMessages)
+            Click(View, "btnPreview")
+            OnDialog(Of frmFileCollect)(Sub(f)
+                                            Reach.Get(f, "txtCollectPath").Text = sCollect
+                                            Click(f, "btnCollect")
+                                        End Sub)
+            OnMessage(lstMessages)
+            Click(View, "btnStartActivity")
+            SessionActivitiesClassroom.Events.Deliver()
+        End Using
+        File.Delete(Path.Combine(Path.GetTempPath(), sExam))
+        Assert.Equal(2, lstMessages.Count)
+        Assert.StartsWith("Exam file could not be opened.", lstMessages(0))
+        Assert.StartsWith("Could not copy the test file", lstMessages(1))
+        Assert.Equal(GUICommon.Enums.SessionStates.Unknown, State)
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) TypeOf f Is frmWaitMessage)
     End Sub
 
@@ -185,7 +245,8 @@ Public Class ActivityTests
         Click(View, "btnRecordID")
         Assert.False(CBool(oStud.GetSTMProperty("player/record")))
 
-        ' The recorded IDs played back: the student whose player did not play is named.
+        ' The recorded IDs played back: the student whose player did not play is named, also in
+        ' a translated text.
         Click(View, "btnPlayId")
         Assert.Equal(0, CInt(oStud.GetSTMProperty("player/seek")))
         For i As Integer = 0 To 2
@@ -195,6 +256,13 @@ Public Class ActivityTests
         OnMessage(lstMessages)
         Click(View, "btnPlayId")
         Assert.EndsWith(Students(3).Name & ". Check the workstations.", String.Join("", lstMessages))
+        Dim oTexts As Dictionary(Of String, String) = CType(Reach.Get(Reach.Global("LOCAL"), "m_Texts"), Dictionary(Of String, String))
+        oTexts("APTEST_STUDENTPLAYERS_NOTPLAYING") = "Diese Spieler haben die ID nicht abgespielt: {0}. Arbeitsplaetze pruefen."
+        Click(View, "btnPlayId")
+        OnMessage(lstMessages)
+        Click(View, "btnPlayId")
+        oTexts.Remove("APTEST_STUDENTPLAYERS_NOTPLAYING")
+        Assert.EndsWith(Students(3).Name & ". Arbeitsplaetze pruefen.", String.Join("", lstMessages))
 
         Click(View, "btnStartActivity")
         Assert.Equal(GUICommon.Enums.SessionStates.Active, State)

@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Net;
 using pridelio.mobile;
 using Xunit;
 
@@ -53,6 +54,17 @@ namespace prideliomobile.Tests
             Assert.Equal(404, client.ResetPassword(NewLogin()).errorCode);
             Assert.Equal(0, client.ResetPassword(login).errorCode);
             Assert.Equal(401, client.Login(login, "secret", Device).errorCode);
+        }
+
+        [Fact]
+        public void LogsInAndResetsALoginHoldingQueryCharacters()
+        {
+            MobileClient client = Client();
+            string login = "ann+fr&x=1#" + NewLogin();
+            client.RegisterStudent("Ann", login, "secret", Device);
+
+            Assert.Equal(0, client.Login(login, "secret", Device).errorCode);
+            Assert.Equal(0, client.ResetPassword(login).errorCode);
         }
 
         [Fact]
@@ -176,6 +188,26 @@ namespace prideliomobile.Tests
             Assert.Equal(0, teacher.DeleteLesson(lesson.lessonId).errorCode);
             Assert.Empty(teacher.ClassLessonsTeacher(cls.id).data);
         }
+
+        [Fact]
+        public void ALessonSentToADeletedClassGetsTheServersRefusal()
+        {
+            MobileClient teacher = SignedIn(true, "Ms Teach");
+            JSONClass cls = CreateClass(teacher, "French 1");
+            teacher.DeleteClass(cls.id);
+            Directory.CreateDirectory(teacher.localStorage);
+            string file = Path.Combine(teacher.localStorage, "Unit3.txt");
+            File.WriteAllText(file, "lesson text");
+
+            teacher.UploadClassLesson(file, "Unit3.txt", cls.id, "Unit 3");
+            JSONSimpleResponse sent = null;
+            for (int i = 0; i < 100 && sent == null; i++)
+            {
+                System.Threading.Thread.Sleep(50);
+                sent = teacher.GetLessonSendResponse();
+            }
+            Assert.Equal(404, sent.errorCode);
+        }
     }
 
     [Collection("server")]
@@ -205,6 +237,17 @@ namespace prideliomobile.Tests
             Assert.Equal(JSONConstants.statusInProgress, StudentLesson(student, cls).status);
 
             File.WriteAllText(Path.Combine(folder, "answer.txt"), "my answer");
+            // A file whose upload fails ends the upload with its error; the lesson stays as it was.
+            HttpListener gateway = Gateway(Constants.RootUri + "blob/work/");
+            try
+            {
+                Assert.NotEqual(0, student.UploadLessonFiles(lesson.lessonId, true).errorCode);
+                Assert.Equal(JSONConstants.statusInProgress, StudentLesson(student, cls).status);
+            }
+            finally
+            {
+                gateway.Close();
+            }
             Assert.Equal(0, student.UploadLessonFiles(lesson.lessonId, false).errorCode);
             JSONLesson state = StudentLesson(student, cls);
             Assert.Equal(JSONConstants.statusInProgress, state.status);
@@ -278,10 +321,30 @@ namespace prideliomobile.Tests
                 Assert.Null(client.Login("ann@school.test", "secret", Device));
                 Assert.Null(client.authorizationKey);
                 Assert.Null(client.ResetPassword("ann@school.test"));
+                Assert.Null(client.UploadLessonFiles(new string[0], 1, false));
             }
             finally
             {
                 Constants.RootUri = root;
+            }
+        }
+
+        [Fact]
+        public void AnErrorWithoutBodyGivesNoResponse()
+        {
+            string root = Constants.RootUri;
+            HttpListener gateway = Gateway(root + "gateway/");
+            try
+            {
+                Constants.RootUri = root + "gateway/";
+                MobileClient client = Client();
+                Assert.Null(client.Login("ann@school.test", "secret", Device));
+                Assert.Null(client.UploadLessonFiles(new string[0], 1, false));
+            }
+            finally
+            {
+                Constants.RootUri = root;
+                gateway.Close();
             }
         }
     }
