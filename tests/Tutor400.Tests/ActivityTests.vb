@@ -67,6 +67,16 @@ Public Class ActivityTests
     End Sub
 
     ''' <summary>
+    ''' Answers the next file collect dialog with the folder, as the teacher picks it and collects.
+    ''' </summary>
+    Private Sub CollectInto(ByVal sCollect As String)
+        OnDialog(Of frmFileCollect)(Sub(f)
+                                        Reach.Get(f, "txtCollectPath").Text = sCollect
+                                        Click(f, "btnCollect")
+                                    End Sub)
+    End Sub
+
+    ''' <summary>
     ''' The list offers the licensed product's activities, a module's only with its licence, and the
     ''' custom activities of the settings folder.
     ''' </summary>
@@ -96,10 +106,7 @@ Public Class ActivityTests
         Choose(clsActivity.ACT_EXAM)
         Session.ExamFile = New FileInfo(Path.Combine(m_sDir, "unit.exm"))
 
-        OnDialog(Of frmFileCollect)(Sub(f)
-                                        Reach.Get(f, "txtCollectPath").Text = sCollect
-                                        Click(f, "btnCollect")
-                                    End Sub)
+        CollectInto(sCollect)
         Click(View, "btnStartActivity")
         SessionActivitiesClassroom.Events.Deliver()
         Assert.Equal({"pic.png", "unit.exm"}, Directory.GetFiles(sCollect).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s))
@@ -154,10 +161,7 @@ Public Class ActivityTests
         Dim lstMessages As New List(Of String)
         For Each bMissing As Boolean In {True, False}
             If bMissing Then OnMessage(lstMessages) Else File.WriteAllText(Path.Combine(m_sDir, "pic.png"), "picture")
-            OnDialog(Of frmFileCollect)(Sub(f)
-                                            Reach.Get(f, "txtCollectPath").Text = sCollect
-                                            Click(f, "btnCollect")
-                                        End Sub)
+            CollectInto(sCollect)
             Click(View, "btnStartActivity")
             SessionActivitiesClassroom.Events.Deliver()
             Assert.Equal(If(bMissing, GUICommon.Enums.SessionStates.Unknown, GUICommon.Enums.SessionStates.Active), State)
@@ -205,10 +209,7 @@ Public Class ActivityTests
               fsCollect As New FileStream(Path.Combine(sCollect, sExam), FileMode.Create, FileAccess.ReadWrite, FileShare.None)
             OnMessage(lstMessages)
             Click(View, "btnPreview")
-            OnDialog(Of frmFileCollect)(Sub(f)
-                                            Reach.Get(f, "txtCollectPath").Text = sCollect
-                                            Click(f, "btnCollect")
-                                        End Sub)
+            CollectInto(sCollect)
             OnMessage(lstMessages)
             Click(View, "btnStartActivity")
             SessionActivitiesClassroom.Events.Deliver()
